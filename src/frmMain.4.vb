@@ -1,7 +1,6 @@
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private Const MIN_YEAR As Integer = 1900
 
 #Region "データベース"
 

@@ -3,7 +3,6 @@ Imports System.Data.OleDb
 Partial Public Class frmMain
     Inherits Form
 
-    Private Const MIN_YEAR As Integer = 1900
 
 
 

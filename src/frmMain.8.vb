@@ -2,7 +2,6 @@ Imports System.Data.OleDb
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private Const MIN_YEAR = 1900, MAX_YEAR = 2099
 
 #Region "dgvRace"
     Private Sub dgvRace_RowValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)

@@ -7,7 +7,6 @@ Partial Public Class frmMain
     ''' <summary>
     ''' This year range bounds both the graph scope input and every date picker on the event panel.
     ''' </summary>
-    Private Const MIN_YEAR As Integer = 1900
 
 #End Region
 

@@ -1,0 +1,3 @@
+Public Class dlgLicenceKey
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class dlgPreview
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class dlgSetup
+    Inherits System.Windows.Forms.Form
+End Class
