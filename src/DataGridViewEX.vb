@@ -1,15 +1,107 @@
+''' <summary>
+''' The grid that every grid of the program uses: Enter can move to the right, and bound columns
+''' are set up as the views show them.
+''' </summary>
 Public Class DataGridViewEX
     Inherits DataGridView
 
+    ''' <summary>
+    ''' False makes Enter move the current cell to the right, as Tab does; True keeps the usual
+    ''' downward move.
+    ''' </summary>
     Public Property CellMoveVertical As Boolean = True
 
-    Public Sub SetDataGridViewColumn(ByVal i As Integer)
-    End Sub
-
-    Public Sub SetDataGridViewComboBoxColumn(ByVal strName As String)
-    End Sub
-
-    Public Function GetColumnFromDisplayIndex(ByVal i As Integer) As DataGridViewColumn
-        Return Nothing
+    ' Enter while a cell is being edited
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        If Not CellMoveVertical AndAlso (keyData And Keys.KeyCode) = Keys.Enter Then Return ProcessTabKey(keyData)
+        Return MyBase.ProcessDialogKey(keyData)
     End Function
+
+    ' Enter while no cell is being edited
+    Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
+        If Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter Then Return ProcessTabKey(e.KeyData)
+        Return MyBase.ProcessDataGridViewKey(e)
+    End Function
+
+    ''' <summary>
+    ''' Sets up column i after binding: ID columns are hidden, dates show as yyyy/MM/dd, and record
+    ''' columns (記録, and the columns named by a number: 競技ID in the record grids, the distance in
+    ''' the lap grids) show a record such as 123.45 as 1:23.45, with the saved record or lap width.
+    ''' </summary>
+    Public Sub SetDataGridViewColumn(ByVal i As Integer)
+        Dim col As DataGridViewColumn = Columns(i)
+
+        If col.Name.EndsWith("ID") Then
+            ' A hidden cell cannot stay current (Mono leaves it so); the callers then make the
+            ' first shown cell current.
+            If CurrentCell IsNot Nothing AndAlso CurrentCell.ColumnIndex = i Then CurrentCell = Nothing
+            col.Visible = False
+        End If
+        If col.ValueType Is GetType(DateTime) Then col.DefaultCellStyle.Format = "yyyy/MM/dd"
+        If col.Name <> "記録" AndAlso Not IsInteger(col.Name) Then Exit Sub
+
+        col.DefaultCellStyle.Format = "0:00.00"
+        ' Lap grids are told apart by their name, as SetColumnWidth does.
+        If Name.Contains("Lap") Then
+            col.Width = Settings.Instance.LapColumnWidth
+        Else
+            col.Width = Settings.Instance.RecordColumnWidth
+            ' Events over 10000 m take hours as well.
+            If IsInteger(col.Name) AndAlso GetValuefromSQL("SELECT 距離 FROM 競技情報 WHERE 競技ID = " & col.Name) > 10000 Then col.DefaultCellStyle.Format = "0:00:00.00"
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Replaces the bound column strName with a combo-box column of the same name at the same
+    ''' place. Its value is the row's strName & "ID"; it lists strName & "マスタ" by name.
+    ''' </summary>
+    Public Sub SetDataGridViewComboBoxColumn(ByVal strName As String)
+        Dim cmb As New DataGridViewComboBoxColumn
+        cmb.CellTemplate = New MasterComboBoxCell
+        cmb.Name = strName
+        cmb.HeaderText = strName
+        cmb.DataPropertyName = strName & "ID"
+        cmb.DataSource = GetTableFromName(strName & "マスタ")
+        cmb.ValueMember = strName & "ID"
+        cmb.DisplayMember = strName
+
+        Dim intIndex As Integer = Columns(strName).Index
+        Columns.RemoveAt(intIndex)
+        Columns.Insert(intIndex, cmb)
+    End Sub
+
+    ''' <summary>The column shown at display position i.</summary>
+    Public Function GetColumnFromDisplayIndex(ByVal i As Integer) As DataGridViewColumn
+        Return Columns.Cast(Of DataGridViewColumn)().First(Function(c) c.DisplayIndex = i)
+    End Function
+
+    ''' <summary>
+    ''' A combo cell that shows the name of its ID and takes a picked name back as the ID, which
+    ''' Mono's combo cell does not do: it shows and parses the raw value.
+    ''' </summary>
+    Private Class MasterComboBoxCell
+        Inherits DataGridViewComboBoxCell
+
+        Protected Overrides Function GetFormattedValue(ByVal value As Object, ByVal rowIndex As Integer, ByRef cellStyle As DataGridViewCellStyle, ByVal valueTypeConverter As System.ComponentModel.TypeConverter, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal context As DataGridViewDataErrorContexts) As Object
+            Return Convert.ToString(Lookup(ValueMember, value, DisplayMember))
+        End Function
+
+        Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal valueTypeConverter As System.ComponentModel.TypeConverter) As Object
+            Return Lookup(DisplayMember, formattedValue, ValueMember)
+        End Function
+
+        ' Mono opens the drop-down on the first item; it starts on the cell's own name.
+        Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
+            MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+            DataGridView.EditingControl.Text = Convert.ToString(initialFormattedValue)
+        End Sub
+
+        ' The master row whose strFrom column reads as value gives its strTo column.
+        Private Function Lookup(ByVal strFrom As String, ByVal value As Object, ByVal strTo As String) As Object
+            For Each dr As DataRow In DirectCast(DataSource, DataTable).Rows
+                If Convert.ToString(dr(strFrom)) = Convert.ToString(value) Then Return dr(strTo)
+            Next
+            Return DBNull.Value
+        End Function
+    End Class
 End Class
