@@ -352,7 +352,7 @@ Partial Public Class frmMain
     Private Sub dgvDatabaseView_CellParsing( _
             ByVal sender As Object, _
             ByVal e As System.Windows.Forms.DataGridViewCellParsingEventArgs _
-            )
+            ) Handles dgvDatabaseView.CellParsing
         ' Links need the ID of the row in the upper grid, so nothing is parsed until that row has
         ' one.
         If dgvDatabase.CurrentRow Is Nothing Then Exit Sub
@@ -368,7 +368,7 @@ Partial Public Class frmMain
     Private Sub dgvDatabaseView_RowValidated( _
           ByVal sender As Object, _
           ByVal e As System.Windows.Forms.DataGridViewCellEventArgs _
-          )
+          ) Handles dgvDatabaseView.RowValidated
         If dgvDatabase.DataSource Is Nothing Then Exit Sub
 
         If dgvDatabase.Columns(0).Name _

@@ -193,7 +193,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' SplitterMovedイベント(分割バーが移動したときに発生イベント)
     ''' </summary>
-    Private Sub SplitContainer_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles scBesttimeView1.SplitterMoved
+    Private Sub SplitContainer_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles scBesttimeView1.SplitterMoved, scIndivisualView1.SplitterMoved, scRaceView1.SplitterMoved
         If tscbSelectView.Items.Count = 0 Then Exit Sub
         Dim sc As SplitContainer = CType(sender, SplitContainer)
         ' The lap panel height is the bottom panel size, capped at 200. Example: height 600 and
@@ -212,7 +212,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region "各個人データタブ関連"
-    Private Sub dgv_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs)
+    Private Sub dgv_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgvIndivisual.CellBeginEdit, dgvRace.CellBeginEdit
         Dim dgv As DataGridViewEX = sender
         Dim strName As String = ""
 
@@ -245,7 +245,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub dgv_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs)
+    Private Sub dgv_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgvIndivisual.EditingControlShowing, dgvRace.EditingControlShowing
         Dim dgv As DataGridViewEX = sender
         Dim strName As String = ""
 
@@ -271,7 +271,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub dgv_RowValidating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs)
+    Private Sub dgv_RowValidating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgvIndivisual.RowValidating, dgvRace.RowValidating
         Dim dgv As DataGridViewEX = sender
         Dim strName As String = ""
 
@@ -294,7 +294,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region "各個人データ、選手データ レース(ラップ)関連"
-    Private Sub dgvLap_DefaultValuesNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles dgvRaceLap.DefaultValuesNeeded
+    Private Sub dgvLap_DefaultValuesNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles dgvRaceLap.DefaultValuesNeeded, dgvIndivisualLap.DefaultValuesNeeded
         Dim dgvM As DataGridViewEX
         Dim dgvS As DataGridViewEX = sender
 
@@ -339,7 +339,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub dgvLap_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgvRaceLap.CellBeginEdit
+    Private Sub dgvLap_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgvRaceLap.CellBeginEdit, dgvIndivisualLap.CellBeginEdit
         Dim dgvS As DataGridViewEX = sender
 
         ' Columns to the right of 記録 hold lap times and need a race to be chosen first.
@@ -371,11 +371,11 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub DataGridViewEX_CellEndEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvDatabase.CellEndEdit, dgvRaceLap.CellEndEdit
+    Private Sub DataGridViewEX_CellEndEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvDatabase.CellEndEdit, dgvRaceLap.CellEndEdit, dgvIndivisualLap.CellEndEdit, dgvIndivisual.CellEndEdit, dgvRace.CellEndEdit
         tsStatusLabel.Text = ""
     End Sub
 
-    Private Sub dgvLap_CellParsing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellParsingEventArgs) Handles dgvRaceLap.CellParsing
+    Private Sub dgvLap_CellParsing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellParsingEventArgs) Handles dgvRaceLap.CellParsing, dgvIndivisualLap.CellParsing
         Dim dgv As DataGridViewEX = sender
         e.Value = GetDatabaseValue(e.Value, dgv.Columns(e.ColumnIndex).Name, (dgv.CurrentCell.ColumnIndex > dgv.Columns("記録").Index))
         ' An empty value is stored as DBNull, not as an empty string.
@@ -395,7 +395,7 @@ Partial Public Class frmMain
         e.ParsingApplied = True
     End Sub
 
-    Private Sub dgvLap_CellValidating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvRaceLap.CellValidating
+    Private Sub dgvLap_CellValidating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvRaceLap.CellValidating, dgvIndivisualLap.CellValidating
         Dim dgv As DataGridViewEX = sender
 
         If dgv.IsCurrentCellDirty = False Then Exit Sub
@@ -427,7 +427,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub dgvLap_RowValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgvRaceLap.RowValidating
+    Private Sub dgvLap_RowValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgvRaceLap.RowValidating, dgvIndivisualLap.RowValidating
         Dim dgvS As DataGridViewEX = sender
 
         ' A lap grid with an empty Tag is not checked.

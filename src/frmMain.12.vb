@@ -7,7 +7,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' DataGridView 'ラップタイム' 入力後のイベント
     ''' </summary>
-    Private Sub dgvLap_RowValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvRaceLap.RowValidated
+    Private Sub dgvLap_RowValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvRaceLap.RowValidated, dgvIndivisualLap.RowValidated
         'レースID , ラップタイムDB の 距離 カラムに ラップタイム を保存
         Dim dgv As DataGridViewEX = DirectCast(sender, DataGridViewEX)
 

@@ -303,7 +303,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub tsmiRestore_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiRestore_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiRestore.Click
         ' Restoring replaces Data.mdb. The backup made first keeps the current data.
         If MessageBox.Show("バックアップデータを復元します。現在のデータはバックアップに保存されます。", "リストア", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Cancel Then Exit Sub
 

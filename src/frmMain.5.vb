@@ -178,7 +178,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub dgvIndivisual_ColumnWidthChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs)
+    Private Sub dgvIndivisual_ColumnWidthChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs) Handles dgvIndivisual.ColumnWidthChanged
 
         If cbIndivisualGroup.DataSource Is Nothing Then Exit Sub
         ' Fixed columns keep their own widths; only event column changes are passed on.
@@ -187,7 +187,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub dgvIndivisual_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub dgvIndivisual_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvIndivisual.CurrentCellChanged
 
         ' The lap grid is emptied first so it stays empty on any early exit below.
         dgvIndivisualLap.Tag = ""
@@ -218,7 +218,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub dgvIndivisual_DefaultValuesNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs)
+    Private Sub dgvIndivisual_DefaultValuesNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles dgvIndivisual.DefaultValuesNeeded
 
         If lbIndivisualName.SelectedValue Is Nothing Then Exit Sub
         ' New rows take the selected athlete's ID, which the duplicate checks in validation filter
@@ -227,7 +227,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub dgvIndivisual_CellParsing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellParsingEventArgs)
+    Private Sub dgvIndivisual_CellParsing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellParsingEventArgs) Handles dgvIndivisual.CellParsing
 
         e.Value = GetDatabaseValue(e.Value, dgvIndivisual.Columns(e.ColumnIndex).Name, dgvIndivisual.CurrentCell.ColumnIndex > intFrozenIndex)
         ' Blank input is stored as DBNull rather than as an empty string.
@@ -247,7 +247,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub dgvIndivisual_CellValidating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs)
+    Private Sub dgvIndivisual_CellValidating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvIndivisual.CellValidating
 
         ' Only edited cells are checked, so moving through cells does not raise prompts.
         If Not dgvIndivisual.IsCurrentCellDirty Then Exit Sub

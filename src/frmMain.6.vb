@@ -11,7 +11,7 @@ Partial Public Class frmMain
     ''' then one record per event column, because each later step needs the ID the earlier one
     ''' produced. A negative 会場ID or 大会ID marks an entry that is not yet in the database.
     ''' </summary>
-    Private Sub dgvIndivisual_RowValidated(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub dgvIndivisual_RowValidated(sender As Object, e As DataGridViewCellEventArgs) Handles dgvIndivisual.RowValidated
 
         Dim objDT As DataTable
         Dim drTemp() As DataRow
@@ -388,7 +388,7 @@ Partial Public Class frmMain
     ''' A Delete key press is sent to the row-delete menu command. The grid's own delete is
     ''' cancelled, so rows are removed only through that command.
     ''' </summary>
-    Private Sub dgvIndivisual_UserDeletingRow(sender As Object, e As DataGridViewRowCancelEventArgs)
+    Private Sub dgvIndivisual_UserDeletingRow(sender As Object, e As DataGridViewRowCancelEventArgs) Handles dgvIndivisual.UserDeletingRow
         '(DeleteKey) -> Rowの削除処理へ
         Call cmsRowDelete.PerformClick()
 
@@ -400,7 +400,7 @@ Partial Public Class frmMain
     ''' SetColumnWidth. The handler exits while the group combo is unbound, which happens during
     ''' SetpnlIndivisual.
     ''' </summary>
-    Private Sub dgvIndivisualLap_ColumnWidthChanged(sender As Object, e As DataGridViewColumnEventArgs)
+    Private Sub dgvIndivisualLap_ColumnWidthChanged(sender As Object, e As DataGridViewColumnEventArgs) Handles dgvIndivisualLap.ColumnWidthChanged
         If cbIndivisualGroup.DataSource Is Nothing Then Exit Sub
         If e.Column.Index <= dgvIndivisualLap.Columns("風速").Index Then Exit Sub
 

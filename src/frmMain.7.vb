@@ -73,7 +73,7 @@ Partial Public Class frmMain
         lbRaceName.Height = lblRaceSex.Top - lbRaceName.Top - 16
     End Sub
 
-    Private Sub dgvRace_ColumnWidthChanged(sender As Object, e As System.Windows.Forms.DataGridViewColumnEventArgs)
+    Private Sub dgvRace_ColumnWidthChanged(sender As Object, e As System.Windows.Forms.DataGridViewColumnEventArgs) Handles dgvRace.ColumnWidthChanged
         If cbRaceSex.Items.Count = 0 Then
             Exit Sub
         End If
@@ -86,7 +86,7 @@ Partial Public Class frmMain
         SetColumnWidth(dgvRace, intFrozenIndex, e.Column.Width)
     End Sub
 
-    Private Sub dgvRace_CurrentCellChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub dgvRace_CurrentCellChanged(sender As System.Object, e As System.EventArgs) Handles dgvRace.CurrentCellChanged
         ' Tag is "" when the current cell is not a stored result, "-1" when the row or value has
         ' no saved record, and otherwise holds 記録ID.
         dgvRaceLap.Tag = ""
@@ -119,7 +119,7 @@ Partial Public Class frmMain
         SetdgvLapData(dgvRace, dgvRaceLap)
     End Sub
 
-    Private Sub dgvRace_DefaultValuesNeeded(sender As Object, e As System.Windows.Forms.DataGridViewRowEventArgs)
+    Private Sub dgvRace_DefaultValuesNeeded(sender As Object, e As System.Windows.Forms.DataGridViewRowEventArgs) Handles dgvRace.DefaultValuesNeeded
         If lbRaceName.SelectedValue Is Nothing Then
             Exit Sub
         End If
@@ -128,7 +128,7 @@ Partial Public Class frmMain
         e.Row.Cells("大会ID").Value = lbRaceName.SelectedValue
     End Sub
 
-    Private Sub dgvRace_CellParsing(sender As Object, e As System.Windows.Forms.DataGridViewCellParsingEventArgs)
+    Private Sub dgvRace_CellParsing(sender As Object, e As System.Windows.Forms.DataGridViewCellParsingEventArgs) Handles dgvRace.CellParsing
         e.Value = GetDatabaseValue(e.Value, dgvRace.Columns(e.ColumnIndex).Name, dgvRace.CurrentCell.ColumnIndex > intFrozenIndex)
 
         ' An empty entry is stored as NULL, not as an empty string.
@@ -149,7 +149,7 @@ Partial Public Class frmMain
         e.ParsingApplied = True
     End Sub
 
-    Private Sub dgvRace_CellValidating(sender As Object, e As System.Windows.Forms.DataGridViewCellValidatingEventArgs)
+    Private Sub dgvRace_CellValidating(sender As Object, e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvRace.CellValidating
         ' Only cells that were actually edited are checked, so leaving an untouched cell never
         ' opens a dialog.
         If dgvRace.IsCurrentCellDirty = False Then

@@ -4,7 +4,7 @@ Partial Public Class frmMain
 
 
 #Region "dgvRace"
-    Private Sub dgvRace_RowValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub dgvRace_RowValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvRace.RowValidated
         Dim selectedRows As DataRow() = CType(dgvRace.DataSource, DataTable).Select("選手ID = " & intKeyID.ToString)
         'If 選択された行がない Then
         If selectedRows.Length = 0 Then
@@ -204,7 +204,7 @@ Partial Public Class frmMain
     ''' The grid's own removal is always cancelled. A row disappears only if the menu item's handler
     ''' removes it, so both ways of deleting go through one path.
     ''' </summary>
-    Private Sub dgvRace_UserDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs)
+    Private Sub dgvRace_UserDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles dgvRace.UserDeletingRow
         '行削除の前に呼ばれる
         'メニューで行削除を実行
         Me.cmsRowDelete.PerformClick()
@@ -437,18 +437,18 @@ Partial Public Class frmMain
     'よってグラフのリアルタイム化において
     'チェックボックス==>セルの値更新==>セルのペイント実行のイベントループを切ってやればいいだけです
 
-    Private Sub pnlGraph_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub pnlGraph_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pnlGraph.VisibleChanged
         '描画
         If Me.pnlGraph.Visible Then Me.SetpnlGraph()
 
     End Sub
 
-    Private Sub cbGraphGroup_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cbGraphGroup_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbGraphGroup.SelectedValueChanged
         Me.SetdgvGraphNameFilter()
 
     End Sub
 
-    Private Sub cbGraphSex_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cbGraphSex_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbGraphSex.SelectedIndexChanged
         Me.SetdgvGraphNameFilter()
 
     End Sub
@@ -489,7 +489,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub dgvGraphName_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub dgvGraphName_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvGraphName.CurrentCellDirtyStateChanged
         'チェックボックスが押された時点でのDirty状態を通常状態に変更する
         If Me.dgvGraphName.CurrentCell.ColumnIndex = Me.dgvGraphName.Columns("チェック").Index AndAlso Me.dgvGraphName.IsCurrentCellDirty Then
             'これを実行しなければ
@@ -501,13 +501,13 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub dgvGraphName_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub dgvGraphName_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvGraphName.CellValueChanged
         '描画
         Me.picGraphView.Refresh()
 
     End Sub
 
-    Private Sub dgvGraphName_Sorted(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub dgvGraphName_Sorted(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvGraphName.Sorted
         '現在選択されている色だけ描画を止める
         Me.boolGraphRefresh = False
         Me.SetdgvGraphNameColorColumn()
@@ -518,7 +518,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub dgvGraphName_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs)
+    Private Sub dgvGraphName_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles dgvGraphName.CellPainting
         ' Header cells (row -1) and every column other than 色 use the default painting.
         If e.RowIndex < 0 Or e.ColumnIndex <> Me.dgvGraphName.Columns("色").Index Then
             Exit Sub

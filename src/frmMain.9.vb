@@ -13,7 +13,7 @@ Partial Public Class frmMain
 #Region "Method"
 #Region "pnlGraph"
 #Region "Event"
-    Private Sub mtxtGraphScope_Validating(ByVal sender As Object, ByVal e As CancelEventArgs)
+    Private Sub mtxtGraphScope_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles mtxtGraphScope1.Validating, mtxtGraphScope2.Validating
         With DirectCast(sender, MaskedTextBox)
             ' The mask text is read by position: year in characters 0 to 3 and month in 5 to 6,
             ' with index 4 a mask literal. The text must be at least 7 characters long.
@@ -42,7 +42,7 @@ Partial Public Class frmMain
         End With
     End Sub
 
-    Private Sub mtxtGraphScope1_Validated(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mtxtGraphScope1_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles mtxtGraphScope1.Validated
 
         ' Runs only after Validating has accepted the text, and each accepted change rewrites the
         ' whole settings file.
@@ -51,19 +51,19 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub mtxtGraphScope2_Validated(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mtxtGraphScope2_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles mtxtGraphScope2.Validated
 
         Settings.Instance.GraphScope(1) = mtxtGraphScope2.Text
         Settings.SaveToBinaryFile()
 
     End Sub
 
-    Private Sub pnlGraphView_SizeChanged(sender As Object, e As EventArgs)
+    Private Sub pnlGraphView_SizeChanged(sender As Object, e As EventArgs) Handles pnlGraphView.SizeChanged
         ' Leaves a 16 px gap between the grid and the record label below it.
         dgvGraphName.Height = lblGraphRecord1.Top - dgvGraphName.Top - 16
     End Sub
 
-    Private Sub picGraphView_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+    Private Sub picGraphView_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles picGraphView.Paint
         ' While SetpnlGraph is rebuilding the grid and combos this flag is False, so no graph is
         ' drawn from a half-built state.
         If Not boolGraphRefresh Then Exit Sub
@@ -579,7 +579,7 @@ Partial Public Class frmMain
 
     Private Sub lbDatabaseTable_SelectedIndexChanged( _
                         ByVal sender As Object, _
-                        ByVal e As EventArgs)
+                        ByVal e As EventArgs) Handles lbDatabaseTable.SelectedIndexChanged
         Dim dt As DataTable
 
         dgvDatabase.DataSource = Nothing
