@@ -1,7 +1,6 @@
 ' Stand-in for Jet (not on this machine): System.Data.OleDb.OleDbCommand. Its Jet SQL is translated by
 ' JetSql and run on SQLite; on an Excel connection ExecuteNonQuery goes to JetExcel.
 Imports Mono.Data.Sqlite
-Imports BESTTIME_MASTER_for_TRACK
 
 Namespace Global.System.Data.OleDb
 

@@ -1,7 +1,6 @@
 ' Stand-in for Jet (not on this machine): System.Data.OleDb.OleDbDataAdapter, Fill only. A database's rows
 ' come from SQLite with Jet's .NET types; a text connection (CSV) goes to JetText.
 Imports Mono.Data.Sqlite
-Imports BESTTIME_MASTER_for_TRACK
 
 Namespace Global.System.Data.OleDb
 
