@@ -17,7 +17,8 @@ Friend Module TestEnv
 
     ''' <summary>The user's folder of the program (Documents\product), as frmMain_Load makes it.</summary>
     Public Function UserFolder() As String
-        Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), My.Application.Info.ProductName)
+        ' The program's product name: My.Application here would name the test assembly.
+        Return strPath
     End Function
 
     ''' <summary>Removes the user's data and settings, so that the next start is a first start.</summary>
@@ -26,6 +27,9 @@ Friend Module TestEnv
             If Directory.Exists(strFolder) Then Directory.Delete(strFolder, True)
         Next
         Settings.Instance = New Settings
+        ' Under dotnet test the program's folder (Application.StartupPath) is the test host's, not this one: the
+        ' template built beside the tests is put there, so that the first start finds it beside the exe.
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data.mdb"), Path.Combine(Application.StartupPath, "Data.mdb"), True)
     End Sub
 
     ''' <summary>Shows frmMain: its Load runs as at a start; Shown, the licence check, is left out.</summary>
