@@ -451,7 +451,7 @@ Public Class dlgRestore
                         cmd.CommandText &= " WHERE EventTable.[View] = 1 AND EventNameTable.EventTypeID = 1 ORDER BY EventTable.EventID"
                         da.Fill(dtEvents)
                         dtDetailTable = New DataTable
-                        cmd.CommandText = "SELECT DetailTable.DetailID, DetailTable.Detail, DetailTable.DetailNameID, DetailNameTable.DetailName"
+                        cmd.CommandText = "SELECT DetailTable.DetailID, DetailTable.DataID, DetailTable.Detail, DetailTable.DetailNameID, DetailNameTable.DetailName"
                         cmd.CommandText &= " FROM DetailTable LEFT JOIN DetailNameTable ON DetailTable.DetailNameID=DetailNameTable.DetailNameID"
                         cmd.CommandText &= " WHERE DetailTable.[View] = 1 ORDER BY DetailTable.DetailID"
                         da.Fill(dtDetailTable)

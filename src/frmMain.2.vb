@@ -214,6 +214,12 @@ Partial Public Class frmMain
         End If
     End Sub
 
+    ' Mono's Form validates all its controls as it closes, those of the hidden views too (グラフ's empty record and
+    ' range boxes then refuse the close); .NET validates only the focused one: here the shown ones are validated.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return ValidateChildren(ValidationConstraints.Visible)
+    End Function
+
     Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' A backup is made on every close, even when the licence check was cancelled.
         CreateBackup()
