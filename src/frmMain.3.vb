@@ -171,8 +171,9 @@ Partial Public Class frmMain
                 cmsClear.Visible = Convert.ToBoolean((hitCell.RowIndex >= 0 And hitCell.ColumnIndex > intFrozenIndex))
                 cmsSeparator.Visible = (Convert.ToBoolean(hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0) And Convert.ToBoolean((hitCell.RowIndex >= 0 And hitCell.ColumnIndex > intFrozenIndex)))
                 cmsRowDelete.Visible = Convert.ToBoolean(hitCell.ColumnIndex < 0)
-                ' Hide Column follows the enabled state of the first item in the View menu.
-                cmsHideColumn.Enabled = miView.DropDownItems.Item(0).Enabled
+                ' Hide Column follows the enabled state of the first item in the View menu; the
+                ' ranking view has no items, so nothing to hide there.
+                cmsHideColumn.Enabled = miView.DropDownItems.Count <> 0 AndAlso miView.DropDownItems.Item(0).Enabled
             End If
 
             cmsDataMove.Visible = False
