@@ -254,8 +254,9 @@ Partial Public Class frmMain
 
         Clipboard.SetDataObject(dgvData.GetClipboardContent)
         ' Replaces the clipboard contents with only their plain-text form, so a paste gives
-        ' tab-separated text rather than the grid's other clipboard formats.
-        Clipboard.SetDataObject(Clipboard.GetData(DataFormats.Text))
+        ' tab-separated text rather than the grid's other clipboard formats. The Unicode form keeps
+        ' Japanese text (Mono hands the 8-bit Text form back as "?").
+        Clipboard.SetDataObject(Clipboard.GetData(DataFormats.UnicodeText))
     End Sub
 
     'データクリア
