@@ -246,10 +246,11 @@ Partial Public Class frmMain
         'set invisible when rule is over 200
         If intKyori > 200 Then dgvLap.Columns("風速").Visible = False
 
-        ' The 記録 column shows the split at the full distance when that column exists.
+        ' The 記録 column shows the split at the full distance when that column exists. The new row
+        ' has no data row behind it yet (Mono throws on a value set there).
         If dgvLap.Columns.Contains(intKyori.ToString) Then
             For Each drLap As DataGridViewRow In dgvLap.Rows
-                drLap.Cells("記録").Value = drLap.Cells(intKyori.ToString).Value
+                If Not drLap.IsNewRow Then drLap.Cells("記録").Value = drLap.Cells(intKyori.ToString).Value
             Next
         End If
 
