@@ -106,8 +106,9 @@ Partial Public Class frmMain
                     cn.Close()
                 End Using
                 ' The grid row is removed only after the database deletes have run without
-                ' throwing.
-                Me.dgvDatabase.Rows.RemoveAt(Me.dgvDatabase.CurrentRow.Index)
+                ' throwing. It goes with its bound row: Mono's Rows.RemoveAt leaves the data row,
+                ' which the grid then shows again.
+                DirectCast(Me.dgvDatabase.CurrentRow.DataBoundItem, DataRowView).Delete()
             End If
 
         ElseIf dgvIndivisual.Focused Or Me.dgvRace.Focused Then
@@ -145,7 +146,7 @@ Partial Public Class frmMain
                 cm.ExecuteNonQuery()
                 cn.Close()
             End Using
-            dgv.Rows.RemoveAt(dgv.CurrentRow.Index)
+            DirectCast(dgv.CurrentRow.DataBoundItem, DataRowView).Delete()
         ElseIf Me.dgvIndivisualLap.Focused Or Me.dgvRaceLap.Focused Then
             Dim dgv As DataGridViewEX = Nothing
             If Me.dgvIndivisualLap.Focused Then
@@ -166,7 +167,7 @@ Partial Public Class frmMain
                 cm.ExecuteNonQuery()
                 cn.Close()
             End Using
-            dgv.Rows.RemoveAt(dgv.CurrentRow.Index)
+            DirectCast(dgv.CurrentRow.DataBoundItem, DataRowView).Delete()
         End If
     End Sub
 
