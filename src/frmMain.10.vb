@@ -37,7 +37,9 @@ Partial Public Class frmMain
         If dgvDatabase.Rows(e.RowIndex).IsNewRow Then Exit Sub
 
         'グリッドのIDが空なら抜ける
-        If dgvDatabase.Rows(e.RowIndex).Cells(lbDatabaseTable.Text + "ID").Value Is DBNull.Value Then Exit Sub
+        ' Empty is DBNull, or Nothing on the row that Mono adds when a deleted last row hands the
+        ' current cell to the new row.
+        If Convert.ToString(dgvDatabase.Rows(e.RowIndex).Cells(lbDatabaseTable.Text + "ID").Value) = "" Then Exit Sub
         'マイナスなら抜ける
         If e.RowIndex < 0 Or e.ColumnIndex < 0 Then Exit Sub
 
