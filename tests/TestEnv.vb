@@ -23,7 +23,8 @@ Friend Module TestEnv
 
     ''' <summary>Removes the user's data and settings, so that the next start is a first start.</summary>
     Public Sub ResetHome()
-        For Each strFolder As String In {UserFolder(), Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Application.CompanyName)}
+        ' The settings folder as the program names it (Application.CompanyName here would name the test assembly's).
+        For Each strFolder As String In {UserFolder(), Path.GetDirectoryName(Settings.GetSettingPath)}
             If Directory.Exists(strFolder) Then Directory.Delete(strFolder, True)
         Next
         Settings.Instance = New Settings
