@@ -1,0 +1,456 @@
+Imports System.Drawing
+Imports System.Reflection
+
+''' <summary>
+''' The 表示 menu, the context menu cmsMenu, the filters of ベストタイム一覧 and 競技別ランキング, and the column widths
+''' and lap pane height kept in the settings, driven as the user drives them: the menus through their items, the
+''' grids and lists by mouse messages (a right-click reaches the context menu as WM_CONTEXTMENU at the pointer).
+''' </summary>
+Public Class MenuTests
+
+    Private Const WM_MOUSEMOVE As Integer = &H200
+    Private Const WM_LBUTTONDOWN As Integer = &H201
+    Private Const WM_LBUTTONUP As Integer = &H202
+    Private Const WM_CONTEXTMENU As Integer = &H7B
+
+    ''' <summary>
+    ''' frmMain at its first start, then on a database of its own (other test runs share the home folder), with two
+    ''' groups, three athletes (IDs 1-3), two meets (IDs 1-2) and four records (IDs 1-4) added and the best-time view
+    ''' read again.
+    ''' </summary>
+    Private Shared Function OpenWithData() As frmMain
+        TestEnv.ResetHome()
+        Dim frm As frmMain = TestEnv.OpenMainForm()
+        TestEnv.NewDatabase()
+        Dim strStamp As String = "#" & Now.ToString & "#, 0)"
+        Exec("INSERT INTO グループマスタ (グループ, 登録日時, 登録者ID) VALUES ('高校', " & strStamp)
+        Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('山田太郎', 'ﾔﾏﾀﾞﾀﾛｳ', #1990/05/01#, 1, 1, " & strStamp)
+        Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('鈴木花子', 'ｽｽﾞｷﾊﾅｺ', #2000/06/01#, 2, 2, " & strStamp)
+        Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('佐藤次郎', 'ｻﾄｳｼﾞﾛｳ', #2005/01/01#, 1, 2, " & strStamp)
+        Exec("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('春季大会', #2020/05/01#, 1, " & strStamp)
+        Exec("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('秋季大会', #2022/10/01#, 1, " & strStamp)
+        For Each strValues As String In {"1, 1, 1, 11.5", "1, 2, 1, 11.2", "2, 1, 1, 12.8", "3, 2, 3, 50.12"}
+            Exec("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (" & strValues & ", " & strStamp)
+        Next
+        Reload(frm)
+        Return frm
+    End Function
+
+    ''' <summary>Adds record 5, athlete 1's 1500m at meet 1, with its four splits.</summary>
+    Private Shared Sub Add1500mWithLaps()
+        Exec("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (1, 1, 5, 412.5, #2020/05/01#, 0)")
+        For Each strLap As String In {"400, 105", "800, 214", "1200, 322", "1500, 412.5"}
+            Exec("INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 登録日時, 登録者ID) VALUES (5, 1, " & strLap & ", #2020/05/01#, 0)")
+        Next
+    End Sub
+
+    Private Shared Sub Exec(ByVal strSQL As String)
+        GetValuefromSQL(strSQL)
+    End Sub
+
+    Private Shared Function Count(ByVal strSQL As String) As Integer
+        Return CInt(GetValuefromSQL(strSQL))
+    End Function
+
+    ''' <summary>The current view read again, as the program does after an import or a data move.</summary>
+    Private Shared Sub Reload(ByVal frm As frmMain)
+        Dim intIndex As Integer = frm.tscbSelectView.SelectedIndex
+        frm.tscbSelectView.SelectedIndex = -1
+        frm.tscbSelectView.SelectedIndex = intIndex
+    End Sub
+
+    Private Shared Sub SendMouse(ByVal ctl As Control, ByVal intMsg As Integer, ByVal pt As Point)
+        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {Message.Create(ctl.Handle, intMsg, New IntPtr(If(intMsg = WM_LBUTTONUP, 0, 1)), New IntPtr((pt.Y << 16) Or pt.X))})
+    End Sub
+
+    Private Shared Sub LeftClick(ByVal ctl As Control, ByVal pt As Point)
+        SendMouse(ctl, WM_LBUTTONDOWN, pt)
+        SendMouse(ctl, WM_LBUTTONUP, pt)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>A right-click at pt: the pointer goes there (cmsMenu_Opening hit-tests it) and the control opens its menu.</summary>
+    Private Shared Sub RightClick(ByVal ctl As Control, ByVal pt As Point)
+        Cursor.Position = ctl.PointToScreen(pt)
+        SendMouse(ctl, WM_CONTEXTMENU, ctl.PointToScreen(pt))
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>A point inside a cell; row -1 is the column header, column -1 the row header.</summary>
+    Private Shared Function CellPoint(ByVal dgv As DataGridView, ByVal intColumn As Integer, ByVal intRow As Integer) As Point
+        Dim r As Rectangle = dgv.GetCellDisplayRectangle(intColumn, intRow, True)
+        Return New Point(r.X + 5, r.Y + 5)
+    End Function
+
+    Private Shared Function ItemPoint(ByVal lb As ListBox, ByVal intIndex As Integer) As Point
+        Dim r As Rectangle = lb.GetItemRectangle(intIndex)
+        Return New Point(r.X + 20, r.Y + r.Height \ 2)
+    End Function
+
+    Private Shared Function ViewItem(ByVal frm As frmMain, ByVal strText As String) As ToolStripMenuItem
+        Return frm.miView.DropDownItems.OfType(Of ToolStripMenuItem).Single(Function(mi) mi.Text = strText)
+    End Function
+
+    Private Shared Function ViewAllItem(ByVal frm As frmMain) As ToolStripMenuItem
+        Return DirectCast(frm.miView.DropDownItems(frm.miView.DropDownItems.Count - 1), ToolStripMenuItem)
+    End Function
+
+    ''' <summary>The shown event columns of a list grid: those after its fixed columns, which are named by number.</summary>
+    Private Shared Function ShownEvents(ByVal dgv As DataGridView) As String()
+        Return dgv.Columns.Cast(Of DataGridViewColumn).Where(Function(c) IsInteger(c.Name) AndAlso c.Visible).Select(Function(c) c.HeaderText).ToArray
+    End Function
+
+    ''' <summary>The strColumn values of the rows a grid shows.</summary>
+    Private Shared Function Shown(ByVal dgv As DataGridView, ByVal strColumn As String) As Integer()
+        Return dgv.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CInt(r.Cells(strColumn).Value)).ToArray
+    End Function
+
+    ''' <summary>
+    ''' Answers the modal forms that open next, one action each in order. Each runs after the timer's tick, so a
+    ''' modal form that it opens in turn is answered too.
+    ''' </summary>
+    Private Shared Sub AnswerModals(ByVal ParamArray acts As Action(Of Form)())
+        Dim queue As New Queue(Of Action(Of Form))(acts)
+        Dim handled As New List(Of Form)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   If queue.Count = 0 Then timer.Stop() : Return
+                                   Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso Not handled.Contains(x))
+                                   If f Is Nothing Then Return
+                                   handled.Add(f)
+                                   f.BeginInvoke(queue.Dequeue(), f)
+                               End Sub
+        timer.Start()
+    End Sub
+
+    ''' <summary>Presses the button of a dialog or MessageBox (Mono's MessageBox buttons carry the result's name).</summary>
+    Private Shared Function Press(ByVal result As DialogResult) As Action(Of Form)
+        Return Sub(f) Controls(f).OfType(Of Button).First(Function(b) b.DialogResult = result OrElse b.Text = result.ToString).PerformClick()
+    End Function
+
+    Private Shared Function Controls(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Controls(x)))
+    End Function
+
+#Region "表示 menu"
+
+    <Fact>
+    Public Sub ViewMenu_Besttime_EventItemAndAllToggle_KeptIn表示競技DB()
+        Using frm As frmMain = OpenWithData()
+            Dim mi400 As ToolStripMenuItem = ViewItem(frm, "400m")
+            Assert.True(mi400.Checked)
+            mi400.PerformClick()
+            Assert.False(frm.dgvBesttime.Columns("3").Visible)
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 0 AND 競技ID = 3"))
+            Reload(frm)
+            Assert.DoesNotContain("400m", ShownEvents(frm.dgvBesttime))
+            Assert.False(ViewItem(frm, "400m").Checked)
+
+            ' すべて表示 shows and stores every event.
+            Assert.Equal("すべて表示", ViewAllItem(frm).Text)
+            ViewAllItem(frm).PerformClick()
+            Assert.Equal(22, ShownEvents(frm.dgvBesttime).Length)
+            Assert.Equal(22, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 0"))
+
+            ' With every event checked, opening the menu offers すべて非表示, which hides and stores them all.
+            Reload(frm)
+            frm.miView.ShowDropDown()
+            Application.DoEvents()
+            Assert.Equal("すべて非表示", ViewAllItem(frm).Text)
+            frm.miView.HideDropDown()
+            ViewAllItem(frm).PerformClick()
+            Assert.Empty(ShownEvents(frm.dgvBesttime))
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 0"))
+            Assert.Equal("すべて表示", ViewAllItem(frm).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ViewMenu_Indivisual_KeptPerAthlete()
+        Using frm As frmMain = OpenWithData()
+            frm.tscbSelectView.SelectedIndex = 1
+            Assert.Equal(1, CInt(frm.lbIndivisualName.SelectedValue))
+            ' Athlete 1 has no rows in 表示競技DB: no event is shown until one is chosen.
+            Assert.Empty(ShownEvents(frm.dgvIndivisual))
+            ViewItem(frm, "100m").PerformClick()
+            Assert.Equal({"100m"}, ShownEvents(frm.dgvIndivisual))
+            Assert.Equal(1, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 1 AND 競技ID = 1"))
+
+            frm.lbIndivisualName.SelectedIndex = -1
+            frm.lbIndivisualName.SelectedIndex = 0
+            Assert.Equal({"100m"}, ShownEvents(frm.dgvIndivisual))
+            Assert.True(ViewItem(frm, "100m").Checked)
+            Assert.False(ViewItem(frm, "200m").Checked)
+            ' The best-time view's choice (選手ID 0) is untouched.
+            Assert.Equal(14, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 0"))
+        End Using
+    End Sub
+
+#End Region
+
+#Region "Context menu"
+
+    <Fact>
+    Public Sub ContextMenu_Besttime_HideColumnAndCopy()
+        Using frm As frmMain = OpenWithData()
+            Dim dgv As DataGridViewEX = frm.dgvBesttime
+            RightClick(dgv, CellPoint(dgv, dgv.Columns("1").Index, -1))
+            Assert.True(frm.cmsMenu.Visible)
+            Assert.True(frm.cmsHideColumn.Visible)
+            frm.cmsHideColumn.PerformClick()
+            Assert.False(dgv.Columns("1").Visible)
+            Assert.False(ViewItem(frm, "100m").Checked)
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 0 AND 競技ID = 1"))
+
+            RightClick(dgv, CellPoint(dgv, dgv.Columns("氏名").Index, 1))
+            Assert.True(frm.cmsCopy.Visible)
+            frm.cmsCopy.PerformClick()
+            Assert.Equal("鈴木花子", Clipboard.GetText())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenu_Ranking_OpensAndCopies()
+        Using frm As frmMain = OpenWithData()
+            frm.tscbSelectView.SelectedIndex = 4
+            Dim dgv As DataGridViewEX = frm.dgvEvent
+            ' The ranking view has no 表示 items; the menu opened on a cell all the same.
+            RightClick(dgv, CellPoint(dgv, dgv.Columns("氏名").Index, 0))
+            Assert.True(frm.cmsMenu.Visible)
+            Assert.True(frm.cmsCopy.Visible)
+            frm.cmsCopy.PerformClick()
+            Assert.Equal(dgv.Rows(0).Cells("氏名").Value, Clipboard.GetText())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenu_Indivisual_ClearRecordAndDeleteMeetRow()
+        Using frm As frmMain = OpenWithData()
+            frm.tscbSelectView.SelectedIndex = 1
+            Dim dgv As DataGridViewEX = frm.dgvIndivisual
+            ViewItem(frm, "100m").PerformClick()
+            ' Row 0 is meet 1 (11.5), row 1 meet 2 (11.2). Clear empties the cell and deletes its record.
+            RightClick(dgv, CellPoint(dgv, dgv.Columns("1").Index, 0))
+            Assert.True(frm.cmsClear.Visible)
+            frm.cmsClear.PerformClick()
+            Assert.Equal(DBNull.Value, dgv.Rows(0).Cells("1").Value)
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 1 AND 大会ID = 1"))
+
+            RightClick(dgv, CellPoint(dgv, -1, 1))
+            Assert.True(frm.cmsRowDelete.Visible)
+            AnswerModals(Press(DialogResult.OK))
+            frm.cmsRowDelete.PerformClick()
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 1"))
+            Assert.Equal({1}, Shown(dgv, "大会ID"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenu_Laps_ClearSplitAndDeleteRace()
+        Using frm As frmMain = OpenWithData()
+            Add1500mWithLaps()
+            frm.tscbSelectView.SelectedIndex = 1
+            ViewItem(frm, "1500m").PerformClick()
+            LeftClick(frm.dgvIndivisual, CellPoint(frm.dgvIndivisual, frm.dgvIndivisual.Columns("5").Index, 0))
+            Dim dgvLap As DataGridViewEX = frm.dgvIndivisualLap
+            Assert.Equal(CSng(214), dgvLap.Rows(0).Cells("800").Value)
+
+            RightClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("800").Index, 0))
+            frm.cmsClear.PerformClick()
+            Assert.Equal(DBNull.Value, dgvLap.Rows(0).Cells("800").Value)
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB WHERE 距離 = 800"))
+
+            RightClick(dgvLap, CellPoint(dgvLap, -1, 0))
+            AnswerModals(Press(DialogResult.OK))
+            frm.cmsRowDelete.PerformClick()
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB"))
+            Assert.Empty(Shown(dgvLap, "記録ID"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenu_Database_DeleteRow()
+        Using frm As frmMain = OpenWithData()
+            Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('田中三郎', 'ﾀﾅｶｻﾌﾞﾛｳ', #1995/03/03#, 1, 1, #2020/01/01#, 0)")
+            frm.tscbSelectView.SelectedIndex = 5
+            frm.lbDatabaseTable.SelectedItem = "選手"
+            Dim dgv As DataGridViewEX = frm.dgvDatabase
+            RightClick(dgv, CellPoint(dgv, -1, Array.IndexOf(Shown(dgv, "選手ID"), 4)))
+            AnswerModals(Press(DialogResult.OK))
+            frm.cmsRowDelete.PerformClick()
+            Assert.Equal({1, 2, 3}, Shown(dgv, "選手ID"))
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 選手マスタ WHERE 選手ID = 4"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenu_DataMove_AthleteRecordsToAnother()
+        Using frm As frmMain = OpenWithData()
+            frm.tscbSelectView.SelectedIndex = 1
+            frm.cbIndivisualGroup.SelectedValue = 2
+            ' The right-click picks 佐藤次郎 (ID 3), whose 400m goes to 鈴木花子 (ID 2); he is then deleted.
+            RightClick(frm.lbIndivisualName, ItemPoint(frm.lbIndivisualName, 1))
+            Assert.Equal(3, CInt(frm.lbIndivisualName.SelectedValue))
+            Assert.True(frm.cmsDataMove.Visible)
+            AnswerModals(Sub(f)
+                             Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
+                             dlg.cbSelect1.SelectedValue = 2
+                             dlg.cbSelect2.SelectedValue = 2
+                             dlg.chkDeleteTarget.Checked = True
+                             dlg.btnDataMove.PerformClick()
+                         End Sub, Press(DialogResult.OK), Press(DialogResult.OK))
+            frm.cmsDataMove.PerformClick()
+            Assert.Equal(2, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 2"))
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 選手マスタ WHERE 選手ID = 3"))
+            Assert.Equal(1, frm.tscbSelectView.SelectedIndex)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenu_DataMove_MeetRecordsToAnotherOfItsYear()
+        Using frm As frmMain = OpenWithData()
+            Exec("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('冬季大会', #2022/12/01#, 1, #2020/01/01#, 0)")
+            frm.tscbSelectView.SelectedIndex = 2
+            Dim intMeets() As Integer = DirectCast(frm.lbRaceName.DataSource, DataTable).DefaultView.Cast(Of DataRowView).Select(Function(r) CInt(r("大会ID"))).ToArray
+            RightClick(frm.lbRaceName, ItemPoint(frm.lbRaceName, Array.IndexOf(intMeets, 2)))
+            Assert.Equal(2, CInt(frm.lbRaceName.SelectedValue))
+            Dim strYears() As String = Nothing
+            Dim intMeetsOf2022 As Integer
+            AnswerModals(Sub(f)
+                             Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
+                             strYears = dlg.cbSelect1.Items.Cast(Of String).ToArray
+                             dlg.cbSelect1.SelectedIndex = 2
+                             intMeetsOf2022 = dlg.cbSelect2.Items.Count
+                             dlg.cbSelect2.SelectedValue = 3
+                             dlg.btnDataMove.PerformClick()
+                         End Sub, Press(DialogResult.OK), Press(DialogResult.OK))
+            frm.cmsDataMove.PerformClick()
+            ' One entry per year from the first meet to the last; a year lists its own meets.
+            Assert.Equal({"2020 年", "2021 年", "2022 年"}, strYears)
+            Assert.Equal(2, intMeetsOf2022)
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 記録DB WHERE 大会ID = 2"))
+            Assert.Equal(2, Count("SELECT COUNT(*) FROM 記録DB WHERE 大会ID = 3"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenu_GraphColour_SwatchAndChoice()
+        Using frm As frmMain = OpenWithData()
+            frm.tscbSelectView.SelectedIndex = 3
+            Dim dgv As DataGridViewEX = frm.dgvGraphName
+            RightClick(dgv, CellPoint(dgv, dgv.Columns("色").Index, 0))
+            Dim tsmi As ToolStripItem = frm.cmsMenu.Items("cmsGraphColor2")
+            Assert.True(tsmi.Visible)
+            Assert.False(frm.cmsCopy.Visible)
+            ' Each colour item is painted as a swatch of its colour, 5 px inside the item.
+            Using bmp As New Bitmap(frm.cmsMenu.Width, frm.cmsMenu.Height)
+                frm.cmsMenu.DrawToBitmap(bmp, New Rectangle(Point.Empty, bmp.Size))
+                Assert.Equal(Settings.Instance.GraphColor(2).ToArgb, bmp.GetPixel(tsmi.Bounds.X + tsmi.Bounds.Width \ 2, tsmi.Bounds.Y + tsmi.Bounds.Height \ 2).ToArgb)
+                Assert.NotEqual(Settings.Instance.GraphColor(2).ToArgb, bmp.GetPixel(tsmi.Bounds.X + 2, tsmi.Bounds.Y + 2).ToArgb)
+            End Using
+            tsmi.PerformClick()
+            Assert.Equal(Settings.Instance.GraphColor(2).Name, dgv.Rows(0).Cells("色").Value)
+        End Using
+    End Sub
+
+#End Region
+
+#Region "Filters"
+
+    <Fact>
+    Public Sub BesttimeFilters_GroupSexBirth()
+        Using frm As frmMain = OpenWithData()
+            Dim dgv As DataGridViewEX = frm.dgvBesttime
+            Assert.Equal({1, 2, 3}, Shown(dgv, "選手ID"))
+            ' A click on 一般 unchecks it.
+            LeftClick(frm.clbBesttimeGroup, ItemPoint(frm.clbBesttimeGroup, 0))
+            Assert.Equal({2, 3}, Shown(dgv, "選手ID"))
+            frm.cbBesttimeSex.SelectedIndex = 1
+            Assert.Equal({3}, Shown(dgv, "選手ID"))
+            frm.cbBesttimeSex.SelectedIndex = 0
+            ' Births from the first day up to, not including, the last.
+            frm.dtpBesttimeScope1.Value = #6/1/2000#
+            frm.dtpBesttimeScope2.Value = #1/1/2005#
+            Assert.Equal({2}, Shown(dgv, "選手ID"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RankingFilters_EventGroupSexBirthDate()
+        Using frm As frmMain = OpenWithData()
+            frm.tscbSelectView.SelectedIndex = 4
+            Dim dgv As DataGridViewEX = frm.dgvEvent
+            Assert.Equal({2, 1, 3}, Shown(dgv, "記録ID"))
+            frm.cbEventEvent.SelectedValue = 3
+            Assert.Equal({4}, Shown(dgv, "記録ID"))
+            frm.cbEventEvent.SelectedValue = 1
+            ' A click on 高校 unchecks it, a second checks it again.
+            LeftClick(frm.clbEventGroup, ItemPoint(frm.clbEventGroup, 1))
+            Assert.Equal({2, 1}, Shown(dgv, "記録ID"))
+            LeftClick(frm.clbEventGroup, ItemPoint(frm.clbEventGroup, 1))
+            frm.cbEventSex.SelectedIndex = 2
+            Assert.Equal({3}, Shown(dgv, "記録ID"))
+            frm.cbEventSex.SelectedIndex = 0
+            ' Both ranges take their end days.
+            frm.dtpEventDateScope2.Value = #5/1/2020#
+            Assert.Equal({1, 3}, Shown(dgv, "記録ID"))
+            frm.dtpEventBirthScope1.Value = #6/1/2000#
+            frm.dtpEventBirthScope2.Value = #6/1/2000#
+            Assert.Equal({3}, Shown(dgv, "記録ID"))
+        End Using
+    End Sub
+
+#End Region
+
+#Region "Settings"
+
+    <Fact>
+    Public Sub ColumnWidths_KeptInSettings()
+        Using frm As frmMain = OpenWithData()
+            Add1500mWithLaps()
+            Reload(frm)
+            Dim dgv As DataGridViewEX = frm.dgvBesttime
+            dgv.Columns("3").Width = 120
+            Assert.All(dgv.Columns.Cast(Of DataGridViewColumn).Skip(7), Sub(c) Assert.Equal(120, c.Width))
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("5").Index, 0))
+            Dim dgvLap As DataGridViewEX = frm.dgvBesttimeLap
+            dgvLap.Columns("800").Width = 80
+            Assert.All(dgvLap.Columns.Cast(Of DataGridViewColumn).Skip(dgvLap.Columns("風速").Index + 1), Sub(c) Assert.Equal(80, c.Width))
+
+            Settings.LoadFromBinaryFile()
+            Assert.Equal(120, Settings.Instance.RecordColumnWidth)
+            Assert.Equal(80, Settings.Instance.LapColumnWidth)
+            Reload(frm)
+            Assert.Equal(120, dgv.Columns("1").Width)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LapPaneHeight_KeptInSettings_AtMost200()
+        Using frm As frmMain = OpenWithData()
+            Dim sc As SplitContainer = frm.scBesttimeView1
+            Dim Drag = Sub(ByVal intBy As Integer)
+                           Dim pt As New Point(sc.Width \ 2, sc.SplitterRectangle.Y + 2)
+                           SendMouse(sc, WM_LBUTTONDOWN, pt)
+                           pt.Y += intBy
+                           SendMouse(sc, WM_MOUSEMOVE, pt)
+                           SendMouse(sc, WM_LBUTTONUP, pt)
+                           Application.DoEvents()
+                       End Sub
+            Assert.Equal(130, sc.Height - sc.SplitterDistance)
+            Drag(-40)
+            Settings.LoadFromBinaryFile()
+            Assert.Equal(170, Settings.Instance.ViewLapHeight)
+            Assert.Equal(170, sc.Height - sc.SplitterDistance)
+            Drag(-100)
+            Assert.Equal(200, sc.Height - sc.SplitterDistance)
+            Settings.LoadFromBinaryFile()
+            Assert.Equal(200, Settings.Instance.ViewLapHeight)
+            frm.tscbSelectView.SelectedIndex = 1
+            Assert.Equal(200, frm.scIndivisualView1.Height - frm.scIndivisualView1.SplitterDistance)
+        End Using
+    End Sub
+
+#End Region
+
+End Class
