@@ -193,7 +193,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' SplitterMovedイベント(分割バーが移動したときに発生イベント)
     ''' </summary>
-    Private Sub SplitContainer_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles scBesttimeView1.SplitterMoved, scIndivisualView1.SplitterMoved, scRaceView1.SplitterMoved
+    Private Sub SplitContainer_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles scBesttimeView1.SplitterMoved
         If tscbSelectView.Items.Count = 0 Then Exit Sub
         Dim sc As SplitContainer = CType(sender, SplitContainer)
         ' The lap panel height is the bottom panel size, capped at 200. Example: height 600 and
