@@ -23,6 +23,50 @@ Public Class DataGridViewEX
         Return MyBase.ProcessDataGridViewKey(e)
     End Function
 
+    ' Mono's grid raises none of CellParsing, RowValidating, RowValidated and DefaultValuesNeeded, by
+    ' which the views parse, save and fill their rows; they are raised here where .NET raises them.
+
+    ' The current cell moves to another row: the row it leaves is validated first.
+    Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
+        If Not blnAdding AndAlso rowIndex >= 0 AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then Return False
+        Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+    End Function
+
+    ' The focus leaves the grid: its current row is validated too.
+    Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
+        If CurrentCell IsNot Nothing AndAlso Not ValidateCurrentRow() Then e.Cancel = True
+        MyBase.OnValidating(e)
+    End Sub
+
+    ' The cell's edit is ended, RowValidating may keep the row, its edit is handed to the data source
+    ' (RowValidated reads it there, as .NET's order gives), then RowValidated.
+    Private Function ValidateCurrentRow() As Boolean
+        If Not EndEdit() Then Return False
+        Dim args As New DataGridViewCellCancelEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex)
+        OnRowValidating(args)
+        If args.Cancel Then Return False
+        If DataSource IsNot Nothing Then BindingContext(DataSource, DataMember).EndCurrentEdit()
+        OnRowValidated(New DataGridViewCellEventArgs(args.ColumnIndex, args.RowIndex))
+        Return True
+    End Function
+
+    ' Mono adds the data row when the current cell enters the new row: its defaults are asked for then.
+    ' The position change of that AddNew enters here again, which would add a second row.
+    Private blnAdding As Boolean
+    Protected Overrides Sub OnUserAddedRow(ByVal e As DataGridViewRowEventArgs)
+        If blnAdding Then Return
+        blnAdding = True
+        MyBase.OnUserAddedRow(e)
+        blnAdding = False
+        OnDefaultValuesNeeded(New DataGridViewRowEventArgs(CurrentRow))
+    End Sub
+
+    ' Bound and added text columns get the cell that raises CellParsing.
+    Protected Overrides Sub OnColumnAdded(ByVal e As DataGridViewColumnEventArgs)
+        If e.Column.CellTemplate IsNot Nothing AndAlso e.Column.CellTemplate.GetType() Is GetType(DataGridViewTextBoxCell) Then e.Column.CellTemplate = New ParsingTextBoxCell
+        MyBase.OnColumnAdded(e)
+    End Sub
+
     ''' <summary>
     ''' Sets up column i after binding: ID columns are hidden, dates show as yyyy/MM/dd, and record
     ''' columns (記録, and the columns named by a number: 競技ID in the record grids, the distance in
@@ -70,10 +114,36 @@ Public Class DataGridViewEX
         Columns.Insert(intIndex, cmb)
     End Sub
 
+    ' A cleared data source takes its combo columns along (code-added columns stay otherwise), so the
+    ' next source binds its strName & "ID" column again and gets a combo of its own.
+    Protected Overrides Sub OnDataSourceChanged(ByVal e As EventArgs)
+        If DataSource Is Nothing Then
+            For Each col As DataGridViewColumn In Columns.Cast(Of DataGridViewColumn)().Where(Function(c) TypeOf c.CellTemplate Is MasterComboBoxCell).ToList()
+                Columns.Remove(col)
+            Next
+        End If
+        MyBase.OnDataSourceChanged(e)
+    End Sub
+
     ''' <summary>The column shown at display position i.</summary>
     Public Function GetColumnFromDisplayIndex(ByVal i As Integer) As DataGridViewColumn
         Return Columns.Cast(Of DataGridViewColumn)().First(Function(c) c.DisplayIndex = i)
     End Function
+
+    ''' <summary>
+    ''' A text cell that raises CellParsing before its own parse, as .NET's grid does, and takes the
+    ''' handler's value when it fits the column (DBNull, an empty entry, too).
+    ''' </summary>
+    Private Class ParsingTextBoxCell
+        Inherits DataGridViewTextBoxCell
+
+        Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal valueTypeConverter As System.ComponentModel.TypeConverter) As Object
+            Dim args As New DataGridViewCellParsingEventArgs(RowIndex, ColumnIndex, formattedValue, ValueType, cellStyle)
+            DirectCast(DataGridView, DataGridViewEX).OnCellParsing(args)
+            If args.ParsingApplied AndAlso (args.Value Is DBNull.Value OrElse ValueType.IsInstanceOfType(args.Value)) Then Return args.Value
+            Return MyBase.ParseFormattedValue(formattedValue, args.InheritedCellStyle, formattedValueTypeConverter, valueTypeConverter)
+        End Function
+    End Class
 
     ''' <summary>
     ''' A combo cell that shows the name of its ID and takes a picked name back as the ID, which

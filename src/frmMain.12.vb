@@ -249,6 +249,8 @@ Partial Public Class frmMain
         ' The 記録 column shows the split at the full distance when that column exists.
         If dgvLap.Columns.Contains(intKyori.ToString) Then
             For Each drLap As DataGridViewRow In dgvLap.Rows
+                ' The new-row placeholder has no data row behind it (Mono throws on a value set there).
+                If drLap.IsNewRow Then Continue For
                 drLap.Cells("記録").Value = drLap.Cells(intKyori.ToString).Value
             Next
         End If

@@ -196,7 +196,8 @@ Partial Public Class frmMain
         dgvIndivisual.ClearSelection() 'to sync with lap view
         If Not dgvIndivisual.CurrentCell Is Nothing Then dgvIndivisual.CurrentCell.Selected = True
 
-        If dgvIndivisual.CurrentCell Is Nothing OrElse dgvIndivisual.CurrentCell.Value Is DBNull.Value Then
+        ' The new row holds Nothing until Mono adds its data row.
+        If dgvIndivisual.CurrentCell Is Nothing OrElse dgvIndivisual.CurrentCell.Value Is DBNull.Value OrElse dgvIndivisual.CurrentCell.Value Is Nothing Then
             Exit Sub
         ElseIf dgvIndivisual.CurrentCell.ColumnIndex > intFrozenIndex Then
             'ok

@@ -95,7 +95,8 @@ Partial Public Class frmMain
 
         If dgvRace.CurrentCell IsNot Nothing Then dgvRace.CurrentCell.Selected = True
 
-        If dgvRace.CurrentCell Is Nothing OrElse dgvRace.CurrentCell.Value Is DBNull.Value OrElse dgvRace.CurrentCell.ColumnIndex <= intFrozenIndex Then
+        ' The new row holds Nothing until Mono adds its data row.
+        If dgvRace.CurrentCell Is Nothing OrElse dgvRace.CurrentCell.Value Is DBNull.Value OrElse dgvRace.CurrentCell.Value Is Nothing OrElse dgvRace.CurrentCell.ColumnIndex <= intFrozenIndex Then
             Exit Sub
         End If
 
