@@ -20,6 +20,14 @@ Public Class DataGridViewEX
     ' Enter while no cell is being edited
     Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
         If Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter Then Return ProcessTabKey(e.KeyData)
+        ' Delete: Mono removes the selected rows without UserDeletingRow, by which the views delete (or keep) them.
+        If e.KeyCode = Keys.Delete AndAlso AllowUserToDeleteRows AndAlso Not IsCurrentCellInEditMode Then
+            For Each row As DataGridViewRow In SelectedRows.Cast(Of DataGridViewRow).ToList
+                Dim args As New DataGridViewRowCancelEventArgs(row)
+                If Not row.IsNewRow Then OnUserDeletingRow(args)
+                If args.Cancel Then Return True
+            Next
+        End If
         Return MyBase.ProcessDataGridViewKey(e)
     End Function
 
@@ -28,6 +36,10 @@ Public Class DataGridViewEX
 
     ' The current cell moves to another row: the row it leaves is validated first.
     Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
+        If blnNewRowEnded Then
+            blnNewRowEnded = False
+            Return False
+        End If
         If Not blnAdding AndAlso rowIndex >= 0 AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then Return False
         Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
     End Function
@@ -45,7 +57,20 @@ Public Class DataGridViewEX
         Dim args As New DataGridViewCellCancelEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex)
         OnRowValidating(args)
         If args.Cancel Then Return False
-        If DataSource IsNot Nothing Then BindingContext(DataSource, DataMember).EndCurrentEdit()
+        If DataSource Is Nothing Then
+        ElseIf Not CurrentRow.IsNewRow Then
+            Dim cm As CurrencyManager = DirectCast(BindingContext(DataSource, DataMember), CurrencyManager)
+            Dim intRows As Integer = Rows.Count
+            cm.EndCurrentEdit()
+            ' A row that the user added is shown a second time by Mono once it is committed: the rows are shown
+            ' again from the data.
+            If Rows.Count > intRows Then cm.Refresh()
+        ElseIf TypeOf CurrentRow.DataBoundItem Is DataRowView Then
+            ' The new row left untouched is no data row in .NET: Mono's is dropped, and a new row shown again.
+            DirectCast(CurrentRow.DataBoundItem, DataRowView).CancelEdit()
+            AllowUserToAddRows = False
+            AllowUserToAddRows = True
+        End If
         OnRowValidated(New DataGridViewCellEventArgs(args.ColumnIndex, args.RowIndex))
         Return True
     End Function
@@ -59,6 +84,37 @@ Public Class DataGridViewEX
         MyBase.OnUserAddedRow(e)
         blnAdding = False
         OnDefaultValuesNeeded(New DataGridViewRowEventArgs(CurrentRow))
+    End Sub
+
+    ' Mono never marks the current cell dirty, which the views' CellValidating ask first: it is dirty while its
+    ' editing control shows other text than the cell.
+    Public Shadows ReadOnly Property IsCurrentCellDirty As Boolean
+        Get
+            Return EditingControl IsNot Nothing AndAlso EditingControl.Text <> Convert.ToString(CurrentCell.FormattedValue)
+        End Get
+    End Property
+
+    ' A cell of the new row is committed: Mono moves on to the next new row (SetCurrentCellAddressCore keeps the
+    ' cell); .NET stays in the row, which the user goes on filling.
+    Private blnNewRowEnded As Boolean
+    Protected Overrides Sub OnCellEndEdit(ByVal e As DataGridViewCellEventArgs)
+        blnNewRowEnded = (e.RowIndex = NewRowIndex)
+        MyBase.OnCellEndEdit(e)
+    End Sub
+
+    ' Mono reads the cells of the new row as Nothing even once its data row is added, which .NET reads.
+    Private Shared Function NewRowValue(ByVal cell As DataGridViewCell, ByVal value As Object) As Object
+        If value Is Nothing AndAlso TypeOf cell.OwningRow.DataBoundItem Is DataRowView AndAlso cell.OwningColumn.DataPropertyName <> "" Then Return DirectCast(cell.OwningRow.DataBoundItem, DataRowView)(cell.OwningColumn.DataPropertyName)
+        Return value
+    End Function
+
+    ' Mono hands CellValidating the value already parsed; .NET the text as the user entered it (its constructor is
+    ' not public, hence CreateInstance).
+    Protected Overrides Sub OnCellValidating(ByVal e As DataGridViewCellValidatingEventArgs)
+        Dim args As DataGridViewCellValidatingEventArgs = e
+        If EditingControl IsNot Nothing Then args = DirectCast(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance, Nothing, New Object() {e.ColumnIndex, e.RowIndex, CurrentCell.EditedFormattedValue}, Nothing), DataGridViewCellValidatingEventArgs)
+        MyBase.OnCellValidating(args)
+        e.Cancel = args.Cancel
     End Sub
 
     ' Bound and added text columns get the cell that raises CellParsing.
@@ -143,6 +199,10 @@ Public Class DataGridViewEX
             If args.ParsingApplied AndAlso (args.Value Is DBNull.Value OrElse ValueType.IsInstanceOfType(args.Value)) Then Return args.Value
             Return MyBase.ParseFormattedValue(formattedValue, args.InheritedCellStyle, formattedValueTypeConverter, valueTypeConverter)
         End Function
+
+        Protected Overrides Function GetValue(ByVal rowIndex As Integer) As Object
+            Return NewRowValue(Me, MyBase.GetValue(rowIndex))
+        End Function
     End Class
 
     ''' <summary>
@@ -165,6 +225,10 @@ Public Class DataGridViewEX
             MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
             DataGridView.EditingControl.Text = Convert.ToString(initialFormattedValue)
         End Sub
+
+        Protected Overrides Function GetValue(ByVal rowIndex As Integer) As Object
+            Return NewRowValue(Me, MyBase.GetValue(rowIndex))
+        End Function
 
         ' The master row whose strFrom column reads as value gives its strTo column.
         Private Function Lookup(ByVal strFrom As String, ByVal value As Object, ByVal strTo As String) As Object

@@ -45,11 +45,6 @@ Public Class RestoreTests
         Return strFile
     End Function
 
-    ''' <summary>The rows of strSQL, each as its values joined by "|".</summary>
-    Private Shared Function Rows(ByVal strSQL As String) As String()
-        Return GetTableFromSQL(strSQL).Rows.Cast(Of DataRow).Select(Function(dr) String.Join("|", dr.ItemArray)).ToArray
-    End Function
-
     <Fact>
     Public Sub RestoreFromVer100BringsAthletesMeetsRecordsAndLaps()
         Dim strFile As String = NewVer100File()
