@@ -6,27 +6,6 @@ Public Class JetTests
 
     Private ReadOnly strFolder As String = NewDatabase()
 
-    ''' <summary>
-    ''' An open connection of the program's OleDb classes. The tests also see System.Data's classes of the same
-    ''' names, so these are reached through the program's assembly and called late-bound.
-    ''' </summary>
-    Private Shared Function OpenConnection() As Object
-        Dim Cn As Object = GetType(MainModule).Assembly.CreateInstance("System.Data.OleDb.OleDbConnection")
-        Cn.ConnectionString = Provider
-        Cn.Open()
-        Return Cn
-    End Function
-
-    ''' <summary>Runs strSQL on Cn with values bound to its ? marks, as the program's INSERTs do.</summary>
-    Private Shared Sub Execute(ByVal Cn As Object, ByVal strSQL As String, ByVal ParamArray values() As Object)
-        Dim Cmd As Object = Cn.CreateCommand
-        Cmd.CommandText = strSQL
-        For Each v As Object In values
-            Cmd.Parameters.AddWithValue("?", v)
-        Next
-        Cmd.ExecuteNonQuery()
-    End Sub
-
     ''' <summary>Adds an athlete, a meet and a record as the 選手別一覧 saves them, and returns the 記録ID.</summary>
     Private Shared Function SaveRecord(ByVal sngRecord As Single, ByVal strEvent As String) As Integer
         Using Cn As IDisposable = OpenConnection()

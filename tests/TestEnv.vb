@@ -15,6 +15,27 @@ Friend Module TestEnv
         Return strFolder
     End Function
 
+    ''' <summary>
+    ''' An open connection of the program's OleDb classes. The tests also see System.Data's classes of the same
+    ''' names, so these are reached through the program's assembly and called late-bound.
+    ''' </summary>
+    Public Function OpenConnection() As Object
+        Dim Cn As Object = GetType(MainModule).Assembly.CreateInstance("System.Data.OleDb.OleDbConnection")
+        Cn.ConnectionString = Provider
+        Cn.Open()
+        Return Cn
+    End Function
+
+    ''' <summary>Runs strSQL on Cn with values bound to its ? marks, as the program's INSERTs do.</summary>
+    Public Sub Execute(ByVal Cn As Object, ByVal strSQL As String, ByVal ParamArray values() As Object)
+        Dim Cmd As Object = Cn.CreateCommand
+        Cmd.CommandText = strSQL
+        For Each v As Object In values
+            Cmd.Parameters.AddWithValue("?", v)
+        Next
+        Cmd.ExecuteNonQuery()
+    End Sub
+
     ''' <summary>The user's folder of the program (Documents\product), as frmMain_Load makes it.</summary>
     Public Function UserFolder() As String
         ' The program's product name: My.Application here would name the test assembly.
@@ -23,7 +44,8 @@ Friend Module TestEnv
 
     ''' <summary>Removes the user's data and settings, so that the next start is a first start.</summary>
     Public Sub ResetHome()
-        For Each strFolder As String In {UserFolder(), Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Application.CompanyName)}
+        ' The settings folder as the program names it: Application.CompanyName here would name the test assembly.
+        For Each strFolder As String In {UserFolder(), Path.GetDirectoryName(Settings.GetSettingPath())}
             If Directory.Exists(strFolder) Then Directory.Delete(strFolder, True)
         Next
         Settings.Instance = New Settings

@@ -1,0 +1,241 @@
+''' <summary>
+''' The views through the handlers that frmMain's parts join to their controls: データベース管理, 選手別一覧 (records
+''' and laps), 大会別一覧, グラフ and リストア, driven as the user drives them.
+''' </summary>
+Public Class HandlerTests
+    Implements IDisposable
+
+    Private ReadOnly frm As frmMain
+    ''' <summary>The captions of the windows that opened over the form, in turn.</summary>
+    Private ReadOnly lstWindows As New List(Of String)
+    Private ReadOnly timer As New Timer With {.Interval = 100}
+    Private ReadOnly queAnswers As New Queue(Of DialogResult)
+    Private strFile As String = ""
+    Private ReadOnly intYamada, intSato, intMeetA, intMeetB As Integer
+
+    ''' <summary>
+    ''' A first start, then two athletes and two meets of the last months as the program adds them (their default
+    ''' events in 表示競技DB and 開催競技DB), with 100m records: 山田 12.34 at meet A and 12.10 at meet B, 佐藤 12.80 at A;
+    ''' 山田 ran the 800m in 2:05.00 at A.
+    ''' </summary>
+    Public Sub New()
+        ResetHome()
+        frm = OpenMainForm()
+        AddHandler timer.Tick, AddressOf AnswerWindow
+        timer.Start()
+        intYamada = Insert("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES (?, ?, ?, 1, 1, ?, 0)", "山田太郎", "ﾔﾏﾀﾞﾀﾛｳ", #4/1/2000#, Now)
+        intSato = Insert("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES (?, ?, ?, 1, 1, ?, 0)", "佐藤次郎", "ｻﾄｳｼﾞﾛｳ", #6/1/2001#, Now)
+        intMeetA = Insert("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES (?, ?, 1, ?, 0)", "春季記録会", Today.AddMonths(-2), Now)
+        intMeetB = Insert("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES (?, ?, 1, ?, 0)", "秋季記録会", Today.AddMonths(-1), Now)
+        For Each intEvent As Integer In Settings.Instance.IndivisualView
+            Insert("INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (?, ?, ?, 0)", intYamada, intEvent, Now)
+            Insert("INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (?, ?, ?, 0)", intSato, intEvent, Now)
+            Insert("INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (?, ?, ?, 0)", intMeetA, intEvent, Now)
+            Insert("INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (?, ?, ?, 0)", intMeetB, intEvent, Now)
+        Next
+        AddRecord(intYamada, intMeetA, 1, 12.34F)
+        AddRecord(intYamada, intMeetB, 1, 12.1F)
+        AddRecord(intSato, intMeetA, 1, 12.8F)
+        AddRecord(intYamada, intMeetA, 4, 205.0F)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+        frm.Dispose()
+    End Sub
+
+    ''' <summary>Runs an INSERT on the program's database with values bound to its ? marks; gives the new ID.</summary>
+    Private Shared Function Insert(ByVal strSQL As String, ByVal ParamArray values() As Object) As Integer
+        Using Cn As IDisposable = OpenConnection()
+            Execute(Cn, strSQL, values)
+            Return GetIdentity(Cn)
+        End Using
+    End Function
+
+    Private Shared Sub AddRecord(ByVal intAthlete As Integer, ByVal intMeet As Integer, ByVal intEvent As Integer, ByVal sngRecord As Single)
+        Insert("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (?, ?, ?, ?, ?, 0)", intAthlete, intMeet, intEvent, sngRecord, Now)
+    End Sub
+
+    Private Function RecordOf(ByVal intAthlete As Integer, ByVal intMeet As Integer, ByVal intEvent As Integer) As Object
+        Return GetValuefromSQL("SELECT 記録 FROM 記録DB WHERE 選手ID = " & intAthlete & " AND 大会ID = " & intMeet & " AND 競技ID = " & intEvent)
+    End Function
+
+    ''' <summary>
+    ''' Answers, from the timer, each window that opens over the form in turn, so that no test waits on one: a file
+    ''' dialog gets strFile typed into its file name box and its Open pressed; any other window gets the next of
+    ''' queAnswers, Cancel when none is left. Their captions go to lstWindows.
+    ''' </summary>
+    Private Sub AnswerWindow(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms
+            If f Is frm OrElse Not f.Modal Then Continue For
+            lstWindows.Add(f.Text)
+            Dim cbName As ComboBox = f.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+            If TypeOf f.AcceptButton Is Button AndAlso cbName IsNot Nothing Then
+                cbName.Text = strFile
+                DirectCast(f.AcceptButton, Button).PerformClick()
+            Else
+                f.DialogResult = If(queAnswers.Count = 0, DialogResult.Cancel, queAnswers.Dequeue())
+            End If
+            Exit For
+        Next
+    End Sub
+
+    ''' <summary>Types strText into cell of dgv as the user does: the cell made current, edited, its text replaced.</summary>
+    Private Shared Sub TypeInto(ByVal dgv As DataGridView, ByVal cell As DataGridViewCell, ByVal strText As String)
+        dgv.Focus()
+        dgv.CurrentCell = cell
+        dgv.BeginEdit(True)
+        dgv.EditingControl.Text = strText
+        dgv.NotifyCurrentCellDirty(True)
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseView_ShowsTheChosenTableAndItsEventChecks()
+        frm.tscbSelectView.SelectedIndex = 5
+        Assert.Equal("グループ", frm.lbDatabaseTable.Text)
+
+        frm.lbDatabaseTable.SelectedIndex = frm.lbDatabaseTable.Items.IndexOf("選手")
+        Dim dt As DataTable = frm.dgvDatabase.DataSource
+        Assert.Equal({"山田太郎", "佐藤次郎"}, dt.Rows.Cast(Of DataRow).Select(Function(dr) CStr(dr("氏名"))))
+        ' The athlete's events, checked in the list beside.
+        Assert.False(frm.scDatabase.Panel2Collapsed)
+        Dim dtEvents As DataTable = frm.dgvDatabaseView.DataSource
+        Assert.Equal(22, dtEvents.Rows.Count)
+        Assert.Equal(18, dtEvents.Rows.Cast(Of DataRow).Count(Function(dr) CBool(dr("チェック"))))
+
+        frm.lbDatabaseTable.SelectedIndex = frm.lbDatabaseTable.Items.IndexOf("会場")
+        Assert.Equal("陸上競技場", CStr(DirectCast(frm.dgvDatabase.DataSource, DataTable).Rows(0)("会場")))
+        Assert.True(frm.scDatabase.Panel2Collapsed)
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseView_EventUncheckedForAnAthleteIsSavedWhenTheRowIsLeft()
+        frm.tscbSelectView.SelectedIndex = 5
+        frm.lbDatabaseTable.SelectedIndex = frm.lbDatabaseTable.Items.IndexOf("選手")
+        Dim dgv As DataGridViewEX = frm.dgvDatabaseView
+
+        ' Row 0 is the first event, 100m; the check box is clicked, then the next event is chosen.
+        dgv.Focus()
+        dgv.CurrentCell = dgv.Rows(0).Cells("チェック")
+        dgv.BeginEdit(True)
+        DirectCast(dgv.CurrentCell, IDataGridViewEditingCell).EditingCellFormattedValue = False
+        dgv.NotifyCurrentCellDirty(True)
+        dgv.CurrentCell = dgv.Rows(1).Cells("チェック")
+
+        Assert.Equal(0, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada & " AND 競技ID = 1")))
+        Assert.Equal(17, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada)))
+        Assert.Empty(lstWindows)
+    End Sub
+
+    ''' <summary>選手別一覧 showing 山田's meets.</summary>
+    Private Function OpenIndivisualView() As DataGridViewEX
+        frm.tscbSelectView.SelectedIndex = 1
+        frm.lbIndivisualName.SelectedValue = intYamada
+        Return frm.dgvIndivisual
+    End Function
+
+    <Fact>
+    Public Sub IndivisualView_RecordEditedIsSavedWhenItsRowOrTheGridIsLeft()
+        Dim dgv As DataGridViewEX = OpenIndivisualView()
+        Assert.Equal(2, DirectCast(dgv.DataSource, DataTable).Rows.Count)
+
+        ' Meet A's 100m, typed as the digits 1150 (11.50), then the new row below is entered.
+        TypeInto(dgv, dgv.Rows(0).Cells("1"), "1150")
+        dgv.CurrentCell = dgv.Rows(dgv.NewRowIndex).Cells("1")
+        Assert.Equal(11.5F, RecordOf(intYamada, intMeetA, 1))
+
+        ' Meet B's 100m cleared, then the athlete list clicked.
+        TypeInto(dgv, dgv.Rows(1).Cells("1"), "")
+        frm.lbIndivisualName.Focus()
+        Assert.Null(RecordOf(intYamada, intMeetB, 1))
+        Assert.Empty(lstWindows)
+    End Sub
+
+    <Fact>
+    Public Sub IndivisualLap_LapEnteredForARecordIsSaved()
+        Dim dgv As DataGridViewEX = OpenIndivisualView()
+        ' Meet A's 100m, then its 800m: the 800m's laps show below, 400 and 800, none yet.
+        dgv.CurrentCell = dgv.Rows(0).Cells("1")
+        dgv.CurrentCell = dgv.Rows(0).Cells("4")
+        Dim lap As DataGridViewEX = frm.dgvIndivisualLap
+        Assert.True(lap.Columns.Contains("400") AndAlso lap.Columns.Contains("800"))
+
+        ' A new lap row: the race, then the 400 split 58.50; the 800 is the record, filled in for the new row.
+        TypeInto(lap, lap.Rows(lap.NewRowIndex).Cells("レース"), "決勝")
+        lap.EndEdit()
+        Dim row As DataGridViewRow = lap.Rows.Cast(Of DataGridViewRow).First(Function(r) Convert.ToString(r.Cells("レース").FormattedValue) = "決勝")
+        TypeInto(lap, row.Cells("400"), "5850")
+        lap.CurrentCell = lap.Rows(lap.NewRowIndex).Cells("レース")
+
+        Dim dtLaps As DataTable = GetTableFromSQL("SELECT 距離, ラップタイム, レースID FROM ラップタイムDB ORDER BY 距離")
+        Assert.Equal({"400 58.5 4", "800 205 4"}, dtLaps.Rows.Cast(Of DataRow).Select(Function(dr) dr(0).ToString & " " & dr(1).ToString & " " & dr(2).ToString))
+        Assert.Empty(lstWindows)
+    End Sub
+
+    <Fact>
+    Public Sub RaceView_RecordEditedIsSavedWhenTheRowIsLeft()
+        frm.tscbSelectView.SelectedIndex = 2
+        frm.lbRaceName.SelectedValue = intMeetA
+        Dim dgv As DataGridViewEX = frm.dgvRace
+        Dim dt As DataTable = dgv.DataSource
+        Dim intRow As Integer = dt.Rows.IndexOf(dt.Select("選手ID = " & intSato)(0))
+
+        ' 佐藤's 100m typed as 12.05, then the new row below is entered.
+        TypeInto(dgv, dgv.Rows(intRow).Cells("1"), "12.05")
+        dgv.CurrentCell = dgv.Rows(dgv.NewRowIndex).Cells("1")
+
+        Assert.Equal(12.05F, RecordOf(intSato, intMeetA, 1))
+        Assert.Equal(12.34F, RecordOf(intYamada, intMeetA, 1))
+        Assert.Empty(lstWindows)
+    End Sub
+
+    ''' <summary>The pixels of colour c in picGraphView as it paints itself.</summary>
+    Private Function GraphPixels(ByVal c As Drawing.Color) As Integer
+        Using bmp As New Drawing.Bitmap(frm.picGraphView.Width, frm.picGraphView.Height)
+            frm.picGraphView.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+            Dim intCount As Integer = 0
+            For x As Integer = 0 To bmp.Width - 1
+                For y As Integer = 0 To bmp.Height - 1
+                    If bmp.GetPixel(x, y).ToArgb = c.ToArgb Then intCount += 1
+                Next
+            Next
+            Return intCount
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Graph_DrawsTheAthletesChecked()
+        frm.tscbSelectView.SelectedIndex = 3
+        Dim dgv As DataGridViewEX = frm.dgvGraphName
+        Dim row As DataGridViewRow = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("選手ID").Value) = intYamada)
+        Dim c As Drawing.Color = Drawing.Color.FromName(CStr(row.Cells("色").Value))
+        Assert.Equal(0, GraphPixels(c))
+
+        row.Cells("チェック").Value = True
+
+        ' His two 100m records, from two months ago to last month, and the line between them.
+        Assert.True(GraphPixels(c) > 20)
+    End Sub
+
+    <Fact>
+    Public Sub Restore_DatBackupReplacesTheData()
+        ' A backup of the data as it is, then a third athlete.
+        CreateBackup()
+        Dim strBackup As String = Directory.GetFiles(Path.Combine(UserFolder(), "Backup"), "*.dat").Single()
+        Insert("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES (?, ?, ?, 1, 1, ?, 0)", "鈴木三郎", "ｽｽﾞｷｻﾌﾞﾛｳ", #1/1/2002#, Now)
+        ' Backups are named by the second.
+        Threading.Thread.Sleep(1000)
+
+        ' OK to the question, the backup chosen in the file dialog, OK to the message of success.
+        strFile = strBackup
+        queAnswers.Enqueue(DialogResult.OK)
+        queAnswers.Enqueue(DialogResult.OK)
+        frm.tsmiRestore.PerformClick()
+
+        Assert.Equal({"リストア", "リストア", "リストア"}, lstWindows)
+        Assert.Equal(2, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 選手マスタ")))
+        ' The data replaced was backed up first: the first backup and this one.
+        Assert.Equal(2, Directory.GetFiles(Path.Combine(UserFolder(), "Backup"), "*.dat").Length)
+    End Sub
+
+End Class
