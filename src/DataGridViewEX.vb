@@ -26,6 +26,14 @@ Public Class DataGridViewEX
     ' Mono's grid raises none of CellParsing, RowValidating, RowValidated and DefaultValuesNeeded, by
     ' which the views parse, save and fill their rows; they are raised here where .NET raises them.
 
+    ' Mono never marks the current cell dirty (the CellValidating handlers check it first): it is while its
+    ' edit differs from what it shows.
+    Public Shadows ReadOnly Property IsCurrentCellDirty As Boolean
+        Get
+            Return IsCurrentCellInEditMode AndAlso Not Equals(CurrentCell.EditedFormattedValue, CurrentCell.FormattedValue)
+        End Get
+    End Property
+
     ' The current cell moves to another row: the row it leaves is validated first.
     Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
         If Not blnAdding AndAlso rowIndex >= 0 AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then Return False
@@ -131,17 +139,30 @@ Public Class DataGridViewEX
     End Function
 
     ''' <summary>
-    ''' A text cell that raises CellParsing before its own parse, as .NET's grid does, and takes the
-    ''' handler's value when it fits the column (DBNull, an empty entry, too).
+    ''' The cell of bound and added text columns. Mono's CommitEdit, the one caller of ParseFormattedValue,
+    ''' parses the edit before CellValidating and raises no CellParsing: the text goes on as typed, so that
+    ''' CellValidating reads it as in .NET, and is parsed when the edit is set, CellParsing first, whose
+    ''' value is taken when it fits the column (DBNull, an empty entry, too).
     ''' </summary>
     Private Class ParsingTextBoxCell
         Inherits DataGridViewTextBoxCell
 
         Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal valueTypeConverter As System.ComponentModel.TypeConverter) As Object
-            Dim args As New DataGridViewCellParsingEventArgs(RowIndex, ColumnIndex, formattedValue, ValueType, cellStyle)
-            DirectCast(DataGridView, DataGridViewEX).OnCellParsing(args)
-            If args.ParsingApplied AndAlso (args.Value Is DBNull.Value OrElse ValueType.IsInstanceOfType(args.Value)) Then Return args.Value
-            Return MyBase.ParseFormattedValue(formattedValue, args.InheritedCellStyle, formattedValueTypeConverter, valueTypeConverter)
+            Return formattedValue
+        End Function
+
+        ' The edit box's text is read now: CellValidating may have replaced it.
+        Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+            If IsInEditMode Then
+                Dim args As New DataGridViewCellParsingEventArgs(rowIndex, ColumnIndex, EditedFormattedValue, ValueType, InheritedStyle)
+                DirectCast(DataGridView, DataGridViewEX).OnCellParsing(args)
+                If args.ParsingApplied AndAlso (args.Value Is DBNull.Value OrElse ValueType.IsInstanceOfType(args.Value)) Then
+                    value = args.Value
+                Else
+                    value = MyBase.ParseFormattedValue(EditedFormattedValue, args.InheritedCellStyle, Nothing, Nothing)
+                End If
+            End If
+            Return MyBase.SetValue(rowIndex, value)
         End Function
     End Class
 
@@ -156,8 +177,14 @@ Public Class DataGridViewEX
             Return Convert.ToString(Lookup(ValueMember, value, DisplayMember))
         End Function
 
+        ' The picked name goes on to CellValidating, as in ParsingTextBoxCell, and is taken back as the ID when set.
         Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal valueTypeConverter As System.ComponentModel.TypeConverter) As Object
-            Return Lookup(DisplayMember, formattedValue, ValueMember)
+            Return formattedValue
+        End Function
+
+        Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+            If IsInEditMode Then value = Lookup(DisplayMember, EditedFormattedValue, ValueMember)
+            Return MyBase.SetValue(rowIndex, value)
         End Function
 
         ' Mono opens the drop-down on the first item; it starts on the cell's own name.

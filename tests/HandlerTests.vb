@@ -173,6 +173,24 @@ Public Class HandlerTests
     End Sub
 
     <Fact>
+    Public Sub IndivisualLap_RaceAlreadyListedIsRefused()
+        Dim intRecord As Integer = CInt(GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 選手ID = " & intYamada & " AND 競技ID = 4"))
+        For Each intRace As Integer In {1, 4}
+            Insert("INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 登録日時, 登録者ID) VALUES (?, ?, 800, 205, ?, 0)", intRecord, intRace, Now)
+        Next
+        Dim dgv As DataGridViewEX = OpenIndivisualView()
+        dgv.CurrentCell = dgv.Rows(0).Cells("4")
+        Dim lap As DataGridViewEX = frm.dgvIndivisualLap
+
+        ' The 決勝 row's race changed to 予選, which the row above has.
+        Dim row As DataGridViewRow = lap.Rows.Cast(Of DataGridViewRow).First(Function(r) Convert.ToString(r.Cells("レース").FormattedValue) = "決勝")
+        TypeInto(lap, row.Cells("レース"), "予選")
+
+        Assert.False(lap.EndEdit())
+        Assert.Equal({"エラー"}, lstWindows)
+    End Sub
+
+    <Fact>
     Public Sub RaceView_RecordEditedIsSavedWhenTheRowIsLeft()
         frm.tscbSelectView.SelectedIndex = 2
         frm.lbRaceName.SelectedValue = intMeetA
