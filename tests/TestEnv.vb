@@ -44,8 +44,8 @@ Friend Module TestEnv
 
     ''' <summary>Removes the user's data and settings, so that the next start is a first start.</summary>
     Public Sub ResetHome()
-        ' The settings folder as the program names it: Application.CompanyName here would name the test assembly.
-        For Each strFolder As String In {UserFolder(), Path.GetDirectoryName(Settings.GetSettingPath())}
+        ' The settings folder as the program names it (Application.CompanyName here would name the test assembly's).
+        For Each strFolder As String In {UserFolder(), Path.GetDirectoryName(Settings.GetSettingPath)}
             If Directory.Exists(strFolder) Then Directory.Delete(strFolder, True)
         Next
         Settings.Instance = New Settings
