@@ -298,6 +298,8 @@ Partial Public Class frmMain
 
             ' Only the grid cell is cleared here. The grid is not reloaded from the database.
             dgvData.CurrentCell.Value = DBNull.Value
+            ' The record is gone already: the row keeps no change for RowValidated to delete again.
+            DirectCast(dgvData.CurrentRow.DataBoundItem, DataRowView).Row.AcceptChanges()
             Dim cell As DataGridViewCell
             cell = dgvData.CurrentCell
             ' Setting CurrentCell to Nothing and back makes the grid leave and re-enter the same
