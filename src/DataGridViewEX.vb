@@ -94,14 +94,6 @@ Public Class DataGridViewEX
         OnDefaultValuesNeeded(New DataGridViewRowEventArgs(CurrentRow))
     End Sub
 
-    ' Mono never marks the current cell dirty, which the views' CellValidating ask first: it is dirty while its
-    ' editing control shows other text than the cell.
-    Public Shadows ReadOnly Property IsCurrentCellDirty As Boolean
-        Get
-            Return EditingControl IsNot Nothing AndAlso EditingControl.Text <> Convert.ToString(CurrentCell.FormattedValue)
-        End Get
-    End Property
-
     ' A cell of the new row is committed: Mono moves on to the next new row (SetCurrentCellAddressCore keeps the
     ' cell); .NET stays in the row, which the user goes on filling.
     Private blnNewRowEnded As Boolean
@@ -115,15 +107,6 @@ Public Class DataGridViewEX
         If value Is Nothing AndAlso TypeOf cell.OwningRow.DataBoundItem Is DataRowView AndAlso cell.OwningColumn.DataPropertyName <> "" Then Return DirectCast(cell.OwningRow.DataBoundItem, DataRowView)(cell.OwningColumn.DataPropertyName)
         Return value
     End Function
-
-    ' Mono hands CellValidating the value already parsed; .NET the text as the user entered it (its constructor is
-    ' not public, hence CreateInstance).
-    Protected Overrides Sub OnCellValidating(ByVal e As DataGridViewCellValidatingEventArgs)
-        Dim args As DataGridViewCellValidatingEventArgs = e
-        If EditingControl IsNot Nothing Then args = DirectCast(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance, Nothing, New Object() {e.ColumnIndex, e.RowIndex, CurrentCell.EditedFormattedValue}, Nothing), DataGridViewCellValidatingEventArgs)
-        MyBase.OnCellValidating(args)
-        e.Cancel = args.Cancel
-    End Sub
 
     ' Bound and added text columns get the cell that raises CellParsing.
     Protected Overrides Sub OnColumnAdded(ByVal e As DataGridViewColumnEventArgs)
