@@ -11,13 +11,7 @@ Public Class DataGridViewEX
     ''' </summary>
     Public Property CellMoveVertical As Boolean = True
 
-    ' Enter while a cell is being edited
-    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
-        If Not CellMoveVertical AndAlso (keyData And Keys.KeyCode) = Keys.Enter Then Return ProcessTabKey(keyData)
-        Return MyBase.ProcessDialogKey(keyData)
-    End Function
-
-    ' Enter while no cell is being edited
+    ' Mono brings Enter here both while a cell is edited and while it is not.
     Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
         If Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter Then Return ProcessTabKey(e.KeyData)
         Return MyBase.ProcessDataGridViewKey(e)
