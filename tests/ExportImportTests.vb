@@ -39,10 +39,10 @@ Public Class ExportImportTests
                 answered.Add(dlg)
                 captions.Add(dlg.Text)
                 dlg.BeginInvoke(New MethodInvoker(Sub() dlg.DialogResult = DialogResult.OK))
-            ElseIf dlg.GetType.Name = "DialogForm" AndAlso dlg.ActiveControl IsNot Nothing Then
-                ' Mono's open-file dialog: the file name box has the focus.
+            ElseIf dlg.GetType.Name = "DialogForm" Then
+                ' Mono's open-file dialog: its file name box is the one combo box that takes typing.
                 answered.Add(dlg)
-                dlg.ActiveControl.Text = strCsvPath
+                dlg.Controls.OfType(Of ComboBox).Single(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strCsvPath
                 CType(dlg.AcceptButton, Button).PerformClick()
             ElseIf TypeOf dlg Is dlgImport AndAlso CType(dlg, dlgImport).dgvImport.DataSource IsNot Nothing AndAlso CType(dlg, dlgImport).btnImport.Enabled Then
                 answered.Add(dlg)
