@@ -241,8 +241,9 @@ Public Class Settings
     End Property
 
     ''' <summary>
-    ''' The array has 18 entries, and the indexed form throws IndexOutOfRangeException outside 0 to
-    ''' 17. The array setter keeps the caller's array reference rather than a copy.
+    ''' The default array has 18 entries (dlgSetup saves the events chosen), and the indexed form throws
+    ''' IndexOutOfRangeException outside its bounds. The array setter keeps the caller's array reference
+    ''' rather than a copy.
     ''' </summary>
     Private _IndivisualView As Integer() = New Integer(17) {1, 2, 3, 4, 5, 6, _
                                                             7, 8, 9, 10, 11, 12, _
