@@ -4,9 +4,18 @@
 ''' </summary>
 Public Class dlgPreview
 
+    ' Mono's PrintPreviewControl leaves its own preview controller on the document, so a later
+    ' Print would only draw another preview: the document gets back the controller it had.
+    Private ctlPrint As Printing.PrintController
+
     Private Sub dlgPreview_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The table rows of a page are counted from CurrentPage, as Print starts them.
         CurrentPage = 1
+        ctlPrint = pdDocument.PrintController
         ppcPreview.Document = pdDocument
+    End Sub
+
+    Private Sub dlgPreview_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        pdDocument.PrintController = ctlPrint
     End Sub
 End Class

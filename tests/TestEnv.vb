@@ -23,7 +23,7 @@ Friend Module TestEnv
 
     ''' <summary>Removes the user's data and settings, so that the next start is a first start.</summary>
     Public Sub ResetHome()
-        For Each strFolder As String In {UserFolder(), Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Application.CompanyName)}
+        For Each strFolder As String In {UserFolder(), Path.GetDirectoryName(Settings.GetSettingPath())}
             If Directory.Exists(strFolder) Then Directory.Delete(strFolder, True)
         Next
         Settings.Instance = New Settings
