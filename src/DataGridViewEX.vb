@@ -11,17 +11,102 @@ Public Class DataGridViewEX
     ''' </summary>
     Public Property CellMoveVertical As Boolean = True
 
-    ' Enter while a cell is being edited
-    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
-        If Not CellMoveVertical AndAlso (keyData And Keys.KeyCode) = Keys.Enter Then Return ProcessTabKey(keyData)
-        Return MyBase.ProcessDialogKey(keyData)
-    End Function
-
-    ' Enter while no cell is being edited
+    ' Mono brings Enter here both while a cell is edited and while it is not.
     Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
         If Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter Then Return ProcessTabKey(e.KeyData)
+        ' Delete: Mono removes the selected rows without UserDeletingRow, by which the views delete (or keep) them.
+        If e.KeyCode = Keys.Delete AndAlso AllowUserToDeleteRows AndAlso Not IsCurrentCellInEditMode Then
+            For Each row As DataGridViewRow In SelectedRows.Cast(Of DataGridViewRow).ToList
+                Dim args As New DataGridViewRowCancelEventArgs(row)
+                If Not row.IsNewRow Then OnUserDeletingRow(args)
+                If args.Cancel Then Return True
+            Next
+        End If
         Return MyBase.ProcessDataGridViewKey(e)
     End Function
+
+    ' Mono's grid raises none of CellParsing, RowValidating, RowValidated and DefaultValuesNeeded, by
+    ' which the views parse, save and fill their rows; they are raised here where .NET raises them.
+
+    ' Mono never marks the current cell dirty (the CellValidating handlers check it first): it is while its
+    ' edit differs from what it shows.
+    Public Shadows ReadOnly Property IsCurrentCellDirty As Boolean
+        Get
+            Return IsCurrentCellInEditMode AndAlso Not Equals(CurrentCell.EditedFormattedValue, CurrentCell.FormattedValue)
+        End Get
+    End Property
+
+    ' The current cell moves to another row: the row it leaves is validated first.
+    Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
+        If blnNewRowEnded Then
+            blnNewRowEnded = False
+            Return False
+        End If
+        If Not blnAdding AndAlso rowIndex >= 0 AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then Return False
+        Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+    End Function
+
+    ' The focus leaves the grid: its current row is validated too.
+    Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
+        If CurrentCell IsNot Nothing AndAlso Not ValidateCurrentRow() Then e.Cancel = True
+        MyBase.OnValidating(e)
+    End Sub
+
+    ' The cell's edit is ended, RowValidating may keep the row, its edit is handed to the data source
+    ' (RowValidated reads it there, as .NET's order gives), then RowValidated.
+    Private Function ValidateCurrentRow() As Boolean
+        If Not EndEdit() Then Return False
+        Dim args As New DataGridViewCellCancelEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex)
+        OnRowValidating(args)
+        If args.Cancel Then Return False
+        If DataSource Is Nothing Then
+        ElseIf Not CurrentRow.IsNewRow Then
+            Dim cm As CurrencyManager = DirectCast(BindingContext(DataSource, DataMember), CurrencyManager)
+            Dim intRows As Integer = Rows.Count
+            cm.EndCurrentEdit()
+            ' A row that the user added is shown a second time by Mono once it is committed: the rows are shown
+            ' again from the data.
+            If Rows.Count > intRows Then cm.Refresh()
+        ElseIf TypeOf CurrentRow.DataBoundItem Is DataRowView Then
+            ' The new row left untouched is no data row in .NET: Mono's is dropped, and a new row shown again.
+            DirectCast(CurrentRow.DataBoundItem, DataRowView).CancelEdit()
+            AllowUserToAddRows = False
+            AllowUserToAddRows = True
+        End If
+        OnRowValidated(New DataGridViewCellEventArgs(args.ColumnIndex, args.RowIndex))
+        Return True
+    End Function
+
+    ' Mono adds the data row when the current cell enters the new row: its defaults are asked for then.
+    ' The position change of that AddNew enters here again, which would add a second row.
+    Private blnAdding As Boolean
+    Protected Overrides Sub OnUserAddedRow(ByVal e As DataGridViewRowEventArgs)
+        If blnAdding Then Return
+        blnAdding = True
+        MyBase.OnUserAddedRow(e)
+        blnAdding = False
+        OnDefaultValuesNeeded(New DataGridViewRowEventArgs(CurrentRow))
+    End Sub
+
+    ' A cell of the new row is committed: Mono moves on to the next new row (SetCurrentCellAddressCore keeps the
+    ' cell); .NET stays in the row, which the user goes on filling.
+    Private blnNewRowEnded As Boolean
+    Protected Overrides Sub OnCellEndEdit(ByVal e As DataGridViewCellEventArgs)
+        blnNewRowEnded = (e.RowIndex = NewRowIndex)
+        MyBase.OnCellEndEdit(e)
+    End Sub
+
+    ' Mono reads the cells of the new row as Nothing even once its data row is added, which .NET reads.
+    Private Shared Function NewRowValue(ByVal cell As DataGridViewCell, ByVal value As Object) As Object
+        If value Is Nothing AndAlso TypeOf cell.OwningRow.DataBoundItem Is DataRowView AndAlso cell.OwningColumn.DataPropertyName <> "" Then Return DirectCast(cell.OwningRow.DataBoundItem, DataRowView)(cell.OwningColumn.DataPropertyName)
+        Return value
+    End Function
+
+    ' Bound and added text columns get the cell that raises CellParsing.
+    Protected Overrides Sub OnColumnAdded(ByVal e As DataGridViewColumnEventArgs)
+        If e.Column.CellTemplate IsNot Nothing AndAlso e.Column.CellTemplate.GetType() Is GetType(DataGridViewTextBoxCell) Then e.Column.CellTemplate = New ParsingTextBoxCell
+        MyBase.OnColumnAdded(e)
+    End Sub
 
     ''' <summary>
     ''' Sets up column i after binding: ID columns are hidden, dates show as yyyy/MM/dd, and record
@@ -70,10 +155,53 @@ Public Class DataGridViewEX
         Columns.Insert(intIndex, cmb)
     End Sub
 
+    ' A cleared data source takes its combo columns along (code-added columns stay otherwise), so the
+    ' next source binds its strName & "ID" column again and gets a combo of its own.
+    Protected Overrides Sub OnDataSourceChanged(ByVal e As EventArgs)
+        If DataSource Is Nothing Then
+            For Each col As DataGridViewColumn In Columns.Cast(Of DataGridViewColumn)().Where(Function(c) TypeOf c.CellTemplate Is MasterComboBoxCell).ToList()
+                Columns.Remove(col)
+            Next
+        End If
+        MyBase.OnDataSourceChanged(e)
+    End Sub
+
     ''' <summary>The column shown at display position i.</summary>
     Public Function GetColumnFromDisplayIndex(ByVal i As Integer) As DataGridViewColumn
         Return Columns.Cast(Of DataGridViewColumn)().First(Function(c) c.DisplayIndex = i)
     End Function
+
+    ''' <summary>
+    ''' The cell of bound and added text columns. Mono's CommitEdit, the one caller of ParseFormattedValue,
+    ''' parses the edit before CellValidating and raises no CellParsing: the text goes on as typed, so that
+    ''' CellValidating reads it as in .NET, and is parsed when the edit is set, CellParsing first, whose
+    ''' value is taken when it fits the column (DBNull, an empty entry, too).
+    ''' </summary>
+    Private Class ParsingTextBoxCell
+        Inherits DataGridViewTextBoxCell
+
+        Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal valueTypeConverter As System.ComponentModel.TypeConverter) As Object
+            Return formattedValue
+        End Function
+
+        ' The edit box's text is read now: CellValidating may have replaced it.
+        Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+            If IsInEditMode Then
+                Dim args As New DataGridViewCellParsingEventArgs(rowIndex, ColumnIndex, EditedFormattedValue, ValueType, InheritedStyle)
+                DirectCast(DataGridView, DataGridViewEX).OnCellParsing(args)
+                If args.ParsingApplied AndAlso (args.Value Is DBNull.Value OrElse ValueType.IsInstanceOfType(args.Value)) Then
+                    value = args.Value
+                Else
+                    value = MyBase.ParseFormattedValue(EditedFormattedValue, args.InheritedCellStyle, Nothing, Nothing)
+                End If
+            End If
+            Return MyBase.SetValue(rowIndex, value)
+        End Function
+
+        Protected Overrides Function GetValue(ByVal rowIndex As Integer) As Object
+            Return NewRowValue(Me, MyBase.GetValue(rowIndex))
+        End Function
+    End Class
 
     ''' <summary>
     ''' A combo cell that shows the name of its ID and takes a picked name back as the ID, which
@@ -86,8 +214,14 @@ Public Class DataGridViewEX
             Return Convert.ToString(Lookup(ValueMember, value, DisplayMember))
         End Function
 
+        ' The picked name goes on to CellValidating, as in ParsingTextBoxCell, and is taken back as the ID when set.
         Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal valueTypeConverter As System.ComponentModel.TypeConverter) As Object
-            Return Lookup(DisplayMember, formattedValue, ValueMember)
+            Return formattedValue
+        End Function
+
+        Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+            If IsInEditMode Then value = Lookup(DisplayMember, EditedFormattedValue, ValueMember)
+            Return MyBase.SetValue(rowIndex, value)
         End Function
 
         ' Mono opens the drop-down on the first item; it starts on the cell's own name.
@@ -95,6 +229,10 @@ Public Class DataGridViewEX
             MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
             DataGridView.EditingControl.Text = Convert.ToString(initialFormattedValue)
         End Sub
+
+        Protected Overrides Function GetValue(ByVal rowIndex As Integer) As Object
+            Return NewRowValue(Me, MyBase.GetValue(rowIndex))
+        End Function
 
         ' The master row whose strFrom column reads as value gives its strTo column.
         Private Function Lookup(ByVal strFrom As String, ByVal value As Object, ByVal strTo As String) As Object
