@@ -69,7 +69,7 @@ Public Class DialogTests
             Dim intPages As Integer = 0
             Dim intDark As Integer = 0
             Dim pageHandler As Printing.PrintPageEventHandler = Sub(sender, e)
-                                                                     If PreviewFlag AndAlso pdDocument.PrintController.IsPreview Then intPages += 1
+                                                                     If PreviewFlag Then intPages += 1
                                                                  End Sub
             ' Posted, so that the timer of answers is free to answer a message box of the drawing.
             answers.OnDialog = Sub(dlg) dlg.BeginInvoke(Sub()
@@ -87,6 +87,8 @@ Public Class DialogTests
                                                             End Using
                                                             DirectCast(dlg, dlgPreview).btnClose.PerformClick()
                                                         End Sub)
+            ' The document as 印刷 leaves it under Mono: a status-dialog controller over the printer's.
+            pdDocument.PrintController = New PrintControllerWithStatusDialog(New Printing.StandardPrintController)
             AddHandler pdDocument.PrintPage, pageHandler
             Try
                 frm.tsmiPrintPreview.PerformClick()
