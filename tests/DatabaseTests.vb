@@ -110,7 +110,7 @@ Public Class DatabaseTests
             Assert.Equal({"山田太郎|ﾔﾏﾀﾞﾀﾛｳ|2000/04/02 0:00:00", "佐藤次郎|ｻﾄｳｼﾞﾛｳ|2001/06/01 0:00:00"}, Rows("SELECT 氏名, ﾌﾘｶﾞﾅ, 生年月日 FROM 選手マスタ ORDER BY 選手ID"))
             Assert.Equal({"山田太郎|春季記録会|400m|52.34", "佐藤次郎|春季記録会|400m|55"}, Rows("SELECT 氏名, 大会, 競技, 記録 FROM 記録情報 ORDER BY 記録ID"))
             ' The new athlete gets the default events of the individual view.
-            Assert.Equal(Settings.Instance.IndivisualView.Length, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 2")))
+            Assert.Equal(Settings.Instance.IndivisualView.Length, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 2"))
         End Using
     End Sub
 
@@ -137,13 +137,8 @@ Public Class DatabaseTests
 
 End Class
 
-''' <summary>The steps of a user and the reading of the database that DatabaseTests and RestoreTests share.</summary>
+''' <summary>The steps of a user that DatabaseTests and DialogTests share.</summary>
 Friend Module DatabaseSteps
-
-    ''' <summary>The rows of strSQL, each as its values joined by "|".</summary>
-    Public Function Rows(ByVal strSQL As String) As String()
-        Return GetTableFromSQL(strSQL).Rows.Cast(Of DataRow).Select(Function(dr) String.Join("|", dr.ItemArray)).ToArray
-    End Function
 
     ''' <summary>strText typed into a cell as the user does: the cell made current, its edit begun, its text replaced.</summary>
     Public Sub TypeInto(ByVal dgv As DataGridView, ByVal intRow As Integer, ByVal strColumn As String, ByVal strText As String)

@@ -136,7 +136,7 @@ Public Class ExportImportTests
         Assert.Equal(New Date(2024, 4, 20), tbl.Rows(0)("日付"))
         Assert.Equal(1, tbl.Rows(0)("会場ID"))
         ' Each new meet holds the default events.
-        Assert.Equal(Settings.Instance.RaceView.Length, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 開催競技DB WHERE 大会ID = " & tbl.Rows(0)("大会ID"))))
+        Assert.Equal(Settings.Instance.RaceView.Length, Count("SELECT COUNT(*) FROM 開催競技DB WHERE 大会ID = " & tbl.Rows(0)("大会ID")))
     End Sub
 
     <Fact>
@@ -181,7 +181,7 @@ Public Class ExportImportTests
         Assert.False(Import("会場名" & vbCrLf & "中央公園陸上競技場" & vbCrLf, ShiftJis))
 
         Assert.Equal({"1列目", "1列目は 会場 である必要があります。"}, lists.Single.Rows(0).ItemArray)
-        Assert.Equal(0, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 会場マスタ WHERE 会場 = '中央公園陸上競技場'")))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM 会場マスタ WHERE 会場 = '中央公園陸上競技場'"))
         Dim rows As List(Of String()) = ReadSheet(strFileName)
         Assert.Equal({"エラー箇所", "エラー内容"}, rows(0))
         Assert.Equal({"1列目", "1列目は 会場 である必要があります。"}, rows(1))

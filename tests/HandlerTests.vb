@@ -122,8 +122,8 @@ Public Class HandlerTests
         dgv.NotifyCurrentCellDirty(True)
         dgv.CurrentCell = dgv.Rows(1).Cells("チェック")
 
-        Assert.Equal(0, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada & " AND 競技ID = 1")))
-        Assert.Equal(17, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada)))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada & " AND 競技ID = 1"))
+        Assert.Equal(17, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada))
         Assert.Empty(lstWindows)
     End Sub
 
@@ -251,7 +251,7 @@ Public Class HandlerTests
         frm.tsmiRestore.PerformClick()
 
         Assert.Equal({"リストア", "リストア", "リストア"}, lstWindows)
-        Assert.Equal(2, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 選手マスタ")))
+        Assert.Equal(2, Count("SELECT COUNT(*) FROM 選手マスタ"))
         ' The data replaced was backed up first: the first backup and this one.
         Assert.Equal(2, Directory.GetFiles(Path.Combine(UserFolder(), "Backup"), "*.dat").Length)
     End Sub

@@ -23,14 +23,14 @@ Public Class MenuTests
         Dim frm As frmMain = TestEnv.OpenMainForm()
         TestEnv.NewDatabase()
         Dim strStamp As String = "#" & Now.ToString & "#, 0)"
-        Exec("INSERT INTO グループマスタ (グループ, 登録日時, 登録者ID) VALUES ('高校', " & strStamp)
-        Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('山田太郎', 'ﾔﾏﾀﾞﾀﾛｳ', #1990/05/01#, 1, 1, " & strStamp)
-        Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('鈴木花子', 'ｽｽﾞｷﾊﾅｺ', #2000/06/01#, 2, 2, " & strStamp)
-        Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('佐藤次郎', 'ｻﾄｳｼﾞﾛｳ', #2005/01/01#, 1, 2, " & strStamp)
-        Exec("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('春季大会', #2020/05/01#, 1, " & strStamp)
-        Exec("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('秋季大会', #2022/10/01#, 1, " & strStamp)
+        GetValuefromSQL("INSERT INTO グループマスタ (グループ, 登録日時, 登録者ID) VALUES ('高校', " & strStamp)
+        GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('山田太郎', 'ﾔﾏﾀﾞﾀﾛｳ', #1990/05/01#, 1, 1, " & strStamp)
+        GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('鈴木花子', 'ｽｽﾞｷﾊﾅｺ', #2000/06/01#, 2, 2, " & strStamp)
+        GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('佐藤次郎', 'ｻﾄｳｼﾞﾛｳ', #2005/01/01#, 1, 2, " & strStamp)
+        GetValuefromSQL("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('春季大会', #2020/05/01#, 1, " & strStamp)
+        GetValuefromSQL("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('秋季大会', #2022/10/01#, 1, " & strStamp)
         For Each strValues As String In {"1, 1, 1, 11.5", "1, 2, 1, 11.2", "2, 1, 1, 12.8", "3, 2, 3, 50.12"}
-            Exec("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (" & strValues & ", " & strStamp)
+            GetValuefromSQL("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (" & strValues & ", " & strStamp)
         Next
         Reload(frm)
         Return frm
@@ -38,19 +38,11 @@ Public Class MenuTests
 
     ''' <summary>Adds record 5, athlete 1's 1500m at meet 1, with its four splits.</summary>
     Private Shared Sub Add1500mWithLaps()
-        Exec("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (1, 1, 5, 412.5, #2020/05/01#, 0)")
+        GetValuefromSQL("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (1, 1, 5, 412.5, #2020/05/01#, 0)")
         For Each strLap As String In {"400, 105", "800, 214", "1200, 322", "1500, 412.5"}
-            Exec("INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 登録日時, 登録者ID) VALUES (5, 1, " & strLap & ", #2020/05/01#, 0)")
+            GetValuefromSQL("INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 登録日時, 登録者ID) VALUES (5, 1, " & strLap & ", #2020/05/01#, 0)")
         Next
     End Sub
-
-    Private Shared Sub Exec(ByVal strSQL As String)
-        GetValuefromSQL(strSQL)
-    End Sub
-
-    Private Shared Function Count(ByVal strSQL As String) As Integer
-        Return CInt(GetValuefromSQL(strSQL))
-    End Function
 
     ''' <summary>The current view read again, as the program does after an import or a data move.</summary>
     Private Shared Sub Reload(ByVal frm As frmMain)
@@ -271,7 +263,7 @@ Public Class MenuTests
     <Fact>
     Public Sub ContextMenu_Database_DeleteRow()
         Using frm As frmMain = OpenWithData()
-            Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('田中三郎', 'ﾀﾅｶｻﾌﾞﾛｳ', #1995/03/03#, 1, 1, #2020/01/01#, 0)")
+            GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('田中三郎', 'ﾀﾅｶｻﾌﾞﾛｳ', #1995/03/03#, 1, 1, #2020/01/01#, 0)")
             frm.tscbSelectView.SelectedIndex = 5
             frm.lbDatabaseTable.SelectedItem = "選手"
             Dim dgv As DataGridViewEX = frm.dgvDatabase
@@ -309,7 +301,7 @@ Public Class MenuTests
     <Fact>
     Public Sub ContextMenu_DataMove_MeetRecordsToAnotherOfItsYear()
         Using frm As frmMain = OpenWithData()
-            Exec("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('冬季大会', #2022/12/01#, 1, #2020/01/01#, 0)")
+            GetValuefromSQL("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('冬季大会', #2022/12/01#, 1, #2020/01/01#, 0)")
             frm.tscbSelectView.SelectedIndex = 2
             Dim intMeets() As Integer = DirectCast(frm.lbRaceName.DataSource, DataTable).DefaultView.Cast(Of DataRowView).Select(Function(r) CInt(r("大会ID"))).ToArray
             RightClick(frm.lbRaceName, ItemPoint(frm.lbRaceName, Array.IndexOf(intMeets, 2)))

@@ -36,6 +36,16 @@ Friend Module TestEnv
         Cmd.ExecuteNonQuery()
     End Sub
 
+    ''' <summary>The rows of strSQL, each as its values joined by "|".</summary>
+    Public Function Rows(ByVal strSQL As String) As String()
+        Return GetTableFromSQL(strSQL).Rows.Cast(Of DataRow).Select(Function(dr) String.Join("|", dr.ItemArray)).ToArray
+    End Function
+
+    ''' <summary>The number that strSQL (a SELECT COUNT) gives.</summary>
+    Public Function Count(ByVal strSQL As String) As Integer
+        Return CInt(GetValuefromSQL(strSQL))
+    End Function
+
     ''' <summary>The user's folder of the program (Documents\product), as frmMain_Load makes it.</summary>
     Public Function UserFolder() As String
         ' The program's product name: My.Application here would name the test assembly.
