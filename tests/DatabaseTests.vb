@@ -137,15 +137,8 @@ Public Class DatabaseTests
 
 End Class
 
-''' <summary>The steps of a user that DatabaseTests and DialogTests share.</summary>
+''' <summary>A step of a user that DatabaseTests takes.</summary>
 Friend Module DatabaseSteps
-
-    ''' <summary>strText typed into a cell as the user does: the cell made current, its edit begun, its text replaced.</summary>
-    Public Sub TypeInto(ByVal dgv As DataGridView, ByVal intRow As Integer, ByVal strColumn As String, ByVal strText As String)
-        dgv.CurrentCell = dgv.Rows(intRow).Cells(strColumn)
-        dgv.BeginEdit(True)
-        dgv.EditingControl.Text = strText
-    End Sub
 
     ''' <summary>A key pressed on ctl: its key-down and key-up messages, as the keyboard sends them.</summary>
     Public Sub PressKey(ByVal ctl As Control, ByVal key As Keys)

@@ -80,15 +80,6 @@ Public Class HandlerTests
         Next
     End Sub
 
-    ''' <summary>Types strText into cell of dgv as the user does: the cell made current, edited, its text replaced.</summary>
-    Private Shared Sub TypeInto(ByVal dgv As DataGridView, ByVal cell As DataGridViewCell, ByVal strText As String)
-        dgv.Focus()
-        dgv.CurrentCell = cell
-        dgv.BeginEdit(True)
-        dgv.EditingControl.Text = strText
-        dgv.NotifyCurrentCellDirty(True)
-    End Sub
-
     <Fact>
     Public Sub DatabaseView_ShowsTheChosenTableAndItsEventChecks()
         frm.tscbSelectView.SelectedIndex = 5
@@ -140,12 +131,12 @@ Public Class HandlerTests
         Assert.Equal(2, DirectCast(dgv.DataSource, DataTable).Rows.Count)
 
         ' Meet A's 100m, typed as the digits 1150 (11.50), then the new row below is entered.
-        TypeInto(dgv, dgv.Rows(0).Cells("1"), "1150")
+        TypeInto(dgv, 0, "1", "1150")
         dgv.CurrentCell = dgv.Rows(dgv.NewRowIndex).Cells("1")
         Assert.Equal(11.5F, RecordOf(intYamada, intMeetA, 1))
 
         ' Meet B's 100m cleared, then the athlete list clicked.
-        TypeInto(dgv, dgv.Rows(1).Cells("1"), "")
+        TypeInto(dgv, 1, "1", "")
         frm.lbIndivisualName.Focus()
         Assert.Null(RecordOf(intYamada, intMeetB, 1))
         Assert.Empty(lstWindows)
@@ -161,10 +152,10 @@ Public Class HandlerTests
         Assert.True(lap.Columns.Contains("400") AndAlso lap.Columns.Contains("800"))
 
         ' A new lap row: the race, then the 400 split 58.50; the 800 is the record, filled in for the new row.
-        TypeInto(lap, lap.Rows(lap.NewRowIndex).Cells("レース"), "決勝")
+        TypeInto(lap, lap.NewRowIndex, "レース", "決勝")
         lap.EndEdit()
         Dim row As DataGridViewRow = lap.Rows.Cast(Of DataGridViewRow).First(Function(r) Convert.ToString(r.Cells("レース").FormattedValue) = "決勝")
-        TypeInto(lap, row.Cells("400"), "5850")
+        TypeInto(lap, row.Index, "400", "5850")
         lap.CurrentCell = lap.Rows(lap.NewRowIndex).Cells("レース")
 
         Dim dtLaps As DataTable = GetTableFromSQL("SELECT 距離, ラップタイム, レースID FROM ラップタイムDB ORDER BY 距離")
@@ -184,7 +175,7 @@ Public Class HandlerTests
 
         ' The 決勝 row's race changed to 予選, which the row above has.
         Dim row As DataGridViewRow = lap.Rows.Cast(Of DataGridViewRow).First(Function(r) Convert.ToString(r.Cells("レース").FormattedValue) = "決勝")
-        TypeInto(lap, row.Cells("レース"), "予選")
+        TypeInto(lap, row.Index, "レース", "予選")
 
         Assert.False(lap.EndEdit())
         Assert.Equal({"エラー"}, lstWindows)
@@ -199,7 +190,7 @@ Public Class HandlerTests
         Dim intRow As Integer = dt.Rows.IndexOf(dt.Select("選手ID = " & intSato)(0))
 
         ' 佐藤's 100m typed as 12.05, then the new row below is entered.
-        TypeInto(dgv, dgv.Rows(intRow).Cells("1"), "12.05")
+        TypeInto(dgv, intRow, "1", "12.05")
         dgv.CurrentCell = dgv.Rows(dgv.NewRowIndex).Cells("1")
 
         Assert.Equal(12.05F, RecordOf(intSato, intMeetA, 1))

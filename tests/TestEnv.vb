@@ -46,6 +46,18 @@ Friend Module TestEnv
         Return CInt(GetValuefromSQL(strSQL))
     End Function
 
+    ''' <summary>
+    ''' strText typed into a cell of dgv as the user does: the grid focused, the cell made current, its edit begun,
+    ''' its text replaced and the cell marked changed.
+    ''' </summary>
+    Public Sub TypeInto(ByVal dgv As DataGridView, ByVal intRow As Integer, ByVal strColumn As String, ByVal strText As String)
+        dgv.Focus()
+        dgv.CurrentCell = dgv.Rows(intRow).Cells(strColumn)
+        dgv.BeginEdit(True)
+        dgv.EditingControl.Text = strText
+        dgv.NotifyCurrentCellDirty(True)
+    End Sub
+
     ''' <summary>The user's folder of the program (Documents\product), as frmMain_Load makes it.</summary>
     Public Function UserFolder() As String
         ' The program's product name: My.Application here would name the test assembly.
