@@ -97,33 +97,6 @@ Public Class MenuTests
         Return dgv.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CInt(r.Cells(strColumn).Value)).ToArray
     End Function
 
-    ''' <summary>
-    ''' Answers the modal forms that open next, one action each in order. Each runs after the timer's tick, so a
-    ''' modal form that it opens in turn is answered too.
-    ''' </summary>
-    Private Shared Sub AnswerModals(ByVal ParamArray acts As Action(Of Form)())
-        Dim queue As New Queue(Of Action(Of Form))(acts)
-        Dim handled As New List(Of Form)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   If queue.Count = 0 Then timer.Stop() : Return
-                                   Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso Not handled.Contains(x))
-                                   If f Is Nothing Then Return
-                                   handled.Add(f)
-                                   f.BeginInvoke(queue.Dequeue(), f)
-                               End Sub
-        timer.Start()
-    End Sub
-
-    ''' <summary>Presses the button of a dialog or MessageBox (Mono's MessageBox buttons carry the result's name).</summary>
-    Private Shared Function Press(ByVal result As DialogResult) As Action(Of Form)
-        Return Sub(f) Controls(f).OfType(Of Button).First(Function(b) b.DialogResult = result OrElse b.Text = result.ToString).PerformClick()
-    End Function
-
-    Private Shared Function Controls(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Controls(x)))
-    End Function
-
 #Region "表示 menu"
 
     <Fact>
@@ -230,8 +203,9 @@ Public Class MenuTests
 
             RightClick(dgv, CellPoint(dgv, -1, 1))
             Assert.True(frm.cmsRowDelete.Visible)
-            AnswerModals(Press(DialogResult.OK))
-            frm.cmsRowDelete.PerformClick()
+            Using answers As New ModalAnswers
+                frm.cmsRowDelete.PerformClick()
+            End Using
             Assert.Equal(0, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 1"))
             Assert.Equal({1}, Shown(dgv, "大会ID"))
         End Using
@@ -253,8 +227,9 @@ Public Class MenuTests
             Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB WHERE 距離 = 800"))
 
             RightClick(dgvLap, CellPoint(dgvLap, -1, 0))
-            AnswerModals(Press(DialogResult.OK))
-            frm.cmsRowDelete.PerformClick()
+            Using answers As New ModalAnswers
+                frm.cmsRowDelete.PerformClick()
+            End Using
             Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB"))
             Assert.Empty(Shown(dgvLap, "記録ID"))
         End Using
@@ -268,8 +243,9 @@ Public Class MenuTests
             frm.lbDatabaseTable.SelectedItem = "選手"
             Dim dgv As DataGridViewEX = frm.dgvDatabase
             RightClick(dgv, CellPoint(dgv, -1, Array.IndexOf(Shown(dgv, "選手ID"), 4)))
-            AnswerModals(Press(DialogResult.OK))
-            frm.cmsRowDelete.PerformClick()
+            Using answers As New ModalAnswers
+                frm.cmsRowDelete.PerformClick()
+            End Using
             Assert.Equal({1, 2, 3}, Shown(dgv, "選手ID"))
             Assert.Equal(0, Count("SELECT COUNT(*) FROM 選手マスタ WHERE 選手ID = 4"))
         End Using
@@ -284,14 +260,16 @@ Public Class MenuTests
             RightClick(frm.lbIndivisualName, ItemPoint(frm.lbIndivisualName, 1))
             Assert.Equal(3, CInt(frm.lbIndivisualName.SelectedValue))
             Assert.True(frm.cmsDataMove.Visible)
-            AnswerModals(Sub(f)
-                             Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
-                             dlg.cbSelect1.SelectedValue = 2
-                             dlg.cbSelect2.SelectedValue = 2
-                             dlg.chkDeleteTarget.Checked = True
-                             dlg.btnDataMove.PerformClick()
-                         End Sub, Press(DialogResult.OK), Press(DialogResult.OK))
-            frm.cmsDataMove.PerformClick()
+            ' Posted, so that the timer of answers is free to answer the two message boxes that the move opens.
+            Using answers As New ModalAnswers With {.OnDialog = Sub(f) f.BeginInvoke(Sub()
+                                                                                       Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
+                                                                                       dlg.cbSelect1.SelectedValue = 2
+                                                                                       dlg.cbSelect2.SelectedValue = 2
+                                                                                       dlg.chkDeleteTarget.Checked = True
+                                                                                       dlg.btnDataMove.PerformClick()
+                                                                                   End Sub)}
+                frm.cmsDataMove.PerformClick()
+            End Using
             Assert.Equal(2, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 2"))
             Assert.Equal(0, Count("SELECT COUNT(*) FROM 選手マスタ WHERE 選手ID = 3"))
             Assert.Equal(1, frm.tscbSelectView.SelectedIndex)
@@ -308,15 +286,16 @@ Public Class MenuTests
             Assert.Equal(2, CInt(frm.lbRaceName.SelectedValue))
             Dim strYears() As String = Nothing
             Dim intMeetsOf2022 As Integer
-            AnswerModals(Sub(f)
-                             Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
-                             strYears = dlg.cbSelect1.Items.Cast(Of String).ToArray
-                             dlg.cbSelect1.SelectedIndex = 2
-                             intMeetsOf2022 = dlg.cbSelect2.Items.Count
-                             dlg.cbSelect2.SelectedValue = 3
-                             dlg.btnDataMove.PerformClick()
-                         End Sub, Press(DialogResult.OK), Press(DialogResult.OK))
-            frm.cmsDataMove.PerformClick()
+            Using answers As New ModalAnswers With {.OnDialog = Sub(f) f.BeginInvoke(Sub()
+                                                                                       Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
+                                                                                       strYears = dlg.cbSelect1.Items.Cast(Of String).ToArray
+                                                                                       dlg.cbSelect1.SelectedIndex = 2
+                                                                                       intMeetsOf2022 = dlg.cbSelect2.Items.Count
+                                                                                       dlg.cbSelect2.SelectedValue = 3
+                                                                                       dlg.btnDataMove.PerformClick()
+                                                                                   End Sub)}
+                frm.cmsDataMove.PerformClick()
+            End Using
             ' One entry per year from the first meet to the last; a year lists its own meets.
             Assert.Equal({"2020 年", "2021 年", "2022 年"}, strYears)
             Assert.Equal(2, intMeetsOf2022)
