@@ -6,11 +6,8 @@ Public Class HandlerTests
     Implements IDisposable
 
     Private ReadOnly frm As frmMain
-    ''' <summary>The captions of the windows that opened over the form, in turn.</summary>
-    Private ReadOnly lstWindows As New List(Of String)
-    Private ReadOnly timer As New Timer With {.Interval = 100}
-    Private ReadOnly queAnswers As New Queue(Of DialogResult)
-    Private strFile As String = ""
+    ''' <summary>Answers the windows that open over the form; their captions, in turn, are in its Windows.</summary>
+    Private ReadOnly answers As ModalAnswers
     Private ReadOnly intYamada, intSato, intMeetA, intMeetB As Integer
 
     ''' <summary>
@@ -21,8 +18,7 @@ Public Class HandlerTests
     Public Sub New()
         ResetHome()
         frm = OpenMainForm()
-        AddHandler timer.Tick, AddressOf AnswerWindow
-        timer.Start()
+        answers = New ModalAnswers
         intYamada = Insert("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES (?, ?, ?, 1, 1, ?, 0)", "山田太郎", "ﾔﾏﾀﾞﾀﾛｳ", #4/1/2000#, Now)
         intSato = Insert("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES (?, ?, ?, 1, 1, ?, 0)", "佐藤次郎", "ｻﾄｳｼﾞﾛｳ", #6/1/2001#, Now)
         intMeetA = Insert("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES (?, ?, 1, ?, 0)", "春季記録会", Today.AddMonths(-2), Now)
@@ -40,7 +36,7 @@ Public Class HandlerTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        timer.Dispose()
+        answers.Dispose()
         frm.Dispose()
     End Sub
 
@@ -59,26 +55,6 @@ Public Class HandlerTests
     Private Function RecordOf(ByVal intAthlete As Integer, ByVal intMeet As Integer, ByVal intEvent As Integer) As Object
         Return GetValuefromSQL("SELECT 記録 FROM 記録DB WHERE 選手ID = " & intAthlete & " AND 大会ID = " & intMeet & " AND 競技ID = " & intEvent)
     End Function
-
-    ''' <summary>
-    ''' Answers, from the timer, each window that opens over the form in turn, so that no test waits on one: a file
-    ''' dialog gets strFile typed into its file name box and its Open pressed; any other window gets the next of
-    ''' queAnswers, Cancel when none is left. Their captions go to lstWindows.
-    ''' </summary>
-    Private Sub AnswerWindow(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms
-            If f Is frm OrElse Not f.Modal Then Continue For
-            lstWindows.Add(f.Text)
-            Dim cbName As ComboBox = f.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-            If TypeOf f.AcceptButton Is Button AndAlso cbName IsNot Nothing Then
-                cbName.Text = strFile
-                DirectCast(f.AcceptButton, Button).PerformClick()
-            Else
-                f.DialogResult = If(queAnswers.Count = 0, DialogResult.Cancel, queAnswers.Dequeue())
-            End If
-            Exit For
-        Next
-    End Sub
 
     <Fact>
     Public Sub DatabaseView_ShowsTheChosenTableAndItsEventChecks()
@@ -115,7 +91,7 @@ Public Class HandlerTests
 
         Assert.Equal(0, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada & " AND 競技ID = 1"))
         Assert.Equal(17, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada))
-        Assert.Empty(lstWindows)
+        Assert.Empty(answers.Windows)
     End Sub
 
     ''' <summary>選手別一覧 showing 山田's meets.</summary>
@@ -139,7 +115,7 @@ Public Class HandlerTests
         TypeInto(dgv, 1, "1", "")
         frm.lbIndivisualName.Focus()
         Assert.Null(RecordOf(intYamada, intMeetB, 1))
-        Assert.Empty(lstWindows)
+        Assert.Empty(answers.Windows)
     End Sub
 
     <Fact>
@@ -160,7 +136,7 @@ Public Class HandlerTests
 
         Dim dtLaps As DataTable = GetTableFromSQL("SELECT 距離, ラップタイム, レースID FROM ラップタイムDB ORDER BY 距離")
         Assert.Equal({"400 58.5 4", "800 205 4"}, dtLaps.Rows.Cast(Of DataRow).Select(Function(dr) dr(0).ToString & " " & dr(1).ToString & " " & dr(2).ToString))
-        Assert.Empty(lstWindows)
+        Assert.Empty(answers.Windows)
     End Sub
 
     <Fact>
@@ -178,7 +154,7 @@ Public Class HandlerTests
         TypeInto(lap, row.Index, "レース", "予選")
 
         Assert.False(lap.EndEdit())
-        Assert.Equal({"エラー"}, lstWindows)
+        Assert.Equal({"エラー"}, answers.Windows)
     End Sub
 
     <Fact>
@@ -195,7 +171,7 @@ Public Class HandlerTests
 
         Assert.Equal(12.05F, RecordOf(intSato, intMeetA, 1))
         Assert.Equal(12.34F, RecordOf(intYamada, intMeetA, 1))
-        Assert.Empty(lstWindows)
+        Assert.Empty(answers.Windows)
     End Sub
 
     ''' <summary>The pixels of colour c in picGraphView as it paints itself.</summary>
@@ -236,12 +212,10 @@ Public Class HandlerTests
         Threading.Thread.Sleep(1000)
 
         ' OK to the question, the backup chosen in the file dialog, OK to the message of success.
-        strFile = strBackup
-        queAnswers.Enqueue(DialogResult.OK)
-        queAnswers.Enqueue(DialogResult.OK)
+        answers.FileName = strBackup
         frm.tsmiRestore.PerformClick()
 
-        Assert.Equal({"リストア", "リストア", "リストア"}, lstWindows)
+        Assert.Equal({"リストア", "リストア", "リストア"}, answers.Windows)
         Assert.Equal(2, Count("SELECT COUNT(*) FROM 選手マスタ"))
         ' The data replaced was backed up first: the first backup and this one.
         Assert.Equal(2, Directory.GetFiles(Path.Combine(UserFolder(), "Backup"), "*.dat").Length)

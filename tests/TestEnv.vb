@@ -98,12 +98,13 @@ End Module
 ''' <summary>
 ''' Answers the modal windows that the program opens while a test drives it (they block the test's thread): each
 ''' message box is noted as "caption: text" and answered with the button Reply (OK unless set), the file dialog
-''' gets FileName typed and Open, any other dialog is handed to OnDialog once.
+''' gets FileName typed and Open, any other dialog is handed to OnDialog once. Windows has the captions of them all, in turn.
 ''' </summary>
 Friend Class ModalAnswers
     Implements IDisposable
 
     Public ReadOnly Messages As New List(Of String)
+    Public ReadOnly Windows As New List(Of String)
     Public Reply As String = "OK"
     Public FileName As String
     Public OnDialog As Action(Of Form)
@@ -119,6 +120,7 @@ Friend Class ModalAnswers
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
             If Not frm.Modal OrElse Not frm.Visible OrElse Answered.Contains(frm) Then Continue For
             Answered.Add(frm)
+            Windows.Add(frm.Text)
             ' Mono's message box and file dialog (MessageBoxForm, DialogForm) keep their buttons unnamed.
             If frm.GetType.Name = "MessageBoxForm" Then
                 Messages.Add(frm.Text & ": " & frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm).ToString)
