@@ -18,7 +18,7 @@ Public Class HandlerTests
     Public Sub New()
         ResetHome()
         frm = OpenMainForm()
-        answers = New ModalAnswers
+        answers = New ModalAnswers With {.FileName = ""}
         intYamada = Insert("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES (?, ?, ?, 1, 1, ?, 0)", "山田太郎", "ﾔﾏﾀﾞﾀﾛｳ", #4/1/2000#, Now)
         intSato = Insert("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES (?, ?, ?, 1, 1, ?, 0)", "佐藤次郎", "ｻﾄｳｼﾞﾛｳ", #6/1/2001#, Now)
         intMeetA = Insert("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES (?, ?, 1, ?, 0)", "春季記録会", Today.AddMonths(-2), Now)

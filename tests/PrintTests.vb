@@ -78,14 +78,9 @@ Public Class PrintTests
         Assert.False(pdDocument.DefaultPageSettings.Landscape)
     End Sub
 
-    ''' <summary>Clicks the menu item and runs act on each modal dialog that shows meanwhile.</summary>
+    ''' <summary>Clicks the menu item: act is posted for the dialog that it opens, a message box is answered はい.</summary>
     Private Sub WithDialogs(ByVal mi As ToolStripMenuItem, ByVal act As Action(Of Form))
-        Using tmr As New Timer With {.Interval = 100}
-            AddHandler tmr.Tick, Sub()
-                                     Dim dlg As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
-                                     If dlg IsNot Nothing Then act(dlg)
-                                 End Sub
-            tmr.Start()
+        Using answers As New ModalAnswers With {.Reply = "Yes", .OnDialog = Sub(dlg) dlg.BeginInvoke(act, dlg)}
             mi.PerformClick()
         End Using
     End Sub

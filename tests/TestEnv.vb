@@ -98,7 +98,7 @@ End Module
 ''' <summary>
 ''' Answers the modal windows that the program opens while a test drives it (they block the test's thread): each
 ''' message box is noted as "caption: text" and answered with the button Reply (OK unless set), the file dialog
-''' gets FileName typed and Open, any other dialog is handed to OnDialog once. Windows has the captions of them all, in turn.
+''' gets FileName typed and Open when FileName is set (print dialogs are DialogForms too), any other dialog is handed to OnDialog once. Windows has the captions of them all, in turn.
 ''' </summary>
 Friend Class ModalAnswers
     Implements IDisposable
@@ -125,7 +125,7 @@ Friend Class ModalAnswers
             If frm.GetType.Name = "MessageBoxForm" Then
                 Messages.Add(frm.Text & ": " & frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm).ToString)
                 Click(frm, Reply)
-            ElseIf frm.GetType.Name = "DialogForm" Then
+            ElseIf frm.GetType.Name = "DialogForm" AndAlso FileName IsNot Nothing Then
                 frm.Controls.OfType(Of ComboBox).First(Function(cb) cb.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
                 Click(frm, "Open")
             ElseIf OnDialog IsNot Nothing Then
