@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' データベース管理 (view 5): a master table edited through the grid as the user edits it, its filter, the event check
 ''' list of 大会; 大会別一覧's athlete editing (dlgSelectObject, dlgSelectEntry); ヘルプ.
@@ -135,16 +133,11 @@ Public Class DatabaseTests
         Return dgv.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) Convert.ToString(r.Cells(strColumn).Value)).ToArray
     End Function
 
-End Class
-
-''' <summary>A step of a user that DatabaseTests takes.</summary>
-Friend Module DatabaseSteps
-
     ''' <summary>A key pressed on ctl: its key-down and key-up messages, as the keyboard sends them.</summary>
-    Public Sub PressKey(ByVal ctl As Control, ByVal key As Keys)
+    Private Shared Sub PressKey(ByVal ctl As Control, ByVal key As Keys)
         For Each intMessage As Integer In {&H100, &H101}
-            GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {Message.Create(ctl.Handle, intMessage, New IntPtr(key), IntPtr.Zero)})
+            SendMessage(ctl, intMessage, New IntPtr(key), IntPtr.Zero)
         Next
     End Sub
 
-End Module
+End Class

@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.Reflection
 
 ''' <summary>
 ''' The 表示 menu, the context menu cmsMenu, the filters of ベストタイム一覧 and 競技別ランキング, and the column widths
@@ -52,7 +51,7 @@ Public Class MenuTests
     End Sub
 
     Private Shared Sub SendMouse(ByVal ctl As Control, ByVal intMsg As Integer, ByVal pt As Point)
-        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {Message.Create(ctl.Handle, intMsg, New IntPtr(If(intMsg = WM_LBUTTONUP, 0, 1)), New IntPtr((pt.Y << 16) Or pt.X))})
+        SendMessage(ctl, intMsg, New IntPtr(If(intMsg = WM_LBUTTONUP, 0, 1)), New IntPtr((pt.Y << 16) Or pt.X))
     End Sub
 
     Private Shared Sub LeftClick(ByVal ctl As Control, ByVal pt As Point)

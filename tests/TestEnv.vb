@@ -60,6 +60,11 @@ Friend Module TestEnv
         dgv.NotifyCurrentCellDirty(True)
     End Sub
 
+    ''' <summary>The window message intMsg handed to ctl's WndProc, as the system hands it one.</summary>
+    Public Sub SendMessage(ByVal ctl As Control, ByVal intMsg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr)
+        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {Message.Create(ctl.Handle, intMsg, wParam, lParam)})
+    End Sub
+
     ''' <summary>The user's folder of the program (Documents\product), as frmMain_Load makes it.</summary>
     Public Function UserFolder() As String
         ' The program's product name: My.Application here would name the test assembly.
