@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' データベース管理 (view 5): a master table edited through the grid as the user edits it, its filter, the event check
 ''' list of 大会; 大会別一覧's athlete editing (dlgSelectObject, dlgSelectEntry); ヘルプ.
@@ -110,7 +108,7 @@ Public Class DatabaseTests
             Assert.Equal({"山田太郎|ﾔﾏﾀﾞﾀﾛｳ|2000/04/02 0:00:00", "佐藤次郎|ｻﾄｳｼﾞﾛｳ|2001/06/01 0:00:00"}, Rows("SELECT 氏名, ﾌﾘｶﾞﾅ, 生年月日 FROM 選手マスタ ORDER BY 選手ID"))
             Assert.Equal({"山田太郎|春季記録会|400m|52.34", "佐藤次郎|春季記録会|400m|55"}, Rows("SELECT 氏名, 大会, 競技, 記録 FROM 記録情報 ORDER BY 記録ID"))
             ' The new athlete gets the default events of the individual view.
-            Assert.Equal(Settings.Instance.IndivisualView.Length, CInt(GetValuefromSQL("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 2")))
+            Assert.Equal(Settings.Instance.IndivisualView.Length, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 2"))
         End Using
     End Sub
 
@@ -135,75 +133,11 @@ Public Class DatabaseTests
         Return dgv.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) Convert.ToString(r.Cells(strColumn).Value)).ToArray
     End Function
 
-End Class
-
-''' <summary>The steps of a user and the reading of the database that DatabaseTests and RestoreTests share.</summary>
-Friend Module DatabaseSteps
-
-    ''' <summary>The rows of strSQL, each as its values joined by "|".</summary>
-    Public Function Rows(ByVal strSQL As String) As String()
-        Return GetTableFromSQL(strSQL).Rows.Cast(Of DataRow).Select(Function(dr) String.Join("|", dr.ItemArray)).ToArray
-    End Function
-
-    ''' <summary>strText typed into a cell as the user does: the cell made current, its edit begun, its text replaced.</summary>
-    Public Sub TypeInto(ByVal dgv As DataGridView, ByVal intRow As Integer, ByVal strColumn As String, ByVal strText As String)
-        dgv.CurrentCell = dgv.Rows(intRow).Cells(strColumn)
-        dgv.BeginEdit(True)
-        dgv.EditingControl.Text = strText
-    End Sub
-
     ''' <summary>A key pressed on ctl: its key-down and key-up messages, as the keyboard sends them.</summary>
-    Public Sub PressKey(ByVal ctl As Control, ByVal key As Keys)
+    Private Shared Sub PressKey(ByVal ctl As Control, ByVal key As Keys)
         For Each intMessage As Integer In {&H100, &H101}
-            GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {Message.Create(ctl.Handle, intMessage, New IntPtr(key), IntPtr.Zero)})
+            SendMessage(ctl, intMessage, New IntPtr(key), IntPtr.Zero)
         Next
-    End Sub
-
-End Module
-
-''' <summary>
-''' Answers the modal windows that the program opens while a test drives it (they block the test's thread): each
-''' message box is noted as "caption: text" and answered with the button Reply (OK unless set), the file dialog
-''' gets FileName typed and Open, any other dialog is handed to OnDialog once.
-''' </summary>
-Friend Class ModalAnswers
-    Implements IDisposable
-
-    Public ReadOnly Messages As New List(Of String)
-    Public Reply As String = "OK"
-    Public FileName As String
-    Public OnDialog As Action(Of Form)
-
-    Private ReadOnly Answered As New List(Of Form)
-    Private WithEvents tmrAnswer As New Timer With {.Interval = 50}
-
-    Public Sub New()
-        tmrAnswer.Start()
-    End Sub
-
-    Private Sub tmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrAnswer.Tick
-        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
-            If Not frm.Modal OrElse Not frm.Visible OrElse Answered.Contains(frm) Then Continue For
-            Answered.Add(frm)
-            ' Mono's message box and file dialog (MessageBoxForm, DialogForm) keep their buttons unnamed.
-            If frm.GetType.Name = "MessageBoxForm" Then
-                Messages.Add(frm.Text & ": " & frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm).ToString)
-                Click(frm, Reply)
-            ElseIf frm.GetType.Name = "DialogForm" Then
-                frm.Controls.OfType(Of ComboBox).First(Function(cb) cb.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
-                Click(frm, "Open")
-            ElseIf OnDialog IsNot Nothing Then
-                OnDialog(frm)
-            End If
-        Next
-    End Sub
-
-    Private Shared Sub Click(ByVal frm As Form, ByVal strButton As String)
-        frm.Controls.OfType(Of Button).First(Function(btn) btn.Text = strButton).PerformClick()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        tmrAnswer.Dispose()
     End Sub
 
 End Class

@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.Reflection
 
 ''' <summary>
 ''' The 表示 menu, the context menu cmsMenu, the filters of ベストタイム一覧 and 競技別ランキング, and the column widths
@@ -23,14 +22,14 @@ Public Class MenuTests
         Dim frm As frmMain = TestEnv.OpenMainForm()
         TestEnv.NewDatabase()
         Dim strStamp As String = "#" & Now.ToString & "#, 0)"
-        Exec("INSERT INTO グループマスタ (グループ, 登録日時, 登録者ID) VALUES ('高校', " & strStamp)
-        Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('山田太郎', 'ﾔﾏﾀﾞﾀﾛｳ', #1990/05/01#, 1, 1, " & strStamp)
-        Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('鈴木花子', 'ｽｽﾞｷﾊﾅｺ', #2000/06/01#, 2, 2, " & strStamp)
-        Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('佐藤次郎', 'ｻﾄｳｼﾞﾛｳ', #2005/01/01#, 1, 2, " & strStamp)
-        Exec("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('春季大会', #2020/05/01#, 1, " & strStamp)
-        Exec("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('秋季大会', #2022/10/01#, 1, " & strStamp)
+        GetValuefromSQL("INSERT INTO グループマスタ (グループ, 登録日時, 登録者ID) VALUES ('高校', " & strStamp)
+        GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('山田太郎', 'ﾔﾏﾀﾞﾀﾛｳ', #1990/05/01#, 1, 1, " & strStamp)
+        GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('鈴木花子', 'ｽｽﾞｷﾊﾅｺ', #2000/06/01#, 2, 2, " & strStamp)
+        GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('佐藤次郎', 'ｻﾄｳｼﾞﾛｳ', #2005/01/01#, 1, 2, " & strStamp)
+        GetValuefromSQL("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('春季大会', #2020/05/01#, 1, " & strStamp)
+        GetValuefromSQL("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('秋季大会', #2022/10/01#, 1, " & strStamp)
         For Each strValues As String In {"1, 1, 1, 11.5", "1, 2, 1, 11.2", "2, 1, 1, 12.8", "3, 2, 3, 50.12"}
-            Exec("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (" & strValues & ", " & strStamp)
+            GetValuefromSQL("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (" & strValues & ", " & strStamp)
         Next
         Reload(frm)
         Return frm
@@ -38,19 +37,11 @@ Public Class MenuTests
 
     ''' <summary>Adds record 5, athlete 1's 1500m at meet 1, with its four splits.</summary>
     Private Shared Sub Add1500mWithLaps()
-        Exec("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (1, 1, 5, 412.5, #2020/05/01#, 0)")
+        GetValuefromSQL("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (1, 1, 5, 412.5, #2020/05/01#, 0)")
         For Each strLap As String In {"400, 105", "800, 214", "1200, 322", "1500, 412.5"}
-            Exec("INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 登録日時, 登録者ID) VALUES (5, 1, " & strLap & ", #2020/05/01#, 0)")
+            GetValuefromSQL("INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 登録日時, 登録者ID) VALUES (5, 1, " & strLap & ", #2020/05/01#, 0)")
         Next
     End Sub
-
-    Private Shared Sub Exec(ByVal strSQL As String)
-        GetValuefromSQL(strSQL)
-    End Sub
-
-    Private Shared Function Count(ByVal strSQL As String) As Integer
-        Return CInt(GetValuefromSQL(strSQL))
-    End Function
 
     ''' <summary>The current view read again, as the program does after an import or a data move.</summary>
     Private Shared Sub Reload(ByVal frm As frmMain)
@@ -60,7 +51,7 @@ Public Class MenuTests
     End Sub
 
     Private Shared Sub SendMouse(ByVal ctl As Control, ByVal intMsg As Integer, ByVal pt As Point)
-        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {Message.Create(ctl.Handle, intMsg, New IntPtr(If(intMsg = WM_LBUTTONUP, 0, 1)), New IntPtr((pt.Y << 16) Or pt.X))})
+        SendMessage(ctl, intMsg, New IntPtr(If(intMsg = WM_LBUTTONUP, 0, 1)), New IntPtr((pt.Y << 16) Or pt.X))
     End Sub
 
     Private Shared Sub LeftClick(ByVal ctl As Control, ByVal pt As Point)
@@ -103,33 +94,6 @@ Public Class MenuTests
     ''' <summary>The strColumn values of the rows a grid shows.</summary>
     Private Shared Function Shown(ByVal dgv As DataGridView, ByVal strColumn As String) As Integer()
         Return dgv.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CInt(r.Cells(strColumn).Value)).ToArray
-    End Function
-
-    ''' <summary>
-    ''' Answers the modal forms that open next, one action each in order. Each runs after the timer's tick, so a
-    ''' modal form that it opens in turn is answered too.
-    ''' </summary>
-    Private Shared Sub AnswerModals(ByVal ParamArray acts As Action(Of Form)())
-        Dim queue As New Queue(Of Action(Of Form))(acts)
-        Dim handled As New List(Of Form)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   If queue.Count = 0 Then timer.Stop() : Return
-                                   Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso Not handled.Contains(x))
-                                   If f Is Nothing Then Return
-                                   handled.Add(f)
-                                   f.BeginInvoke(queue.Dequeue(), f)
-                               End Sub
-        timer.Start()
-    End Sub
-
-    ''' <summary>Presses the button of a dialog or MessageBox (Mono's MessageBox buttons carry the result's name).</summary>
-    Private Shared Function Press(ByVal result As DialogResult) As Action(Of Form)
-        Return Sub(f) Controls(f).OfType(Of Button).First(Function(b) b.DialogResult = result OrElse b.Text = result.ToString).PerformClick()
-    End Function
-
-    Private Shared Function Controls(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Controls(x)))
     End Function
 
 #Region "表示 menu"
@@ -238,8 +202,9 @@ Public Class MenuTests
 
             RightClick(dgv, CellPoint(dgv, -1, 1))
             Assert.True(frm.cmsRowDelete.Visible)
-            AnswerModals(Press(DialogResult.OK))
-            frm.cmsRowDelete.PerformClick()
+            Using answers As New ModalAnswers
+                frm.cmsRowDelete.PerformClick()
+            End Using
             Assert.Equal(0, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 1"))
             Assert.Equal({1}, Shown(dgv, "大会ID"))
         End Using
@@ -261,8 +226,9 @@ Public Class MenuTests
             Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB WHERE 距離 = 800"))
 
             RightClick(dgvLap, CellPoint(dgvLap, -1, 0))
-            AnswerModals(Press(DialogResult.OK))
-            frm.cmsRowDelete.PerformClick()
+            Using answers As New ModalAnswers
+                frm.cmsRowDelete.PerformClick()
+            End Using
             Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB"))
             Assert.Empty(Shown(dgvLap, "記録ID"))
         End Using
@@ -271,13 +237,14 @@ Public Class MenuTests
     <Fact>
     Public Sub ContextMenu_Database_DeleteRow()
         Using frm As frmMain = OpenWithData()
-            Exec("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('田中三郎', 'ﾀﾅｶｻﾌﾞﾛｳ', #1995/03/03#, 1, 1, #2020/01/01#, 0)")
+            GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('田中三郎', 'ﾀﾅｶｻﾌﾞﾛｳ', #1995/03/03#, 1, 1, #2020/01/01#, 0)")
             frm.tscbSelectView.SelectedIndex = 5
             frm.lbDatabaseTable.SelectedItem = "選手"
             Dim dgv As DataGridViewEX = frm.dgvDatabase
             RightClick(dgv, CellPoint(dgv, -1, Array.IndexOf(Shown(dgv, "選手ID"), 4)))
-            AnswerModals(Press(DialogResult.OK))
-            frm.cmsRowDelete.PerformClick()
+            Using answers As New ModalAnswers
+                frm.cmsRowDelete.PerformClick()
+            End Using
             Assert.Equal({1, 2, 3}, Shown(dgv, "選手ID"))
             Assert.Equal(0, Count("SELECT COUNT(*) FROM 選手マスタ WHERE 選手ID = 4"))
         End Using
@@ -292,14 +259,16 @@ Public Class MenuTests
             RightClick(frm.lbIndivisualName, ItemPoint(frm.lbIndivisualName, 1))
             Assert.Equal(3, CInt(frm.lbIndivisualName.SelectedValue))
             Assert.True(frm.cmsDataMove.Visible)
-            AnswerModals(Sub(f)
-                             Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
-                             dlg.cbSelect1.SelectedValue = 2
-                             dlg.cbSelect2.SelectedValue = 2
-                             dlg.chkDeleteTarget.Checked = True
-                             dlg.btnDataMove.PerformClick()
-                         End Sub, Press(DialogResult.OK), Press(DialogResult.OK))
-            frm.cmsDataMove.PerformClick()
+            ' Posted, so that the timer of answers is free to answer the two message boxes that the move opens.
+            Using answers As New ModalAnswers With {.OnDialog = Sub(f) f.BeginInvoke(Sub()
+                                                                                       Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
+                                                                                       dlg.cbSelect1.SelectedValue = 2
+                                                                                       dlg.cbSelect2.SelectedValue = 2
+                                                                                       dlg.chkDeleteTarget.Checked = True
+                                                                                       dlg.btnDataMove.PerformClick()
+                                                                                   End Sub)}
+                frm.cmsDataMove.PerformClick()
+            End Using
             Assert.Equal(2, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 2"))
             Assert.Equal(0, Count("SELECT COUNT(*) FROM 選手マスタ WHERE 選手ID = 3"))
             Assert.Equal(1, frm.tscbSelectView.SelectedIndex)
@@ -309,22 +278,23 @@ Public Class MenuTests
     <Fact>
     Public Sub ContextMenu_DataMove_MeetRecordsToAnotherOfItsYear()
         Using frm As frmMain = OpenWithData()
-            Exec("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('冬季大会', #2022/12/01#, 1, #2020/01/01#, 0)")
+            GetValuefromSQL("INSERT INTO 大会マスタ (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES ('冬季大会', #2022/12/01#, 1, #2020/01/01#, 0)")
             frm.tscbSelectView.SelectedIndex = 2
             Dim intMeets() As Integer = DirectCast(frm.lbRaceName.DataSource, DataTable).DefaultView.Cast(Of DataRowView).Select(Function(r) CInt(r("大会ID"))).ToArray
             RightClick(frm.lbRaceName, ItemPoint(frm.lbRaceName, Array.IndexOf(intMeets, 2)))
             Assert.Equal(2, CInt(frm.lbRaceName.SelectedValue))
             Dim strYears() As String = Nothing
             Dim intMeetsOf2022 As Integer
-            AnswerModals(Sub(f)
-                             Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
-                             strYears = dlg.cbSelect1.Items.Cast(Of String).ToArray
-                             dlg.cbSelect1.SelectedIndex = 2
-                             intMeetsOf2022 = dlg.cbSelect2.Items.Count
-                             dlg.cbSelect2.SelectedValue = 3
-                             dlg.btnDataMove.PerformClick()
-                         End Sub, Press(DialogResult.OK), Press(DialogResult.OK))
-            frm.cmsDataMove.PerformClick()
+            Using answers As New ModalAnswers With {.OnDialog = Sub(f) f.BeginInvoke(Sub()
+                                                                                       Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
+                                                                                       strYears = dlg.cbSelect1.Items.Cast(Of String).ToArray
+                                                                                       dlg.cbSelect1.SelectedIndex = 2
+                                                                                       intMeetsOf2022 = dlg.cbSelect2.Items.Count
+                                                                                       dlg.cbSelect2.SelectedValue = 3
+                                                                                       dlg.btnDataMove.PerformClick()
+                                                                                   End Sub)}
+                frm.cmsDataMove.PerformClick()
+            End Using
             ' One entry per year from the first meet to the last; a year lists its own meets.
             Assert.Equal({"2020 年", "2021 年", "2022 年"}, strYears)
             Assert.Equal(2, intMeetsOf2022)
