@@ -349,7 +349,7 @@ Public Class dlgImport
 
                     ' 競技として登録されていない時
                     If strID = "" Then
-                        errTable.Rows.Add(New Object() {CStr(i) & "列目", xTable.Columns(i).ColumnName & "は競技として登録されていません。"})
+                        errTable.Rows.Add(New Object() {CStr(i + 1) & "列目", xTable.Columns(i).ColumnName & "は競技として登録されていません。"})
                     Else
                         ' 競技として登録されている時
 
@@ -381,13 +381,13 @@ Public Class dlgImport
 
                     ' 競技として登録されていない時
                     If strID = "" Then
-                        errTable.Rows.Add(New Object() {CStr(i) & "列目", xTable.Columns(i).ColumnName & "は競技として登録されていません。"})
+                        errTable.Rows.Add(New Object() {CStr(i + 1) & "列目", xTable.Columns(i).ColumnName & "は競技として登録されていません。"})
                     Else
                         ' 競技として登録されている時
                         strOpenID = Convert.ToString(GetValuefromSQL("SELECT 開催競技ID FROM 開催競技DB WHERE 大会ID = " & intID.ToString & " AND 競技ID = " & strID))
                         ' 大会として開催されていない時
                         If strOpenID = "" Then
-                            errTable.Rows.Add(New Object() {CStr(i) & "列目", xTable.Columns(i).ColumnName & "は当大会の開催競技として設定されていません。"})
+                            errTable.Rows.Add(New Object() {CStr(i + 1) & "列目", xTable.Columns(i).ColumnName & "は当大会の開催競技として設定されていません。"})
                         End If
                     End If
                 Next

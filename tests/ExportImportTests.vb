@@ -172,6 +172,16 @@ Public Class ExportImportTests
     End Sub
 
     <Fact>
+    Public Sub UnknownEventIsReportedInTheColumnAsCounted()
+        frm.tscbSelectView.SelectedIndex = 1
+
+        Assert.False(Import("大会,日付,会場," & GetValuefromSQL("SELECT 競技 FROM 競技DB WHERE 競技ID = 1") & ",60m" & vbCrLf &
+                            "春季記録会,2024/04/20,市営陸上競技場,12.34,7.10" & vbCrLf, ShiftJis))
+
+        Assert.Equal({"5列目", "60mは競技として登録されていません。"}, lists.Single.Rows(0).ItemArray)
+    End Sub
+
+    <Fact>
     Public Sub WrongHeaderListsTheErrorsWhichExportToExcel()
         ShowDatabaseTable("会場")
         Dim strFileName As String = "インポートエラー" & Now.ToString("yyMMdd") & ".xls"
