@@ -22,8 +22,25 @@ Public Class DataGridViewEX
                 If args.Cancel Then Return True
             Next
         End If
+        ' Escape: the grid is made the active control first, which Mono's cancelled edit box would hand on to the next
+        ' control; out of an edit, a row that the user added and that is not saved is dropped, as .NET cancels its new row.
+        If e.KeyCode = Keys.Escape AndAlso IsCurrentCellInEditMode Then
+            [Select]()
+            CancelEdit()
+            Return True
+        ElseIf e.KeyCode = Keys.Escape AndAlso TypeOf CurrentRow?.DataBoundItem Is DataRowView Then
+            Dim drv As DataRowView = DirectCast(CurrentRow.DataBoundItem, DataRowView)
+            If drv.IsNew OrElse drv.Row.RowState = DataRowState.Added Then drv.Delete()
+        End If
         Return MyBase.ProcessDataGridViewKey(e)
     End Function
+
+    ' Mono focuses a selected control only while its window holds the focus, which the window does not get back
+    ' from a closed dialog where no window manager hands it on: the grid takes it, as .NET's Select gives it.
+    Protected Overrides Sub [Select](ByVal directed As Boolean, ByVal forward As Boolean)
+        MyBase.Select(directed, forward)
+        If Not ContainsFocus Then Focus()
+    End Sub
 
     ' Mono's grid raises none of CellParsing, RowValidating, RowValidated and DefaultValuesNeeded, by
     ' which the views parse, save and fill their rows; they are raised here where .NET raises them.
@@ -42,9 +59,44 @@ Public Class DataGridViewEX
             blnNewRowEnded = False
             Return False
         End If
+        If CommitRefused() Then Return False
+        ' The current row's data is deleted (Mono moves the current cell off the row before the row leaves): the row
+        ' is not validated, and the cell goes to the row before rather than into the new row, where Mono would add a
+        ' data row, as .NET's current row does.
+        If rowIndex >= 0 AndAlso DataSource IsNot Nothing AndAlso Rows.Count - If(AllowUserToAddRows, 1, 0) > BindingContext(DataSource, DataMember).Count Then
+            If rowIndex <> NewRowIndex Then Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, False, throughMouseClick)
+            If rowIndex < 2 Then columnIndex = -1
+            MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex - 2, setAnchorCellAddress, False, throughMouseClick)
+            Return False
+        End If
         If Not blnAdding AndAlso rowIndex >= 0 AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then Return False
         Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
     End Function
+
+    ' A refused edit keeps its cell here, the edit box holding the focus: Mono's EndEdit would commit the data
+    ' source's current row all the same, and a row being added would then show twice.
+    Private Function CommitRefused() As Boolean
+        If Not IsCurrentCellInEditMode OrElse CommitEdit(DataGridViewDataErrorContexts.Commit) Then Return False
+        EditingControl.Focus()
+        Return True
+    End Function
+
+    ' Mono's grid ends its edit on Leave, ahead of Validating, and commits the row being added even when the edit is
+    ' refused: the edit is left to OnValidating, as .NET leaves it.
+    Protected Overrides Sub OnLeave(ByVal e As EventArgs)
+        If Not IsCurrentCellInEditMode Then MyBase.OnLeave(e)
+    End Sub
+
+    ' A click ends the edit in Mono's grid first (a refused one stops it here); on a row header it makes its row the
+    ' current one, as in .NET (the row-delete command reads it): Mono's grid only selects the row.
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        If CommitRefused() Then Return
+        Dim hit As HitTestInfo = HitTest(e.X, e.Y)
+        If e.Button = MouseButtons.Left AndAlso hit.Type = DataGridViewHitTestType.RowHeader AndAlso hit.RowIndex <> CurrentCellAddress.Y Then
+            SetCurrentCellAddressCore(Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).First.Index, hit.RowIndex, False, True, False)
+        End If
+        MyBase.OnMouseDown(e)
+    End Sub
 
     ' The focus leaves the grid: its current row is validated too.
     Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
@@ -55,10 +107,14 @@ Public Class DataGridViewEX
     ' The cell's edit is ended, RowValidating may keep the row, its edit is handed to the data source
     ' (RowValidated reads it there, as .NET's order gives), then RowValidated.
     Private Function ValidateCurrentRow() As Boolean
-        If Not EndEdit() Then Return False
+        If CommitRefused() OrElse Not EndEdit() Then Return False
         Dim args As New DataGridViewCellCancelEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex)
         OnRowValidating(args)
-        If args.Cancel Then Return False
+        ' A kept row keeps the focus too, which Mono's window may not have got back from the handler's message.
+        If args.Cancel Then
+            Focus()
+            Return False
+        End If
         If DataSource Is Nothing Then
         ElseIf Not CurrentRow.IsNewRow Then
             Dim cm As CurrencyManager = DirectCast(BindingContext(DataSource, DataMember), CurrencyManager)

@@ -133,11 +133,4 @@ Public Class DatabaseTests
         Return dgv.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) Convert.ToString(r.Cells(strColumn).Value)).ToArray
     End Function
 
-    ''' <summary>A key pressed on ctl: its key-down and key-up messages, as the keyboard sends them.</summary>
-    Private Shared Sub PressKey(ByVal ctl As Control, ByVal key As Keys)
-        For Each intMessage As Integer In {&H100, &H101}
-            SendMessage(ctl, intMessage, New IntPtr(key), IntPtr.Zero)
-        Next
-    End Sub
-
 End Class

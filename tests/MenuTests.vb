@@ -325,6 +325,68 @@ Public Class MenuTests
 
 #End Region
 
+#Region "Grids by mouse and keys"
+
+    <Fact>
+    Public Sub Grid_Indivisual_HeaderClickedRowDeletedByKey_ThenByMenuAfterTheMessage()
+        Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
+            frm.tscbSelectView.SelectedIndex = 1
+            Dim dgv As DataGridViewEX = frm.dgvIndivisual
+            ' Row 0 is meet 1, row 1 meet 2; row 1's header clicked and Delete pressed: row 1 is asked for and deleted.
+            LeftClick(dgv, CellPoint(dgv, -1, 1))
+            PressKey(dgv, Keys.Delete)
+            Assert.Equal({"確認: 秋季大会 の記録をすべて削除します。"}, answers.Messages)
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 1 AND 大会ID = 2"))
+            Assert.Equal({1}, Shown(dgv, "大会ID"))
+
+            ' The closed message box took the grid's focus; 行の削除 on the row left deletes it all the same.
+            RightClick(dgv, CellPoint(dgv, -1, 0))
+            frm.cmsRowDelete.PerformClick()
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 1"))
+            Assert.Empty(Shown(dgv, "大会ID"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Grid_Database_WrongEntryKeepsOneNewRow_EscapeDropsIt_LastRowDeletedThenTableChanged()
+        Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
+            GetValuefromSQL("INSERT INTO 会場マスタ (会場, 登録日時, 登録者ID) VALUES ('市営競技場', #2020/01/01#, 0)")
+            frm.tscbSelectView.SelectedIndex = 5
+            frm.lbDatabaseTable.SelectedItem = "大会"
+            Dim dgv As DataGridViewEX = frm.dgvDatabase
+            ' A date that does not exist, left by Tab, by a click on another row and on another table: refused each
+            ' time, the typed row staying the one row beside the two meets and the new row.
+            TypeInto(dgv, dgv.NewRowIndex, "大会", "夏季大会")
+            TypeInto(dgv, dgv.CurrentRow.Index, "日付", "2026/02/30")
+            PressKey(dgv, Keys.Tab)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("日付").Index, 0))
+            LeftClick(frm.lbDatabaseTable, ItemPoint(frm.lbDatabaseTable, 0))
+            Assert.Equal(3, answers.Messages.Count)
+            Assert.Equal("大会", frm.lbDatabaseTable.Text)
+            Assert.Equal(4, dgv.Rows.Count)
+
+            ' Escape cancels the edit; the row, still without its date, is kept with a message and the grid keeps the
+            ' focus; a second Escape drops the row.
+            PressKey(dgv, Keys.Escape)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("日付").Index, 0))
+            Assert.Equal("エラー: 大会の入力が完了していません。（ESCキーでキャンセル）", answers.Messages.Last)
+            Assert.True(dgv.Focused)
+            PressKey(dgv, Keys.Escape)
+            Assert.Equal({1, 2}, Shown(dgv, "大会ID"))
+
+            ' The last venue deleted by 行の削除, then another table clicked.
+            LeftClick(frm.lbDatabaseTable, ItemPoint(frm.lbDatabaseTable, 2))
+            RightClick(dgv, CellPoint(dgv, -1, 1))
+            frm.cmsRowDelete.PerformClick()
+            Assert.Equal({1}, Shown(dgv, "会場ID"))
+            LeftClick(frm.lbDatabaseTable, ItemPoint(frm.lbDatabaseTable, 3))
+            Assert.Equal({1, 2}, Shown(dgv, "大会ID"))
+            Assert.Equal({"陸上競技場"}, Rows("SELECT 会場 FROM 会場マスタ"))
+        End Using
+    End Sub
+
+#End Region
+
 #Region "Filters"
 
     <Fact>

@@ -65,6 +65,13 @@ Friend Module TestEnv
         GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {Message.Create(ctl.Handle, intMsg, wParam, lParam)})
     End Sub
 
+    ''' <summary>A key pressed on ctl: its key-down and key-up messages, as the keyboard sends them.</summary>
+    Public Sub PressKey(ByVal ctl As Control, ByVal key As Keys)
+        For Each intMessage As Integer In {&H100, &H101}
+            SendMessage(ctl, intMessage, New IntPtr(key), IntPtr.Zero)
+        Next
+    End Sub
+
     ''' <summary>The user's folder of the program (Documents\product), as frmMain_Load makes it.</summary>
     Public Function UserFolder() As String
         ' The program's product name: My.Application here would name the test assembly.
