@@ -489,7 +489,9 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub dgvGraphName_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvGraphName.CurrentCellDirtyStateChanged
+    ' Mono's check box cell is toggled by a click (or Space) without CurrentCellDirtyStateChanged; CellContentClick
+    ' follows the toggle there, and comes in .NET once the check is committed (then nothing is dirty).
+    Private Sub dgvGraphName_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvGraphName.CurrentCellDirtyStateChanged, dgvGraphName.CellContentClick
         'チェックボックスが押された時点でのDirty状態を通常状態に変更する
         If Me.dgvGraphName.CurrentCell.ColumnIndex = Me.dgvGraphName.Columns("チェック").Index AndAlso Me.dgvGraphName.IsCurrentCellDirty Then
             'これを実行しなければ
@@ -575,7 +577,8 @@ Partial Public Class frmMain
             '何分何秒00に設定
             mtxt.Text = outlierValue
 
-            Me.picGraphView.Refresh()
+            ' Painted once Validated has saved the text, which the graph is drawn from.
+            Me.picGraphView.Invalidate()
 
         End If
 

@@ -37,7 +37,8 @@ Partial Public Class frmMain
 
             Else
                 'エラー無しの場合
-                picGraphView.Refresh()
+                ' Painted once Validated has saved the text, which the graph is drawn from.
+                picGraphView.Invalidate()
             End If
         End With
     End Sub
@@ -72,12 +73,13 @@ Partial Public Class frmMain
         miPrint = miView
 
         ' The Tag is rebuilt on every paint, so it always carries the current view name, both
-        ' scope texts and both record texts, in this order.
+        ' scopes and both records as last accepted (Validated saves them), in this order: a text
+        ' that Validating refused stays out of the graph, which Mono repaints under its message box.
         dgvPrint.Tag = New String() {tscbSelectView.Text, _
-                                     mtxtGraphScope1.Text, _
-                                     mtxtGraphScope2.Text, _
-                                     mtxtGraphRecord1.Text, _
-                                     mtxtGraphRecord2.Text}
+                                     Settings.Instance.GraphScope(0), _
+                                     Settings.Instance.GraphScope(1), _
+                                     Settings.Instance.GraphRecord(0), _
+                                     Settings.Instance.GraphRecord(1)}
 
         'フィールド変数dgvPrintを参照するため
         'フィールド変数dgvPrintはpnlGraph～、cbGraph～のメソッドで設定する

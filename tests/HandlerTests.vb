@@ -196,10 +196,34 @@ Public Class HandlerTests
         Dim c As Drawing.Color = Drawing.Color.FromName(CStr(row.Cells("色").Value))
         Assert.Equal(0, GraphPixels(c))
 
-        row.Cells("チェック").Value = True
-
+        ' A click in the middle of his check box ticks it, a second unticks it: each drawn at once.
+        Dim rect As Drawing.Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("チェック").Index, row.Index, True)
+        Dim pt As New Drawing.Point(rect.X + rect.Width \ 2, rect.Y + rect.Height \ 2)
+        MenuTests.LeftClick(dgv, pt)
         ' His two 100m records, from two months ago to last month, and the line between them.
         Assert.True(GraphPixels(c) > 20)
+        MenuTests.LeftClick(dgv, pt)
+        Assert.Equal(0, GraphPixels(c))
+    End Sub
+
+    <Fact>
+    Public Sub Graph_RangeOrRecordRefusedLeavesTheGraphAsDrawn()
+        frm.tscbSelectView.SelectedIndex = 3
+        Dim row As DataGridViewRow = frm.dgvGraphName.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("選手ID").Value) = intYamada)
+        Dim c As Drawing.Color = Drawing.Color.FromName(CStr(row.Cells("色").Value))
+        row.Cells("チェック").Value = True
+        Dim intPixels As Integer = GraphPixels(c)
+
+        ' Month 13, then (the month put back) 75 seconds, each typed and the box left: refused, the graph as it was.
+        For Each mtxt As MaskedTextBox In {frm.mtxtGraphScope1, frm.mtxtGraphRecord2}
+            Dim strText As String = mtxt.Text
+            mtxt.Focus()
+            mtxt.Text = If(mtxt Is frm.mtxtGraphScope1, "2024年13月", "0:00:75.00")
+            frm.dgvGraphName.Focus()
+            Assert.Equal(intPixels, GraphPixels(c))
+            mtxt.Text = strText
+        Next
+        Assert.Equal({"エラー: 範囲の入力が正しくありません。", "エラー: 記録の入力が正しくありません。"}, answers.Messages)
     End Sub
 
     <Fact>

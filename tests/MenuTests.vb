@@ -10,6 +10,8 @@ Public Class MenuTests
     Private Const WM_MOUSEMOVE As Integer = &H200
     Private Const WM_LBUTTONDOWN As Integer = &H201
     Private Const WM_LBUTTONUP As Integer = &H202
+    Private Const WM_RBUTTONDOWN As Integer = &H204
+    Private Const WM_RBUTTONUP As Integer = &H205
     Private Const WM_CONTEXTMENU As Integer = &H7B
 
     ''' <summary>
@@ -50,11 +52,12 @@ Public Class MenuTests
         frm.tscbSelectView.SelectedIndex = intIndex
     End Sub
 
+    ' wParam: the button held, MK_LBUTTON (1) or MK_RBUTTON (2); none once it is released.
     Private Shared Sub SendMouse(ByVal ctl As Control, ByVal intMsg As Integer, ByVal pt As Point)
-        SendMessage(ctl, intMsg, New IntPtr(If(intMsg = WM_LBUTTONUP, 0, 1)), New IntPtr((pt.Y << 16) Or pt.X))
+        SendMessage(ctl, intMsg, New IntPtr(If(intMsg = WM_RBUTTONDOWN, 2, If(intMsg = WM_LBUTTONUP OrElse intMsg = WM_RBUTTONUP, 0, 1))), New IntPtr((pt.Y << 16) Or pt.X))
     End Sub
 
-    Private Shared Sub LeftClick(ByVal ctl As Control, ByVal pt As Point)
+    Friend Shared Sub LeftClick(ByVal ctl As Control, ByVal pt As Point)
         SendMouse(ctl, WM_LBUTTONDOWN, pt)
         SendMouse(ctl, WM_LBUTTONUP, pt)
         Application.DoEvents()
@@ -320,6 +323,16 @@ Public Class MenuTests
             End Using
             tsmi.PerformClick()
             Assert.Equal(Settings.Instance.GraphColor(2).Name, dgv.Rows(0).Cells("色").Value)
+
+            ' Again on that cell, now the current one, with the right button pressed there (Mono begins an edit): the
+            ' colour picked stays once the current cell moves on.
+            Dim pt As Point = CellPoint(dgv, dgv.Columns("色").Index, 0)
+            SendMouse(dgv, WM_RBUTTONDOWN, pt)
+            SendMouse(dgv, WM_RBUTTONUP, pt)
+            RightClick(dgv, pt)
+            frm.cmsMenu.Items("cmsGraphColor3").PerformClick()
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("氏名").Index, 0))
+            Assert.Equal(Settings.Instance.GraphColor(3).Name, dgv.Rows(0).Cells("色").Value)
         End Using
     End Sub
 
