@@ -23,14 +23,15 @@ Public Class DataGridViewEX
             Next
         End If
         ' Escape: the grid is made the active control first, which Mono's cancelled edit box would hand on to the next
-        ' control; out of an edit, a row that the user added and that is not saved is dropped, as .NET cancels its new row.
+        ' control; out of an edit, a row that the user added and that is not saved is dropped (not the new row behind
+        ' which Mono keeps a data row), as .NET cancels its new row.
         If e.KeyCode = Keys.Escape AndAlso IsCurrentCellInEditMode Then
             [Select]()
             CancelEdit()
             Return True
         ElseIf e.KeyCode = Keys.Escape AndAlso TypeOf CurrentRow?.DataBoundItem Is DataRowView Then
             Dim drv As DataRowView = DirectCast(CurrentRow.DataBoundItem, DataRowView)
-            If drv.IsNew OrElse drv.Row.RowState = DataRowState.Added Then drv.Delete()
+            If Not CurrentRow.IsNewRow AndAlso (drv.IsNew OrElse drv.Row.RowState = DataRowState.Added) Then drv.Delete()
         End If
         Return MyBase.ProcessDataGridViewKey(e)
     End Function

@@ -394,6 +394,10 @@ Public Class MenuTests
             Assert.Equal({1}, Shown(dgv, "会場ID"))
             LeftClick(frm.lbDatabaseTable, ItemPoint(frm.lbDatabaseTable, 3))
             Assert.Equal({1, 2}, Shown(dgv, "大会ID"))
+            ' Escape on the new row leaves it the current row.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("日付").Index, dgv.NewRowIndex))
+            PressKey(dgv, Keys.Escape)
+            Assert.True(dgv.CurrentRow.IsNewRow)
             Assert.Equal({"陸上競技場"}, Rows("SELECT 会場 FROM 会場マスタ"))
         End Using
     End Sub
