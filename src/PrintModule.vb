@@ -154,6 +154,9 @@ Module PrintModule
     ''' </summary>
     Public PreviewFlag As Boolean = True
 
+    ' Mono prints, previews and lists papers otherwise than .NET where this is True (see its users).
+    Private ReadOnly OnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+
     Public Function CheckPrinter() As Boolean
         ' Only this exact literal counts as no printer. Any other name is treated as usable.
         If pdDocument.PrinterSettings.PrinterName = "既定のプリンタが設定されていません。" Then
@@ -172,15 +175,16 @@ Module PrintModule
 
         For Each pap As System.Drawing.Printing.PaperSize In pdDocument.PrinterSettings.PaperSizes
 
-            If pap.Kind = ptrPaperSize Then
+            ' Under Mono the saved name must match too: it lists most papers as Custom, the first of them 0×0.
+            If pap.Kind = ptrPaperSize AndAlso (Not OnMono OrElse pap.PaperName = Settings.Instance.PrintPaperName) Then
                 paps = pap
                 Exit For
             End If
 
         Next
 
-        ' If no paper size of the saved kind is listed, paps stays Nothing and is assigned as it
-        ' is.
+        ' If no paper size of the saved kind (and name) is listed, paps stays Nothing and is assigned
+        ' as it is.
         pdDocument.DefaultPageSettings.PaperSize = paps
         pdDocument.DefaultPageSettings.Landscape = Settings.Instance.PrintLandscape
         pdDocument.DefaultPageSettings.Margins = New Margins(Settings.Instance.PrintLeftMargin, _
@@ -191,7 +195,19 @@ Module PrintModule
         ' Each call attaches another handler, and each attached handler draws the page, so this
         ' runs once per document.
         AddHandler pdDocument.PrintPage, AddressOf pdDocument_PrintPage
+        If OnMono Then AddHandler pdDocument.QueryPageSettings, AddressOf pdDocument_QueryPageSettings
 
+    End Sub
+
+    ''' <summary>
+    ''' Mono only: it gives a landscape page the bounds of the upright paper (PageBounds, the preview's page), so
+    ''' the page gets the paper turned, upright. The printer's landscape page is made from DefaultPageSettings
+    ''' before this.
+    ''' </summary>
+    Public Sub pdDocument_QueryPageSettings(ByVal sender As Object, ByVal e As QueryPageSettingsEventArgs)
+        If Not e.PageSettings.Landscape Then Exit Sub
+        e.PageSettings.PaperSize = New PaperSize(e.PageSettings.PaperSize.PaperName, e.PageSettings.PaperSize.Height, e.PageSettings.PaperSize.Width)
+        e.PageSettings.Landscape = False
     End Sub
 
     Public Sub pdDocument_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
@@ -210,11 +226,20 @@ Module PrintModule
             CInt(myMargin.Bottom / 0.254) > e.PageBounds.Height - e.MarginBounds.Bottom) Then
 
             If MessageBox.Show("余白が印刷可能なページ範囲外に設定されています。印刷を継続しますか？", "印刷確認", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.No Then
-                ' Cancel ends the whole print job, not just this page.
+                ' Cancel ends the whole print job, not just this page. Mono sends the job all the same: with no
+                ' copies CUPS refuses it (Print gives the copies back).
                 e.Cancel = True
+                If OnMono Then pdDocument.PrinterSettings.Copies = 0
                 Exit Sub
             End If
 
+        End If
+
+        ' Mono's printer page places text in points and lines in 1/100 in, and clips text drawn into a
+        ' rectangle without converting: in points scaled to 1/100 in, both go where they belong.
+        If OnMono And Not PreviewFlag Then
+            e.Graphics.PageUnit = GraphicsUnit.Point
+            e.Graphics.ScaleTransform(0.72, 0.72)
         End If
 
         Call DrawData(e)
@@ -692,7 +717,9 @@ Module PrintModule
                 CurrentPage = pdOpenDialog.PrinterSettings.FromPage
             End If
 
+            Dim intCopies As Short = pdDocument.PrinterSettings.Copies
             pdDocument.Print()
+            pdDocument.PrinterSettings.Copies = intCopies
             PreviewFlag = True
         End If
         pdOpenDialog.Dispose()
@@ -730,6 +757,7 @@ Module PrintModule
         ' These saved values are what SetpdDocument reads back. Margins are in hundredths of an
         ' inch even when the dialog shows millimetres.
         Settings.Instance.PrintKind = pdOpenDialog.PageSettings.PaperSize.Kind
+        Settings.Instance.PrintPaperName = pdOpenDialog.PageSettings.PaperSize.PaperName
         Settings.Instance.PrintLandscape = pdOpenDialog.PageSettings.Landscape
         Settings.Instance.PrintLeftMargin = pdOpenDialog.PageSettings.Margins.Left
         Settings.Instance.PrintRightMargin = pdOpenDialog.PageSettings.Margins.Right

@@ -125,6 +125,17 @@ Public Class Settings
             _PrintKind = Value
         End Set
     End Property
+    ' Mono lists most papers (A4 too) as Custom: there the name tells the chosen one apart (SetpdDocument).
+    <Runtime.Serialization.OptionalField()> _
+    Private _PrintPaperName As String = ""
+    Public Property PrintPaperName() As String
+        Get
+            Return _PrintPaperName
+        End Get
+        Set(ByVal Value As String)
+            _PrintPaperName = Value
+        End Set
+    End Property
     Private _PrintLandscape As Boolean = True
     Public Property PrintLandscape() As Boolean
         Get

@@ -36,54 +36,82 @@ Public Class PrintTests
         Dim pages As PreviewPageInfo() = controller.GetPreviewPageInfo()
         Assert.Equal(1, pages.Length)
         Assert.True(HasInk(CType(pages(0).Image, Bitmap)))
+        ' The page is landscape, as set at the first start.
+        Assert.True(pages(0).Image.Width > pages(0).Image.Height)
     End Sub
 
     <Fact>
-    Public Sub PrintAfterPreviewSendsThePageToThePdfPrinter()
+    Public Sub PrintAfterPreviewSendsThePageWithItsTextToThePdfPrinter()
         Dim strFolder As String = PdfFolder()
         Dim strBefore As String() = If(Directory.Exists(strFolder), Directory.GetFiles(strFolder), New String() {})
 
+        ' Athlete 1 of this run's own, with a record: the printed text tells this run's PDF apart.
+        Dim strName As String = "Runner" & Now.Ticks
+        GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('" & strName & "', '', #2000/01/01#, 1, 1, #2020/01/01#, 0)")
+        GetValuefromSQL("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (1, 1, 1, 11.52, #2020/01/01#, 0)")
+        frm.tscbSelectView.SelectedIndex = -1
         frm.tscbSelectView.SelectedIndex = 0
         ' A preview first: its control must leave the document printing to the printer.
         WithDialogs(frm.tsmiPrintPreview, Sub(dlg)
                                               CType(dlg, dlgPreview).ppcPreview.Refresh()
                                               dlg.Close()
                                           End Sub)
-        ' 印刷: OK. Under Mono a landscape page's PageBounds stay upright, so the margin check
-        ' then asks whether to go on: はい.
-        WithDialogs(frm.tsmiPrint, Sub(dlg) dlg.AcceptButton.PerformClick())
+        ' 印刷: OK. The margins lie inside the landscape page: no question.
+        Assert.Empty(WithDialogs(frm.tsmiPrint, Sub(dlg) dlg.AcceptButton.PerformClick()))
 
-        ' cups-pdf writes the file once CUPS has passed the job on.
-        Dim strNew As String = Nothing
+        ' cups-pdf writes the file once CUPS has passed the job on; its text is read back.
         Dim sw As Stopwatch = Stopwatch.StartNew()
-        Do Until strNew IsNot Nothing AndAlso File.ReadAllText(strNew).TrimEnd().EndsWith("%%EOF")
-            Assert.True(sw.Elapsed.TotalSeconds < 60, "no PDF in " & strFolder)
-            Threading.Thread.Sleep(200)
-            If Directory.Exists(strFolder) Then strNew = Directory.GetFiles(strFolder, "*.pdf").Except(strBefore).FirstOrDefault()
+        Do Until Directory.Exists(strFolder) AndAlso Directory.GetFiles(strFolder, "*.pdf").Except(strBefore).Select(AddressOf PdfText).Any(Function(s) s.Contains(strName) AndAlso s.Contains("0:11.52"))
+            Assert.True(sw.Elapsed.TotalSeconds < 60, "no PDF with the text " & strName & " in " & strFolder)
+            Threading.Thread.Sleep(500)
         Loop
-        Assert.StartsWith("%PDF", File.ReadAllText(strNew))
     End Sub
 
     <Fact>
     Public Sub PrintSetupIsKeptForTheNextStart()
         WithDialogs(frm.tsmiPrintSetup, Sub(dlg)
+                                            CType(dlg.Controls.Find("combobox_size", True)(0), ComboBox).SelectedItem = "A4"
                                             CType(dlg.Controls.Find("radio_portrait", True)(0), RadioButton).Checked = True
+                                            dlg.Controls.Find("textbox_left", True)(0).Text = "25"
                                             dlg.AcceptButton.PerformClick()
                                         End Sub)
-        Assert.False(pdDocument.DefaultPageSettings.Landscape)
+        Dim ps As PageSettings = pdDocument.DefaultPageSettings
+        Assert.False(ps.Landscape)
+        Assert.NotEqual(40, ps.Margins.Left)
 
+        ' The next start has the chosen paper, orientation and margins, and previews a page of that paper.
         Settings.LoadFromBinaryFile()
         pdDocument = New PrintDocument
         SetpdDocument()
+        Assert.Equal("A4", pdDocument.DefaultPageSettings.PaperSize.PaperName)
         Assert.False(pdDocument.DefaultPageSettings.Landscape)
+        Assert.Equal(ps.Margins, pdDocument.DefaultPageSettings.Margins)
+        WithDialogs(frm.tsmiPrintPreview, Sub(dlg) dlg.Close())
+        Dim controller As New PreviewPrintController
+        pdDocument.PrintController = controller
+        pdDocument.Print()
+        Assert.Equal(New Size(ps.PaperSize.Width, ps.PaperSize.Height), controller.GetPreviewPageInfo()(0).Image.Size)
     End Sub
 
-    ''' <summary>Clicks the menu item: act is posted for the dialog that it opens, a message box is answered はい.</summary>
-    Private Sub WithDialogs(ByVal mi As ToolStripMenuItem, ByVal act As Action(Of Form))
+    ''' <summary>
+    ''' Clicks the menu item: act is posted for the dialog that it opens, a message box is answered はい. Gives the
+    ''' message boxes.
+    ''' </summary>
+    Private Function WithDialogs(ByVal mi As ToolStripMenuItem, ByVal act As Action(Of Form)) As List(Of String)
         Using answers As New ModalAnswers With {.Reply = "Yes", .OnDialog = Sub(dlg) dlg.BeginInvoke(act, dlg)}
             mi.PerformClick()
+            Return answers.Messages
         End Using
-    End Sub
+    End Function
+
+    ''' <summary>The text of a PDF file, as pdftotext reads it.</summary>
+    Private Function PdfText(ByVal strFile As String) As String
+        Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-q """ & strFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim strText As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return strText
+        End Using
+    End Function
 
     Private Function HasInk(ByVal bmp As Bitmap) As Boolean
         For x As Integer = 0 To bmp.Width - 1
