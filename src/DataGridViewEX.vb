@@ -101,14 +101,14 @@ Public Class DataGridViewEX
 
     ' The focus leaves the grid: its current row is validated too.
     Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
-        If CurrentCell IsNot Nothing AndAlso Not ValidateCurrentRow() Then e.Cancel = True
+        If CurrentCell IsNot Nothing AndAlso (CommitRefused() OrElse Not ValidateCurrentRow()) Then e.Cancel = True
         MyBase.OnValidating(e)
     End Sub
 
     ' The cell's edit is ended, RowValidating may keep the row, its edit is handed to the data source
     ' (RowValidated reads it there, as .NET's order gives), then RowValidated.
     Private Function ValidateCurrentRow() As Boolean
-        If CommitRefused() OrElse Not EndEdit() Then Return False
+        If Not EndEdit() Then Return False
         Dim args As New DataGridViewCellCancelEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex)
         OnRowValidating(args)
         ' A kept row keeps the focus too, which Mono's window may not have got back from the handler's message.
