@@ -134,8 +134,8 @@ Module PrintModule
     Public Const NoCellWidth As Single = 40
 
     ''' <summary>
-    ''' CurrentPage is 1-based and only advances on a real print. MaximumPage is set only by the
-    ''' table layout.
+    ''' CurrentPage is 1-based and only advances on a real print. MaximumPage is set by the
+    ''' table layout, and is 1 for the graph.
     ''' </summary>
     Public MaximumPage As Integer
     Public CurrentPage As Integer
@@ -236,13 +236,16 @@ Module PrintModule
         End If
 
         ' Mono's printer page places text in points and lines in 1/100 in, and clips text drawn into a
-        ' rectangle without converting: in points scaled to 1/100 in, both go where they belong.
+        ' rectangle without converting: in points scaled to 1/100 in, both go where they belong. Mono hands
+        ' every page the same Graphics: the next page starts from the state before.
+        Dim gs As Drawing2D.GraphicsState = e.Graphics.Save()
         If OnMono And Not PreviewFlag Then
             e.Graphics.PageUnit = GraphicsUnit.Point
             e.Graphics.ScaleTransform(0.72, 0.72)
         End If
 
         Call DrawData(e)
+        e.Graphics.Restore(gs)
 
         ' Preview instead whitens the strips the printer cannot reach. This runs after drawing so
         ' the strips cover the content.
@@ -472,6 +475,7 @@ Module PrintModule
 
         Else
 
+            MaximumPage = 1
             Dim dMarginX As Integer = 15
             Dim dMarginY As Integer = 5
 
@@ -578,8 +582,7 @@ Module PrintModule
             CurrentPage += 1
 
             ' For all pages, printing continues until CurrentPage passes MaximumPage. For a range,
-            ' it continues through ToPage. The graph branch leaves MaximumPage at the value the
-            ' last table page set.
+            ' it continues through ToPage.
             If e.PageSettings.PrinterSettings.PrintRange = System.Drawing.Printing.PrintRange.AllPages And _
                 MaximumPage + 1 <> CurrentPage Then e.HasMorePages = True
             If e.PageSettings.PrinterSettings.PrintRange = System.Drawing.Printing.PrintRange.SomePages And _
@@ -718,7 +721,11 @@ Module PrintModule
             End If
 
             Dim intCopies As Short = pdDocument.PrinterSettings.Copies
+            ' Mono's landscape job is of landscape pages and asks CUPS to turn them too: it is sent as the paper turned.
+            Dim psDefault As PageSettings = pdDocument.DefaultPageSettings
+            If OnMono Then pdDocument.DefaultPageSettings = psDefault.Clone : pdDocument_QueryPageSettings(pdDocument, New QueryPageSettingsEventArgs(pdDocument.DefaultPageSettings))
             pdDocument.Print()
+            pdDocument.DefaultPageSettings = psDefault
             pdDocument.PrinterSettings.Copies = intCopies
             PreviewFlag = True
         End If

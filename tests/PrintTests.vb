@@ -59,12 +59,36 @@ Public Class PrintTests
         ' 印刷: OK. The margins lie inside the landscape page: no question.
         Assert.Empty(WithDialogs(frm.tsmiPrint, Sub(dlg) dlg.AcceptButton.PerformClick()))
 
-        ' cups-pdf writes the file once CUPS has passed the job on; its text is read back.
-        Dim sw As Stopwatch = Stopwatch.StartNew()
-        Do Until Directory.Exists(strFolder) AndAlso Directory.GetFiles(strFolder, "*.pdf").Except(strBefore).Select(AddressOf PdfText).Any(Function(s) s.Contains(strName) AndAlso s.Contains("0:11.52"))
-            Assert.True(sw.Elapsed.TotalSeconds < 60, "no PDF with the text " & strName & " in " & strFolder)
-            Threading.Thread.Sleep(500)
-        Loop
+        Assert.Contains("0:11.52", PdfText(WaitForPdf(strFolder, strBefore, strName)))
+    End Sub
+
+    <Fact>
+    Public Sub EveryPageOfALongTableHasTheScaleOfTheFirst_TheGraphAfterItOnePage()
+        Dim strFolder As String = PdfFolder()
+        Dim strBefore As String() = If(Directory.Exists(strFolder), Directory.GetFiles(strFolder), New String() {})
+        Dim strName As String = "Runner" & Now.Ticks
+        For i As Integer = 1 To 60
+            GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('" & strName & "', '', #2000/01/01#, 1, 1, #2020/01/01#, 0)")
+            GetValuefromSQL("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (" & i & ", 1, 1, 11.52, #2020/01/01#, 0)")
+        Next
+        frm.tscbSelectView.SelectedIndex = -1
+        frm.tscbSelectView.SelectedIndex = 0
+        Assert.Empty(WithDialogs(frm.tsmiPrint, Sub(dlg) dlg.AcceptButton.PerformClick()))
+        Dim strTable As String = WaitForPdf(strFolder, strBefore, strName)
+        ' Each page is the landscape page of the first, upright, its names as far from the left edge.
+        Dim strPageInfo As String() = Regex.Matches(PdfText(strTable, "pdfinfo -f 1 -l 99 ""{0}"""), "(?<=Page +\d+ ).*").Cast(Of Match).Select(Function(m) m.Value).ToArray
+        Assert.Equal({strPageInfo(0), "rot:   0"}, strPageInfo.Distinct())
+        Dim pages As String() = Regex.Split(PdfText(strTable), "<page ").Skip(1).ToArray
+        Assert.True(pages.Length > 1)
+        For Each strPage As String In pages
+            Assert.Equal(Regex.Match(pages(0), "xMin=""([0-9.]+)""[^>]*>" & strName).Groups(1).Value, Regex.Match(strPage, "xMin=""([0-9.]+)""[^>]*>" & strName).Groups(1).Value)
+        Next
+
+        ' The graph after it is one page.
+        frm.tscbSelectView.SelectedIndex = 3
+        WithDialogs(frm.tsmiPrint, Sub(dlg) dlg.AcceptButton.PerformClick())
+        Dim strGraph As String = WaitForPdf(strFolder, strBefore.Concat({strTable}).ToArray, "")
+        Assert.Equal(1, Regex.Matches(PdfText(strGraph), "<page ").Count)
     End Sub
 
     <Fact>
@@ -104,9 +128,21 @@ Public Class PrintTests
         End Using
     End Function
 
-    ''' <summary>The text of a PDF file, as pdftotext reads it.</summary>
-    Private Function PdfText(ByVal strFile As String) As String
-        Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-q """ & strFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+    ''' <summary>The new PDF file that holds strText: cups-pdf writes it once CUPS has passed the job on.</summary>
+    Private Function WaitForPdf(ByVal strFolder As String, ByVal strBefore As String(), ByVal strText As String) As String
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        Do
+            Dim strFile As String = If(Directory.Exists(strFolder), Directory.GetFiles(strFolder, "*.pdf").Except(strBefore).FirstOrDefault(Function(f) PdfText(f).Contains("</doc>") AndAlso PdfText(f).Contains(strText)), Nothing)
+            If strFile IsNot Nothing Then Return strFile
+            Assert.True(sw.Elapsed.TotalSeconds < 60, "no PDF with the text " & strText & " in " & strFolder)
+            Threading.Thread.Sleep(500)
+        Loop
+    End Function
+
+    ''' <summary>The words of a PDF file with their places on the page, as pdftotext reads them (or what strCommand tells).</summary>
+    Private Function PdfText(ByVal strFile As String, Optional ByVal strCommand As String = "pdftotext -q -bbox ""{0}"" -") As String
+        Dim strArgs As String() = String.Format(strCommand, strFile).Split(New Char() {" "c}, 2)
+        Using p As Process = Process.Start(New ProcessStartInfo(strArgs(0), strArgs(1)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
             Dim strText As String = p.StandardOutput.ReadToEnd()
             p.WaitForExit()
             Return strText
