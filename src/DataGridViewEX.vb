@@ -27,7 +27,14 @@ Public Class DataGridViewEX
         ' which Mono keeps a data row), as .NET cancels its new row.
         If e.KeyCode = Keys.Escape AndAlso IsCurrentCellInEditMode Then
             [Select]()
-            CancelEdit()
+            ' The new row's edit cancelled, Mono shows the new row again and makes it current, but fails where it was
+            ' the grid's only row: its current cell is gone with the row. The cell is made current again.
+            Dim intColumn As Integer = CurrentCellAddress.X
+            Try
+                CancelEdit()
+            Catch ex As NullReferenceException When CurrentCell Is Nothing
+                CurrentCell = Rows(NewRowIndex).Cells(intColumn)
+            End Try
             Return True
         ElseIf e.KeyCode = Keys.Escape AndAlso TypeOf CurrentRow?.DataBoundItem Is DataRowView Then
             Dim drv As DataRowView = DirectCast(CurrentRow.DataBoundItem, DataRowView)
@@ -35,6 +42,23 @@ Public Class DataGridViewEX
         End If
         Return MyBase.ProcessDataGridViewKey(e)
     End Function
+
+    ' Mono begins the edit on each message of a key (down, character, up), the later ones also while the message box
+    ' of CellBeginEdit is open: the key asks CellBeginEdit once.
+    Private blnInKey, blnKeyAsked As Boolean
+    Protected Overrides Function ProcessKeyEventArgs(ByRef m As Message) As Boolean
+        Dim blnOuter As Boolean = blnInKey
+        If m.Msg = &H100 Then blnKeyAsked = False
+        blnInKey = True
+        ProcessKeyEventArgs = MyBase.ProcessKeyEventArgs(m)
+        blnInKey = blnOuter
+    End Function
+
+    Protected Overrides Sub OnCellBeginEdit(ByVal e As DataGridViewCellCancelEventArgs)
+        e.Cancel = blnInKey AndAlso blnKeyAsked
+        blnKeyAsked = blnInKey
+        If Not e.Cancel Then MyBase.OnCellBeginEdit(e)
+    End Sub
 
     ' Mono focuses a selected control only while its window holds the focus, which the window does not get back
     ' from a closed dialog where no window manager hands it on: the grid takes it, as .NET's Select gives it.
@@ -76,10 +100,16 @@ Public Class DataGridViewEX
 
     ' A refused edit keeps its cell here, the edit box holding the focus: Mono's EndEdit would commit the data
     ' source's current row all the same, and a row being added would then show twice.
+    ' A committed edit makes the grid the active control again, as .NET does before the edit box goes: Mono would hand
+    ' on to the next control, which validates the row in the middle of the move.
     Private Function CommitRefused() As Boolean
-        If Not IsCurrentCellInEditMode OrElse CommitEdit(DataGridViewDataErrorContexts.Commit) Then Return False
-        EditingControl.Focus()
-        Return True
+        If Not IsCurrentCellInEditMode Then Return False
+        If Not CommitEdit(DataGridViewDataErrorContexts.Commit) Then
+            EditingControl.Focus()
+            Return True
+        End If
+        If GetContainerControl().ActiveControl Is EditingControl Then [Select]()
+        Return False
     End Function
 
     ' Mono's grid ends its edit on Leave, ahead of Validating, and commits the row being added even when the edit is
@@ -135,13 +165,17 @@ Public Class DataGridViewEX
     End Function
 
     ' Mono adds the data row when the current cell enters the new row: its defaults are asked for then.
-    ' The position change of that AddNew enters here again, which would add a second row.
+    ' The position change of that AddNew enters here again, which would add a second row; so does each move along
+    ' the new row once its data row is added (Mono's own move in AddNew forgets that it is).
     Private blnAdding As Boolean
     Protected Overrides Sub OnUserAddedRow(ByVal e As DataGridViewRowEventArgs)
-        If blnAdding Then Return
+        If blnAdding OrElse TypeOf Rows(NewRowIndex).DataBoundItem Is DataRowView Then Return
+        Dim intColumn As Integer = CurrentCellAddress.X
         blnAdding = True
         MyBase.OnUserAddedRow(e)
         blnAdding = False
+        ' In a grid of no other row, Mono's AddNew takes the current cell to the first column.
+        If CurrentCellAddress.X <> intColumn Then CurrentCell = Rows(NewRowIndex).Cells(intColumn)
         OnDefaultValuesNeeded(New DataGridViewRowEventArgs(CurrentRow))
     End Sub
 

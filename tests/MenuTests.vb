@@ -402,6 +402,96 @@ Public Class MenuTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Grid_Database_RowsAddedByEnterAndClicks_EachSavedOnce_UntouchedRowNotWritten()
+        Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
+            frm.tscbSelectView.SelectedIndex = 5
+            frm.lbDatabaseTable.SelectedItem = "グループ"
+            Dim dgv As DataGridViewEX = frm.dgvDatabase
+            ' A group typed into the new row, Enter; the new row below clicked, then another of its cells.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, dgv.NewRowIndex))
+            TypeInto(dgv, dgv.NewRowIndex, "グループ", "陸上部")
+            PressKey(dgv, Keys.Enter)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, dgv.NewRowIndex))
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("登録日時").Index, dgv.NewRowIndex))
+            Assert.Equal({1, 2, 3}, Shown(dgv, "グループID"))
+            Assert.Equal(4, dgv.Rows.Count)
+            Assert.Equal(New Point(dgv.Columns("登録日時").Index, 3), dgv.CurrentCellAddress)
+
+            ' From the new row into a saved row's cell and out again: no edit, the row not written.
+            Dim strStamp As String() = Rows("SELECT 登録日時 FROM グループマスタ")
+            Threading.Thread.Sleep(1000)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 2))
+            Assert.False(dgv.IsCurrentCellInEditMode)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 0))
+            Assert.Equal(strStamp, Rows("SELECT 登録日時 FROM グループマスタ"))
+
+            ' The next group, typed into the new row and left by a click on another row, is saved once too.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, dgv.NewRowIndex))
+            TypeInto(dgv, dgv.NewRowIndex, "グループ", "駅伝部")
+            PressKey(dgv, Keys.Enter)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 0))
+            Assert.Equal({"一般", "高校", "陸上部", "駅伝部"}, Rows("SELECT グループ FROM グループマスタ ORDER BY グループID"))
+            Assert.Empty(answers.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Grid_Database_RefusedDateMendedInTheAddedRow_EnterMovesOn_RowSavedOnceWhenLeft()
+        Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
+            frm.tscbSelectView.SelectedIndex = 5
+            frm.lbDatabaseTable.SelectedItem = "選手"
+            Dim dgv As DataGridViewEX = frm.dgvDatabase
+            ' A birth date that does not exist: refused by Enter and by a click on another table.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("氏名").Index, dgv.NewRowIndex))
+            For Each strText As String In {"小田九郎", "ｵﾀﾞｸﾛｳ", "2001/13/40"}
+                TypeInto(dgv, dgv.CurrentRow.Index, dgv.CurrentCell.OwningColumn.Name, strText)
+                PressKey(dgv, Keys.Enter)
+            Next
+            LeftClick(frm.lbDatabaseTable, ItemPoint(frm.lbDatabaseTable, 2))
+            Assert.Equal(2, answers.Messages.Count)
+
+            ' Mended: Enter moves on along the row, which is saved once, with its events, when the table is left.
+            dgv.EditingControl.Text = "2007/07/07"
+            PressKey(dgv, Keys.Enter)
+            Assert.Equal(New Point(dgv.Columns("性別").Index, 3), dgv.CurrentCellAddress)
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM 選手マスタ WHERE 選手ID = 4"))
+            LeftClick(frm.lbDatabaseTable, ItemPoint(frm.lbDatabaseTable, 2))
+            Assert.Equal("会場", frm.lbDatabaseTable.Text)
+            Assert.Equal({"4|小田九郎|2007/07/07 0:00:00"}, Rows("SELECT 選手ID, 氏名, 生年月日 FROM 選手マスタ WHERE 選手ID > 3"))
+            Assert.Equal(Settings.Instance.IndivisualView.Length, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = 4"))
+            Assert.Equal(2, answers.Messages.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Grid_Lap_NoRaceYet_KeyAsksOnce_EscapeOnTheOnlyRow_NoLapSaved()
+        Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
+            GetValuefromSQL("INSERT INTO 記録DB (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (1, 1, 5, 412.5, #2020/05/01#, 0)")
+            frm.tscbSelectView.SelectedIndex = 1
+            ViewItem(frm, "1500m").PerformClick()
+            LeftClick(frm.dgvIndivisual, CellPoint(frm.dgvIndivisual, frm.dgvIndivisual.Columns("5").Index, 0))
+            Dim dgvLap As DataGridViewEX = frm.dgvIndivisualLap
+            ' The 400 cell of the lap grid's only row, the new row, clicked and "5" typed (key-down, character, key-up).
+            LeftClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("400").Index, dgvLap.NewRowIndex))
+            Assert.Equal(dgvLap.Columns("400").Index, dgvLap.CurrentCellAddress.X)
+            For Each intMessage As Integer In {&H100, &H102, &H101}
+                SendMessage(dgvLap, intMessage, New IntPtr(Keys.D5), IntPtr.Zero)
+            Next
+            Assert.Equal({"エラー: レース情報が入力されていません。入力後、記録の入力を行ってください。"}, answers.Messages)
+            Assert.False(dgvLap.IsCurrentCellInEditMode)
+
+            ' A race picked, then Escape twice and the record grid clicked: no lap saved.
+            LeftClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("レース").Index, dgvLap.NewRowIndex))
+            TypeInto(dgvLap, dgvLap.NewRowIndex, "レース", "決勝")
+            PressKey(dgvLap, Keys.Escape)
+            PressKey(dgvLap, Keys.Escape)
+            Assert.True(dgvLap.CurrentRow.IsNewRow)
+            LeftClick(frm.dgvIndivisual, CellPoint(frm.dgvIndivisual, frm.dgvIndivisual.Columns("5").Index, 0))
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB"))
+        End Using
+    End Sub
+
 #End Region
 
 #Region "Filters"
