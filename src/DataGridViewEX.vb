@@ -26,15 +26,7 @@ Public Class DataGridViewEX
         ' control; out of an edit, a row that the user added and that is not saved is dropped (not the new row behind
         ' which Mono keeps a data row), as .NET cancels its new row.
         If e.KeyCode = Keys.Escape AndAlso IsCurrentCellInEditMode Then
-            [Select]()
-            ' The new row's edit cancelled, Mono shows the new row again and makes it current, but fails where it was
-            ' the grid's only row: its current cell is gone with the row. The cell is made current again.
-            Dim intColumn As Integer = CurrentCellAddress.X
-            Try
-                CancelEdit()
-            Catch ex As NullReferenceException When CurrentCell Is Nothing
-                CurrentCell = Rows(NewRowIndex).Cells(intColumn)
-            End Try
+            CancelCellEdit()
             Return True
         ElseIf e.KeyCode = Keys.Escape AndAlso TypeOf CurrentRow?.DataBoundItem Is DataRowView Then
             Dim drv As DataRowView = DirectCast(CurrentRow.DataBoundItem, DataRowView)
@@ -42,6 +34,19 @@ Public Class DataGridViewEX
         End If
         Return MyBase.ProcessDataGridViewKey(e)
     End Function
+
+    ' The edit is cancelled, the grid made the active control first.
+    Private Sub CancelCellEdit()
+        [Select]()
+        ' The new row's edit cancelled, Mono shows the new row again and makes it current, but fails where it was the
+        ' grid's only row: its current cell is gone with the row. The cell is made current again.
+        Dim intColumn As Integer = CurrentCellAddress.X
+        Try
+            CancelEdit()
+        Catch ex As NullReferenceException When CurrentCell Is Nothing
+            CurrentCell = Rows(NewRowIndex).Cells(intColumn)
+        End Try
+    End Sub
 
     ' Mono begins the edit on each message of a key (down, character, up), the later ones also while the message box
     ' of CellBeginEdit is open: the key asks CellBeginEdit once.
@@ -94,7 +99,12 @@ Public Class DataGridViewEX
             MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex - 2, setAnchorCellAddress, False, throughMouseClick)
             Return False
         End If
-        If Not blnAdding AndAlso rowIndex >= 0 AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then Return False
+        If Not blnAdding AndAlso rowIndex >= 0 AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex Then
+            If Not ValidateCurrentRow() Then Return False
+            ' The new row left, its data row dropped, Mono's current cell may have gone to the cell clicked: a click
+            ' there would begin its edit.
+            If CurrentCellAddress = New Point(columnIndex, rowIndex) Then Return True
+        End If
         Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
     End Function
 
@@ -121,6 +131,8 @@ Public Class DataGridViewEX
     ' A click ends the edit in Mono's grid first (a refused one stops it here); on a row header it makes its row the
     ' current one, as in .NET (the row-delete command reads it): Mono's grid only selects the row.
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        ' An edit of the new row with nothing typed is cancelled: Mono's EndEdit would make the new row a row typed in.
+        If IsCurrentCellInEditMode AndAlso CurrentRow.IsNewRow AndAlso Not IsCurrentCellDirty Then CancelCellEdit()
         If CommitRefused() Then Return
         Dim hit As HitTestInfo = HitTest(e.X, e.Y)
         If e.Button = MouseButtons.Left AndAlso hit.Type = DataGridViewHitTestType.RowHeader AndAlso hit.RowIndex <> CurrentCellAddress.Y Then

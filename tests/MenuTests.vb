@@ -418,11 +418,16 @@ Public Class MenuTests
             Assert.Equal(4, dgv.Rows.Count)
             Assert.Equal(New Point(dgv.Columns("登録日時").Index, 3), dgv.CurrentCellAddress)
 
-            ' From the new row into a saved row's cell and out again: no edit, the row not written.
+            ' The new row's cell clicked twice (its edit begun, nothing typed), then the cell above it and another row:
+            ' no edit, no message, the row not written.
             Dim strStamp As String() = Rows("SELECT 登録日時 FROM グループマスタ")
             Threading.Thread.Sleep(1000)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 3))
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 3))
+            Assert.True(dgv.IsCurrentCellInEditMode)
             LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 2))
             Assert.False(dgv.IsCurrentCellInEditMode)
+            Assert.Equal(4, dgv.Rows.Count)
             LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 0))
             Assert.Equal(strStamp, Rows("SELECT 登録日時 FROM グループマスタ"))
 
