@@ -132,8 +132,10 @@ Public Class PrintTests
     Private Function WaitForPdf(ByVal strFolder As String, ByVal strBefore As String(), ByVal strText As String) As String
         Dim sw As Stopwatch = Stopwatch.StartNew()
         Do
-            Dim strFile As String = If(Directory.Exists(strFolder), Directory.GetFiles(strFolder, "*.pdf").Except(strBefore).FirstOrDefault(Function(f) PdfText(f).Contains("</doc>") AndAlso PdfText(f).Contains(strText)), Nothing)
-            If strFile IsNot Nothing Then Return strFile
+            For Each strFile As String In If(Directory.Exists(strFolder), Directory.GetFiles(strFolder, "*.pdf").Except(strBefore), {})
+                Dim strPdf As String = PdfText(strFile)
+                If strPdf.Contains("</doc>") AndAlso strPdf.Contains(strText) Then Return strFile
+            Next
             Assert.True(sw.Elapsed.TotalSeconds < 60, "no PDF with the text " & strText & " in " & strFolder)
             Threading.Thread.Sleep(500)
         Loop
