@@ -92,8 +92,14 @@ Public Class DataGridViewEX
         If CommitRefused() Then Return False
         ' The current row's data is deleted (Mono moves the current cell off the row before the row leaves): the row
         ' is not validated, and the cell goes to the row before rather than into the new row, where Mono would add a
-        ' data row, as .NET's current row does.
+        ' data row, as .NET's current row does. The row after it is entered once the row is gone (OnRowsRemoved), as
+        ' in .NET: entered before, it would read the data of the row after it, and the cell keep its old index.
         If rowIndex >= 0 AndAlso DataSource IsNot Nothing AndAlso Rows.Count - If(AllowUserToAddRows, 1, 0) > BindingContext(DataSource, DataMember).Count Then
+            If rowIndex = CurrentCellAddress.Y + 1 AndAlso rowIndex <> NewRowIndex Then
+                intColumnAfterDelete = columnIndex
+                MyBase.SetCurrentCellAddressCore(-1, -1, setAnchorCellAddress, False, throughMouseClick)
+                Return False
+            End If
             If rowIndex <> NewRowIndex Then Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, False, throughMouseClick)
             If rowIndex < 2 Then columnIndex = -1
             MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex - 2, setAnchorCellAddress, False, throughMouseClick)
@@ -107,6 +113,13 @@ Public Class DataGridViewEX
         End If
         Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
     End Function
+
+    Private intColumnAfterDelete As Integer = -1
+    Protected Overrides Sub OnRowsRemoved(ByVal e As DataGridViewRowsRemovedEventArgs)
+        MyBase.OnRowsRemoved(e)
+        If intColumnAfterDelete >= 0 Then CurrentCell = Rows(BindingContext(DataSource, DataMember).Position).Cells(intColumnAfterDelete)
+        intColumnAfterDelete = -1
+    End Sub
 
     ' A refused edit keeps its cell here, the edit box holding the focus: Mono's EndEdit would commit the data
     ' source's current row all the same, and a row being added would then show twice.

@@ -238,18 +238,30 @@ Public Class MenuTests
     End Sub
 
     <Fact>
-    Public Sub ContextMenu_Database_DeleteRow()
-        Using frm As frmMain = OpenWithData()
-            GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('田中三郎', 'ﾀﾅｶｻﾌﾞﾛｳ', #1995/03/03#, 1, 1, #2020/01/01#, 0)")
+    Public Sub ContextMenu_Database_DeleteRow_RowAfterItCurrentWithItsEvents_NameTypedInTheNewRowAdded()
+        Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
+            For Each strName As String In {"田中三郎", "中村四郎"}
+                GetValuefromSQL("INSERT INTO 選手マスタ (氏名, ﾌﾘｶﾞﾅ, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES ('" & strName & "', 'ﾀﾅｶｻﾌﾞﾛｳ', #1995/03/03#, 1, 1, #2020/01/01#, 0)")
+            Next
+            GetValuefromSQL("INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (5, 3, #2020/01/01#, 0)")
             frm.tscbSelectView.SelectedIndex = 5
             frm.lbDatabaseTable.SelectedItem = "選手"
             Dim dgv As DataGridViewEX = frm.dgvDatabase
+            ' Athlete 4 deleted: athlete 5 after it becomes the current row, its event ticked beside it.
             RightClick(dgv, CellPoint(dgv, -1, Array.IndexOf(Shown(dgv, "選手ID"), 4)))
-            Using answers As New ModalAnswers
-                frm.cmsRowDelete.PerformClick()
-            End Using
-            Assert.Equal({1, 2, 3}, Shown(dgv, "選手ID"))
+            frm.cmsRowDelete.PerformClick()
+            Assert.Equal({1, 2, 3, 5}, Shown(dgv, "選手ID"))
             Assert.Equal(0, Count("SELECT COUNT(*) FROM 選手マスタ WHERE 選手ID = 4"))
+            Assert.Equal(5, dgv.CurrentRow.Cells("選手ID").Value)
+            Assert.Equal({3}, DirectCast(frm.dgvDatabaseView.DataSource, DataTable).Rows.Cast(Of DataRow).Where(Function(dr) CBool(dr("チェック"))).Select(Function(dr) CInt(dr("競技ID"))))
+
+            ' A name typed into the new row, clicked, is a row of its own: athlete 5 stays as it was.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("氏名").Index, dgv.NewRowIndex))
+            TypeInto(dgv, dgv.NewRowIndex, "氏名", "小田九郎")
+            PressKey(dgv, Keys.Enter)
+            Assert.Equal({"中村四郎", "小田九郎"}, dgv.Rows.Cast(Of DataGridViewRow).Skip(3).Take(2).Select(Function(r) r.Cells("氏名").Value))
+            Assert.Equal({"5|中村四郎|2020/01/01 0:00:00"}, Rows("SELECT 選手ID, 氏名, 登録日時 FROM 選手マスタ WHERE 選手ID > 3"))
+            Assert.Equal(1, answers.Messages.Count)
         End Using
     End Sub
 
