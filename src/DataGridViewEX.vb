@@ -13,6 +13,13 @@ Public Class DataGridViewEX
 
     ' Mono brings Enter here both while a cell is edited and while it is not.
     Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
+        ' Tab from the last shown column: Mono goes on to the hidden columns after it, where no cell can be current, and
+        ' drops the edit with the current cell; .NET goes on to the first shown cell of the next row.
+        Dim colsShown = Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex)
+        If (e.KeyCode = Keys.Tab OrElse (Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter)) AndAlso Not e.Shift AndAlso CurrentCell IsNot Nothing AndAlso CurrentCell.OwningColumn Is colsShown.Last AndAlso CurrentCellAddress.Y < Rows.Count - 1 Then
+            CurrentCell = Rows(CurrentCellAddress.Y + 1).Cells(colsShown.First.Index)
+            Return True
+        End If
         If Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter Then Return ProcessTabKey(e.KeyData)
         ' Delete: Mono removes the selected rows without UserDeletingRow, by which the views delete (or keep) them.
         If e.KeyCode = Keys.Delete AndAlso AllowUserToDeleteRows AndAlso Not IsCurrentCellInEditMode Then
@@ -273,12 +280,17 @@ Public Class DataGridViewEX
 
     ' A cleared data source takes its combo columns along (code-added columns stay otherwise), so the
     ' next source binds its strName & "ID" column again and gets a combo of its own.
+    ' Mono's grid scrolls past the widths of its hidden columns too, and keeps the first column it shows when its
+    ' columns go, which its painting then reads: a grid bound anew starts unscrolled.
     Protected Overrides Sub OnDataSourceChanged(ByVal e As EventArgs)
         If DataSource Is Nothing Then
             For Each col As DataGridViewColumn In Columns.Cast(Of DataGridViewColumn)().Where(Function(c) TypeOf c.CellTemplate Is MasterComboBoxCell).ToList()
                 Columns.Remove(col)
             Next
         End If
+        HorizontalScrollBar.Value = 0
+        HorizontalScrollingOffset = 0
+        GetType(DataGridView).GetField("first_col_index", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.SetValue(Me, 0)
         MyBase.OnDataSourceChanged(e)
     End Sub
 

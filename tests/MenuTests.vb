@@ -13,6 +13,7 @@ Public Class MenuTests
     Private Const WM_RBUTTONDOWN As Integer = &H204
     Private Const WM_RBUTTONUP As Integer = &H205
     Private Const WM_CONTEXTMENU As Integer = &H7B
+    Private Const WM_PAINT As Integer = &HF
 
     ''' <summary>
     ''' frmMain at its first start, then on a database of its own (other test runs share the home folder), with two
@@ -369,6 +370,34 @@ Public Class MenuTests
             frm.cmsRowDelete.PerformClick()
             Assert.Equal(0, Count("SELECT COUNT(*) FROM 記録DB WHERE 選手ID = 1"))
             Assert.Empty(Shown(dgv, "大会ID"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Grid_Indivisual_EnterInALapAndInTheLastShownEvent_EditsSaved_TheLapGridEmptiedStillPaints()
+        Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
+            Add1500mWithLaps()
+            GetValuefromSQL("INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (2, 5, #2020/01/01#, 0)")
+            frm.tscbSelectView.SelectedIndex = 1
+            ViewItem(frm, "1500m").PerformClick()
+            Dim dgv As DataGridViewEX = frm.dgvIndivisual
+            Dim dgvLap As DataGridViewEX = frm.dgvIndivisualLap
+            ' The 400 split typed and left by Enter, then the meet's date clicked, which empties the lap grid; twice.
+            For Each strSplit As String In {"10550", "10450"}
+                LeftClick(dgv, CellPoint(dgv, dgv.Columns("5").Index, 0))
+                LeftClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("400").Index, 0))
+                TypeInto(dgvLap, 0, "400", strSplit)
+                PressKey(dgvLap, Keys.Enter)
+                LeftClick(dgv, CellPoint(dgv, dgv.Columns("日付").Index, 0))
+                SendMessage(dgvLap, WM_PAINT, IntPtr.Zero, IntPtr.Zero)
+            Next
+            ' 1500m, the last shown column before the hidden events, typed in the second meet's row and left by Enter.
+            TypeInto(dgv, 1, "5", "41000")
+            PressKey(dgv, Keys.Enter)
+            Assert.Equal(New Point(dgv.Columns("大会").Index, 2), dgv.CurrentCellAddress)
+            Assert.Equal({"104.5"}, Rows("SELECT ラップタイム FROM ラップタイムDB WHERE 距離 = 400"))
+            Assert.Equal({"410"}, Rows("SELECT 記録 FROM 記録DB WHERE 大会ID = 2 AND 競技ID = 5"))
+            Assert.Empty(answers.Messages)
         End Using
     End Sub
 
