@@ -42,17 +42,19 @@ Public Class DataGridViewEX
         Return MyBase.ProcessDataGridViewKey(e)
     End Function
 
-    ' The edit is cancelled, the grid made the active control first.
+    ' The edit is cancelled, the grid made the active control first, and CellEndEdit raised, as .NET raises it (Mono
+    ' does not).
     Private Sub CancelCellEdit()
         [Select]()
         ' The new row's edit cancelled, Mono shows the new row again and makes it current, but fails where it was the
         ' grid's only row: its current cell is gone with the row. The cell is made current again.
-        Dim intColumn As Integer = CurrentCellAddress.X
+        Dim args As New DataGridViewCellEventArgs(CurrentCellAddress.X, CurrentCellAddress.Y)
         Try
             CancelEdit()
         Catch ex As NullReferenceException When CurrentCell Is Nothing
-            CurrentCell = Rows(NewRowIndex).Cells(intColumn)
+            CurrentCell = Rows(NewRowIndex).Cells(args.ColumnIndex)
         End Try
+        MyBase.OnCellEndEdit(args)
     End Sub
 
     ' Mono begins the edit on each message of a key (down, character, up), the later ones also while the message box
@@ -312,8 +314,10 @@ Public Class DataGridViewEX
             Return formattedValue
         End Function
 
-        ' The edit box's text is read now: CellValidating may have replaced it.
+        ' The edit box's text is read now: CellValidating may have replaced it. Mono's CommitEdit sets an edit left as
+        ' it was too, which marks the data row changed (saved again with a new 登録日時); .NET sets no such edit.
         Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+            If IsInEditMode AndAlso Not DirectCast(DataGridView, DataGridViewEX).IsCurrentCellDirty Then Return True
             If IsInEditMode Then
                 Dim args As New DataGridViewCellParsingEventArgs(rowIndex, ColumnIndex, EditedFormattedValue, ValueType, InheritedStyle)
                 DirectCast(DataGridView, DataGridViewEX).OnCellParsing(args)
@@ -348,6 +352,7 @@ Public Class DataGridViewEX
         End Function
 
         Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+            If IsInEditMode AndAlso Not DirectCast(DataGridView, DataGridViewEX).IsCurrentCellDirty Then Return True
             If IsInEditMode Then value = Lookup(DisplayMember, EditedFormattedValue, ValueMember)
             Return MyBase.SetValue(rowIndex, value)
         End Function

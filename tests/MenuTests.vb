@@ -470,6 +470,10 @@ Public Class MenuTests
             Assert.False(dgv.IsCurrentCellInEditMode)
             Assert.Equal(4, dgv.Rows.Count)
             LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 0))
+            ' So is a saved row whose cell is clicked twice, its edit begun with nothing typed, then left.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 0))
+            Assert.True(dgv.IsCurrentCellInEditMode)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 1))
             Assert.Equal(strStamp, Rows("SELECT 登録日時 FROM グループマスタ"))
 
             ' The next group, typed into the new row and left by a click on another row, is saved once too.
@@ -527,12 +531,14 @@ Public Class MenuTests
             Assert.Equal({"エラー: レース情報が入力されていません。入力後、記録の入力を行ってください。"}, answers.Messages)
             Assert.False(dgvLap.IsCurrentCellInEditMode)
 
-            ' A race picked, then Escape twice and the record grid clicked: no lap saved.
+            ' A race picked, then Escape twice, which clears the status bar's 「ESCキーでキャンセル」, and the record grid clicked:
+            ' no lap saved.
             LeftClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("レース").Index, dgvLap.NewRowIndex))
             TypeInto(dgvLap, dgvLap.NewRowIndex, "レース", "決勝")
             PressKey(dgvLap, Keys.Escape)
             PressKey(dgvLap, Keys.Escape)
             Assert.True(dgvLap.CurrentRow.IsNewRow)
+            Assert.Equal("", frm.tsStatusLabel.Text)
             LeftClick(frm.dgvIndivisual, CellPoint(frm.dgvIndivisual, frm.dgvIndivisual.Columns("5").Index, 0))
             Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB"))
         End Using
