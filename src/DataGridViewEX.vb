@@ -15,9 +15,8 @@ Public Class DataGridViewEX
     Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
         ' Tab from the last shown column: Mono goes on to the hidden columns after it, where no cell can be current, and
         ' drops the edit with the current cell; .NET goes on to the first shown cell of the next row.
-        Dim colsShown = Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex)
-        If (e.KeyCode = Keys.Tab OrElse (Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter)) AndAlso Not e.Shift AndAlso CurrentCell IsNot Nothing AndAlso CurrentCell.OwningColumn Is colsShown.Last AndAlso CurrentCellAddress.Y < Rows.Count - 1 Then
-            CurrentCell = Rows(CurrentCellAddress.Y + 1).Cells(colsShown.First.Index)
+        If (e.KeyCode = Keys.Tab OrElse (Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter)) AndAlso Not e.Shift AndAlso CurrentCell IsNot Nothing AndAlso CurrentCell.OwningColumn Is ShownColumns().Last AndAlso CurrentCellAddress.Y < Rows.Count - 1 Then
+            CurrentCell = Rows(CurrentCellAddress.Y + 1).Cells(ShownColumns().First.Index)
             Return True
         End If
         If Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter Then Return ProcessTabKey(e.KeyData)
@@ -40,6 +39,11 @@ Public Class DataGridViewEX
             If Not CurrentRow.IsNewRow AndAlso (drv.IsNew OrElse drv.Row.RowState = DataRowState.Added) Then drv.Delete()
         End If
         Return MyBase.ProcessDataGridViewKey(e)
+    End Function
+
+    ' The shown columns, in the order they are shown.
+    Private Function ShownColumns() As IEnumerable(Of DataGridViewColumn)
+        Return Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex)
     End Function
 
     ' The edit is cancelled, the grid made the active control first, and CellEndEdit raised, as .NET raises it (Mono
@@ -158,7 +162,7 @@ Public Class DataGridViewEX
         If CommitRefused() Then Return
         Dim hit As HitTestInfo = HitTest(e.X, e.Y)
         If e.Button = MouseButtons.Left AndAlso hit.Type = DataGridViewHitTestType.RowHeader AndAlso hit.RowIndex <> CurrentCellAddress.Y Then
-            SetCurrentCellAddressCore(Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).First.Index, hit.RowIndex, False, True, False)
+            SetCurrentCellAddressCore(ShownColumns().First.Index, hit.RowIndex, False, True, False)
         End If
         MyBase.OnMouseDown(e)
     End Sub
