@@ -20,6 +20,12 @@ Public Class DataGridViewEX
             Return True
         End If
         If Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter Then Return ProcessTabKey(e.KeyData)
+        ' Home, End, and Right in the last shown column: Mono goes by the display order of all the columns to a hidden one
+        ' and leaves no cell current; .NET goes to the row's first or last shown cell.
+        If CurrentCell IsNot Nothing AndAlso Not e.Control AndAlso (e.KeyCode = Keys.Home OrElse e.KeyCode = Keys.End OrElse (e.KeyCode = Keys.Right AndAlso CurrentCell.OwningColumn Is ShownColumns().Last)) Then
+            CurrentCell = Rows(CurrentCellAddress.Y).Cells(If(e.KeyCode = Keys.Home, ShownColumns().First, ShownColumns().Last).Index)
+            Return True
+        End If
         ' Delete: Mono removes the selected rows without UserDeletingRow, by which the views delete (or keep) them.
         If e.KeyCode = Keys.Delete AndAlso AllowUserToDeleteRows AndAlso Not IsCurrentCellInEditMode Then
             For Each row As DataGridViewRow In SelectedRows.Cast(Of DataGridViewRow).ToList
@@ -124,7 +130,13 @@ Public Class DataGridViewEX
             ' there would begin its edit.
             If CurrentCellAddress = New Point(columnIndex, rowIndex) Then Return True
         End If
-        Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+        ' A move along the new row, nothing typed: Mono would drop the row's data row first and then enter the cell it
+        ' had taken from the dropped row; .NET keeps the row, as it is kept here.
+        Dim fldNewRowEditing As Reflection.FieldInfo = GetType(DataGridView).GetField("new_row_editing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim blnAlongNewRow As Boolean = rowIndex = CurrentCellAddress.Y AndAlso CurrentRow IsNot Nothing AndAlso CurrentRow.IsNewRow AndAlso Not IsCurrentCellInEditMode AndAlso CBool(fldNewRowEditing.GetValue(Me))
+        If blnAlongNewRow Then fldNewRowEditing.SetValue(Me, False)
+        SetCurrentCellAddressCore = MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+        If blnAlongNewRow Then fldNewRowEditing.SetValue(Me, True)
     End Function
 
     Private intColumnAfterDelete As Integer = -1
@@ -157,6 +169,9 @@ Public Class DataGridViewEX
     ' A click ends the edit in Mono's grid first (a refused one stops it here); on a row header it makes its row the
     ' current one, as in .NET (the row-delete command reads it): Mono's grid only selects the row.
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        ' A right-click leaves the current cell and its edit as they are, as in .NET (the context menu makes the clicked
+        ' cell current where it is not selected): Mono's would begin an edit on the current cell.
+        If e.Button = MouseButtons.Right Then Return
         ' An edit of the new row with nothing typed is cancelled: Mono's EndEdit would make the new row a row typed in.
         If IsCurrentCellInEditMode AndAlso CurrentRow.IsNewRow AndAlso Not IsCurrentCellDirty Then CancelCellEdit()
         If CommitRefused() Then Return

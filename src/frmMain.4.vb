@@ -201,8 +201,6 @@ Partial Public Class frmMain
     Private Sub cmsGraphColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim btn As ToolStripMenuItem = DirectCast(sender, ToolStripMenuItem)
         ' The cell stores the colour name. The graph is redrawn at once so it uses the new colour.
-        ' Mono begins an edit on a right-click on the current cell: it is ended first, or its text comes back.
-        Me.dgvGraphName.EndEdit()
         Me.dgvGraphName.CurrentCell.Value = btn.Text
         Me.picGraphView.Refresh()
     End Sub

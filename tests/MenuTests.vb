@@ -64,9 +64,14 @@ Public Class MenuTests
         Application.DoEvents()
     End Sub
 
-    ''' <summary>A right-click at pt: the pointer goes there (cmsMenu_Opening hit-tests it) and the control opens its menu.</summary>
+    ''' <summary>
+    ''' A right-click at pt: the pointer goes there (cmsMenu_Opening hit-tests it), the button is pressed and released
+    ''' there, and the control opens its menu.
+    ''' </summary>
     Private Shared Sub RightClick(ByVal ctl As Control, ByVal pt As Point)
         Cursor.Position = ctl.PointToScreen(pt)
+        SendMouse(ctl, WM_RBUTTONDOWN, pt)
+        SendMouse(ctl, WM_RBUTTONUP, pt)
         SendMouse(ctl, WM_CONTEXTMENU, ctl.PointToScreen(pt))
         Application.DoEvents()
     End Sub
@@ -173,7 +178,7 @@ Public Class MenuTests
             RightClick(dgv, CellPoint(dgv, dgv.Columns("氏名").Index, 1))
             Assert.True(frm.cmsCopy.Visible)
             frm.cmsCopy.PerformClick()
-            Assert.Equal("鈴木花子", Clipboard.GetText())
+            Assert.Equal(dgv.Rows(1).Cells("氏名").Value, Clipboard.GetText())
         End Using
     End Sub
 
@@ -197,7 +202,9 @@ Public Class MenuTests
             frm.tscbSelectView.SelectedIndex = 1
             Dim dgv As DataGridViewEX = frm.dgvIndivisual
             ViewItem(frm, "100m").PerformClick()
-            ' Row 0 is meet 1 (11.5), row 1 meet 2 (11.2). Clear empties the cell and deletes its record.
+            ' Row 0 is meet 1 (11.5), row 1 meet 2 (11.2). Clear on the cell clicked before empties it and deletes its
+            ' record.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("1").Index, 0))
             RightClick(dgv, CellPoint(dgv, dgv.Columns("1").Index, 0))
             Assert.True(frm.cmsClear.Visible)
             frm.cmsClear.PerformClick()
@@ -218,23 +225,26 @@ Public Class MenuTests
     Public Sub ContextMenu_Laps_ClearSplitAndDeleteRace()
         Using frm As frmMain = OpenWithData()
             Add1500mWithLaps()
+            GetValuefromSQL("INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 登録日時, 登録者ID) VALUES (5, 2, 800, 210, #2020/05/01#, 0)")
             frm.tscbSelectView.SelectedIndex = 1
             ViewItem(frm, "1500m").PerformClick()
             LeftClick(frm.dgvIndivisual, CellPoint(frm.dgvIndivisual, frm.dgvIndivisual.Columns("5").Index, 0))
             Dim dgvLap As DataGridViewEX = frm.dgvIndivisualLap
             Assert.Equal(CSng(214), dgvLap.Rows(0).Cells("800").Value)
 
+            ' Clear on the cell clicked before: the split of that race only.
+            LeftClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("800").Index, 0))
             RightClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("800").Index, 0))
             frm.cmsClear.PerformClick()
             Assert.Equal(DBNull.Value, dgvLap.Rows(0).Cells("800").Value)
-            Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB WHERE 距離 = 800"))
+            Assert.Equal({"2"}, Rows("SELECT レースID FROM ラップタイムDB WHERE 距離 = 800"))
 
             RightClick(dgvLap, CellPoint(dgvLap, -1, 0))
             Using answers As New ModalAnswers
                 frm.cmsRowDelete.PerformClick()
             End Using
-            Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB"))
-            Assert.Empty(Shown(dgvLap, "記録ID"))
+            Assert.Equal({"2"}, Rows("SELECT レースID FROM ラップタイムDB"))
+            Assert.Equal({5}, Shown(dgvLap, "記録ID"))
         End Using
     End Sub
 
@@ -337,12 +347,8 @@ Public Class MenuTests
             tsmi.PerformClick()
             Assert.Equal(Settings.Instance.GraphColor(2).Name, dgv.Rows(0).Cells("色").Value)
 
-            ' Again on that cell, now the current one, with the right button pressed there (Mono begins an edit): the
-            ' colour picked stays once the current cell moves on.
-            Dim pt As Point = CellPoint(dgv, dgv.Columns("色").Index, 0)
-            SendMouse(dgv, WM_RBUTTONDOWN, pt)
-            SendMouse(dgv, WM_RBUTTONUP, pt)
-            RightClick(dgv, pt)
+            ' Again on that cell, now the current one: the colour picked stays once the current cell moves on.
+            RightClick(dgv, CellPoint(dgv, dgv.Columns("色").Index, 0))
             frm.cmsMenu.Items("cmsGraphColor3").PerformClick()
             LeftClick(dgv, CellPoint(dgv, dgv.Columns("氏名").Index, 0))
             Assert.Equal(Settings.Instance.GraphColor(3).Name, dgv.Rows(0).Cells("色").Value)
@@ -483,6 +489,48 @@ Public Class MenuTests
             LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 0))
             Assert.Equal({"一般", "高校", "陸上部", "駅伝部"}, Rows("SELECT グループ FROM グループマスタ ORDER BY グループID"))
             Assert.Empty(answers.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Grid_Database_UntouchedNewRowClickedAlongAndTabbed_NothingWritten_NameTypedThereAdded()
+        Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
+            frm.tscbSelectView.SelectedIndex = 5
+            frm.lbDatabaseTable.SelectedItem = "グループ"
+            Dim dgv As DataGridViewEX = frm.dgvDatabase
+            ' A saved row clicked, then two cells of the new row one after the other, then Tab, nothing typed.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 0))
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, dgv.NewRowIndex))
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("登録日時").Index, dgv.NewRowIndex))
+            Assert.Equal(New Point(dgv.Columns("登録日時").Index, 2), dgv.CurrentCellAddress)
+            PressKey(dgv, Keys.Tab)
+            Assert.Equal(2, dgv.CurrentCellAddress.Y)
+            Assert.Equal(2, Count("SELECT COUNT(*) FROM グループマスタ"))
+
+            ' A name typed there then, and Enter: one group added.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, dgv.NewRowIndex))
+            TypeInto(dgv, dgv.NewRowIndex, "グループ", "陸上部")
+            PressKey(dgv, Keys.Enter)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("グループ").Index, 0))
+            Assert.Equal({"一般", "高校", "陸上部"}, Rows("SELECT グループ FROM グループマスタ ORDER BY グループID"))
+            Assert.Empty(answers.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Grid_Indivisual_HomeEndAndRightInTheLastShownColumn_KeepAShownCellCurrent()
+        Using frm As frmMain = OpenWithData()
+            frm.tscbSelectView.SelectedIndex = 1
+            Dim dgv As DataGridViewEX = frm.dgvIndivisual
+            ViewItem(frm, "1500m").PerformClick()
+            ' 1500m is the last shown column, before the hidden events.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("1").Index, 0))
+            PressKey(dgv, Keys.End)
+            Assert.Equal(New Point(dgv.Columns("5").Index, 0), dgv.CurrentCellAddress)
+            PressKey(dgv, Keys.Right)
+            Assert.Equal(New Point(dgv.Columns("5").Index, 0), dgv.CurrentCellAddress)
+            PressKey(dgv, Keys.Home)
+            Assert.Equal(New Point(dgv.Columns("大会").Index, 0), dgv.CurrentCellAddress)
         End Using
     End Sub
 
