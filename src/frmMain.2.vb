@@ -11,6 +11,9 @@ Partial Public Class frmMain
 
         ' この呼び出しは、Windows フォーム デザイナで必要です。
         InitializeComponent()
+        ' Mono sizes the status bar by its label, to no height while the label is empty, so the views above it moved
+        ' with each message (a click then hit the row below): it keeps its designed height, 22, as in .NET.
+        ssStatus.MinimumSize = New Size(0, 22)
 
         '状態設定
         With dgvBesttime

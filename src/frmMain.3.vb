@@ -255,8 +255,8 @@ Partial Public Class frmMain
         Clipboard.SetDataObject(dgvData.GetClipboardContent)
         ' Replaces the clipboard contents with only their plain-text form, so a paste gives
         ' tab-separated text rather than the grid's other clipboard formats. The Unicode form keeps
-        ' Japanese text (Mono hands the 8-bit Text form back as "?").
-        Clipboard.SetDataObject(Clipboard.GetData(DataFormats.UnicodeText))
+        ' Japanese text (Mono hands the 8-bit Text form back as "?"); an empty cell's is empty (Mono hands back Nothing).
+        Clipboard.SetDataObject(If(Clipboard.GetData(DataFormats.UnicodeText), ""))
     End Sub
 
     'データクリア

@@ -179,6 +179,10 @@ Public Class MenuTests
             Assert.True(frm.cmsCopy.Visible)
             frm.cmsCopy.PerformClick()
             Assert.Equal(dgv.Rows(1).Cells("氏名").Value, Clipboard.GetText())
+            ' An empty cell copied empties the clipboard.
+            RightClick(dgv, CellPoint(dgv, dgv.Columns("2").Index, 1))
+            frm.cmsCopy.PerformClick()
+            Assert.Equal("", Clipboard.GetText())
         End Using
     End Sub
 
@@ -579,10 +583,12 @@ Public Class MenuTests
             Assert.Equal({"エラー: レース情報が入力されていません。入力後、記録の入力を行ってください。"}, answers.Messages)
             Assert.False(dgvLap.IsCurrentCellInEditMode)
 
-            ' A race picked, then Escape twice, which clears the status bar's 「ESCキーでキャンセル」, and the record grid clicked:
-            ' no lap saved.
+            ' A race picked, its edit putting 「ESCキーでキャンセル」 in the status bar, which moves nothing under the pointer; then
+            ' Escape twice, which clears it, and the record grid clicked: no lap saved.
             LeftClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("レース").Index, dgvLap.NewRowIndex))
+            Dim ptLap As Point = dgvLap.PointToScreen(Point.Empty)
             TypeInto(dgvLap, dgvLap.NewRowIndex, "レース", "決勝")
+            Assert.Equal(ptLap, dgvLap.PointToScreen(Point.Empty))
             PressKey(dgvLap, Keys.Escape)
             PressKey(dgvLap, Keys.Escape)
             Assert.True(dgvLap.CurrentRow.IsNewRow)
