@@ -20,10 +20,13 @@ Public Class DataGridViewEX
             Return True
         End If
         If Not CellMoveVertical AndAlso e.KeyCode = Keys.Enter Then Return ProcessTabKey(e.KeyData)
-        ' Home, End, and Right in the last shown column: Mono goes by the display order of all the columns to a hidden one
-        ' and leaves no cell current; .NET goes to the row's first or last shown cell.
-        If CurrentCell IsNot Nothing AndAlso Not e.Control AndAlso (e.KeyCode = Keys.Home OrElse e.KeyCode = Keys.End OrElse (e.KeyCode = Keys.Right AndAlso CurrentCell.OwningColumn Is ShownColumns().Last)) Then
-            CurrentCell = Rows(CurrentCellAddress.Y).Cells(If(e.KeyCode = Keys.Home, ShownColumns().First, ShownColumns().Last).Index)
+        ' Home, End, Left and Right: Mono goes by the display order of all the columns to a hidden one, and then leaves no
+        ' cell current or stays; .NET goes to the row's first, last, previous or next shown cell.
+        If CurrentCell IsNot Nothing AndAlso Not e.Control AndAlso {Keys.Home, Keys.End, Keys.Left, Keys.Right}.Contains(e.KeyCode) Then
+            Dim lstShown As List(Of DataGridViewColumn) = ShownColumns().ToList
+            Dim intShown As Integer = lstShown.IndexOf(CurrentCell.OwningColumn) + If(e.KeyCode = Keys.Left, -1, 1)
+            If e.KeyCode = Keys.Home Then intShown = 0 Else If e.KeyCode = Keys.End Then intShown = lstShown.Count - 1
+            CurrentCell = Rows(CurrentCellAddress.Y).Cells(lstShown(Math.Max(0, Math.Min(intShown, lstShown.Count - 1))).Index)
             Return True
         End If
         ' Delete: Mono removes the selected rows without UserDeletingRow, by which the views delete (or keep) them.

@@ -522,7 +522,7 @@ Public Class MenuTests
     End Sub
 
     <Fact>
-    Public Sub Grid_Indivisual_HomeEndAndRightInTheLastShownColumn_KeepAShownCellCurrent()
+    Public Sub Grid_HomeEndRightAndLeftPastHiddenColumns_KeepAShownCellCurrent()
         Using frm As frmMain = OpenWithData()
             frm.tscbSelectView.SelectedIndex = 1
             Dim dgv As DataGridViewEX = frm.dgvIndivisual
@@ -535,6 +535,13 @@ Public Class MenuTests
             Assert.Equal(New Point(dgv.Columns("5").Index, 0), dgv.CurrentCellAddress)
             PressKey(dgv, Keys.Home)
             Assert.Equal(New Point(dgv.Columns("大会").Index, 0), dgv.CurrentCellAddress)
+
+            ' The 大会 table: the hidden 会場ID stands between 日付 and 会場.
+            frm.tscbSelectView.SelectedIndex = 5
+            frm.lbDatabaseTable.SelectedItem = "大会"
+            LeftClick(frm.dgvDatabase, CellPoint(frm.dgvDatabase, frm.dgvDatabase.Columns("会場").Index, 0))
+            PressKey(frm.dgvDatabase, Keys.Left)
+            Assert.Equal(New Point(frm.dgvDatabase.Columns("日付").Index, 0), frm.dgvDatabase.CurrentCellAddress)
         End Using
     End Sub
 
