@@ -312,10 +312,23 @@ Public Class DataGridViewEX
                 Columns.Remove(col)
             Next
         End If
+        Unscroll()
+        MyBase.OnDataSourceChanged(e)
+    End Sub
+
+    Private Sub Unscroll()
         HorizontalScrollBar.Value = 0
         HorizontalScrollingOffset = 0
         GetType(DataGridView).GetField("first_col_index", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.SetValue(Me, 0)
-        MyBase.OnDataSourceChanged(e)
+    End Sub
+
+    ' A grid grown wide enough for all its columns (the event panel beside it closed) loses its scroll bar in Mono's
+    ' painting but stays scrolled, the columns scrolled past out of reach: it goes back to its first column, as in .NET.
+    Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+        MyBase.OnPaint(e)
+        If HorizontalScrollBar.Visible OrElse HorizontalScrollingOffset = 0 Then Return
+        Unscroll()
+        Invalidate()
     End Sub
 
     ''' <summary>The column shown at display position i.</summary>

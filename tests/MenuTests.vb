@@ -546,6 +546,23 @@ Public Class MenuTests
     End Sub
 
     <Fact>
+    Public Sub Grid_Database_ScrolledByEnd_GrownAsTheEventPanelCloses_ShowsItsFirstColumnsAgain()
+        Using frm As frmMain = OpenWithData()
+            frm.tscbSelectView.SelectedIndex = 5
+            frm.lbDatabaseTable.SelectedItem = "大会"
+            Dim dgv As DataGridViewEX = frm.dgvDatabase
+            Dim intFirstX As Integer = dgv.GetCellDisplayRectangle(dgv.Columns("大会").Index, 0, False).X
+            ' End scrolls the grid beside the event panel to 登録者; the new row clicked closes the panel.
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("大会").Index, 0))
+            PressKey(dgv, Keys.End)
+            LeftClick(dgv, CellPoint(dgv, dgv.Columns("登録者").Index, dgv.NewRowIndex))
+            SendMessage(dgv, WM_PAINT, IntPtr.Zero, IntPtr.Zero)
+            Assert.Equal(0, dgv.HorizontalScrollingOffset)
+            Assert.Equal(intFirstX, dgv.GetCellDisplayRectangle(dgv.Columns("大会").Index, 0, False).X)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Grid_Database_RefusedDateMendedInTheAddedRow_EnterMovesOn_RowSavedOnceWhenLeft()
         Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
             frm.tscbSelectView.SelectedIndex = 5
