@@ -135,12 +135,14 @@ Public Class DataGridViewEX
         End If
         ' A move along the new row, nothing typed: Mono would drop the row's data row first and then enter the cell it
         ' had taken from the dropped row; .NET keeps the row, as it is kept here.
-        Dim fldNewRowEditing As Reflection.FieldInfo = GetType(DataGridView).GetField("new_row_editing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Dim blnAlongNewRow As Boolean = rowIndex = CurrentCellAddress.Y AndAlso CurrentRow IsNot Nothing AndAlso CurrentRow.IsNewRow AndAlso Not IsCurrentCellInEditMode AndAlso CBool(fldNewRowEditing.GetValue(Me))
         If blnAlongNewRow Then fldNewRowEditing.SetValue(Me, False)
         SetCurrentCellAddressCore = MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
         If blnAlongNewRow Then fldNewRowEditing.SetValue(Me, True)
     End Function
+
+    ' Mono's grid's flag for a new row it has added a data row for.
+    Private Shared ReadOnly fldNewRowEditing As Reflection.FieldInfo = GetType(DataGridView).GetField("new_row_editing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
 
     Private intColumnAfterDelete As Integer = -1
     Protected Overrides Sub OnRowsRemoved(ByVal e As DataGridViewRowsRemovedEventArgs)
