@@ -297,6 +297,7 @@ Public Class Settings
         End Set
     End Property
     Private _RowsDefaultBackColor As Color = Color.AliceBlue
+    <System.Xml.Serialization.XmlIgnore()> _
     Public Property RowsDefaultBackColor() As Color
         Get
             Return _RowsDefaultBackColor
@@ -306,16 +307,39 @@ Public Class Settings
         End Set
     End Property
     ''' <summary>
+    ''' RowsDefaultBackColor as the XML method saves it: Color has no settable members for XmlSerializer.
+    ''' </summary>
+    Public Property RowsDefaultBackColorHtml() As String
+        Get
+            Return ColorTranslator.ToHtml(_RowsDefaultBackColor)
+        End Get
+        Set(ByVal Value As String)
+            _RowsDefaultBackColor = ColorTranslator.FromHtml(Value)
+        End Set
+    End Property
+    ''' <summary>
     ''' The array has 10 entries, indexed 0 to 9, and the array setter keeps the caller's reference.
     ''' </summary>
     Private _GraphColor As Color() = New Color(9) {Color.Red, Color.Blue, Color.Green, Color.Purple, Color.HotPink, _
                                                   Color.SkyBlue, Color.Orange, Color.Brown, Color.Gray, Color.LightGreen}
+    <System.Xml.Serialization.XmlIgnore()> _
     Public Property GraphColor() As Color()
         Get
             Return _GraphColor
         End Get
         Set(ByVal Value As Color())
             _GraphColor = Value
+        End Set
+    End Property
+    ''' <summary>
+    ''' GraphColor as the XML method saves it, by name, as the graph reads the colours back.
+    ''' </summary>
+    Public Property GraphColorHtml() As String()
+        Get
+            Return Array.ConvertAll(_GraphColor, AddressOf ColorTranslator.ToHtml)
+        End Get
+        Set(ByVal Value As String())
+            _GraphColor = Array.ConvertAll(Value, AddressOf ColorTranslator.FromHtml)
         End Set
     End Property
     Public Property GraphColor(ByVal Index As Integer) As Color
@@ -433,10 +457,11 @@ Public Class Settings
     Public Shared Sub LoadFromXmlFile()
         Dim SettingPath As String = GetSettingPath()
         ' FileMode.Open throws FileNotFoundException when no settings file exists yet.
-        Dim stream As New System.IO.FileStream(SettingPath, System.IO.FileMode.Open, IO.FileAccess.Read)
-        Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(Settings))
-        Dim obj As Object = serializer.Deserialize(stream)
-        stream.Close()
+        Dim obj As Object
+        Using stream As New System.IO.FileStream(SettingPath, System.IO.FileMode.Open, IO.FileAccess.Read)
+            Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(Settings))
+            obj = serializer.Deserialize(stream)
+        End Using
         ' The instance is replaced only after deserializing succeeds. If the file is missing or
         ' unreadable, an exception is thrown and the current settings stay as they were.
         Instance = CType(obj, Settings)
@@ -453,13 +478,14 @@ Public Class Settings
     End Sub
     Public Shared Sub LoadFromBinaryFile()
         Dim SettingPath As String = GetSettingPath()
-        Dim stream As New System.IO.FileStream(SettingPath, System.IO.FileMode.Open, IO.FileAccess.Read)
-        Dim f As New BinaryFormatter
-        ' The binder limits what the file can make the formatter create. Saving needs no binder,
-        ' since only this object graph is written.
-        f.Binder = New SettingsBinder
-        Dim obj As Object = f.Deserialize(stream)
-        stream.Close()
+        Dim obj As Object
+        Using stream As New System.IO.FileStream(SettingPath, System.IO.FileMode.Open, IO.FileAccess.Read)
+            Dim f As New BinaryFormatter
+            ' The binder limits what the file can make the formatter create. Saving needs no binder,
+            ' since only this object graph is written.
+            f.Binder = New SettingsBinder
+            obj = f.Deserialize(stream)
+        End Using
         ' The XML and binary methods use the same path. A file written in one format cannot be
         ' read back with the other format's load method.
         Instance = CType(obj, Settings)

@@ -63,6 +63,20 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub Settings_SavedAsXmlAndLoadedBack_KeepTheColours()
+        ResetHome()
+        Directory.CreateDirectory(Path.GetDirectoryName(Settings.GetSettingPath))
+        Settings.Instance.RowsDefaultBackColor = Color.Khaki
+        Settings.Instance.GraphColor(1) = Color.Teal
+        Settings.SaveToXmlFile()
+        Settings.Instance = New Settings
+        Settings.LoadFromXmlFile()
+        File.Delete(Settings.GetSettingPath)
+        Assert.Equal(Color.Khaki, Settings.Instance.RowsDefaultBackColor)
+        Assert.Equal({Color.Red, Color.Teal}, Settings.Instance.GraphColor.Take(2))
+    End Sub
+
+    <Fact>
     Public Sub Preview_RendersAPageOfTheCurrentView()
         ResetHome()
         Using frm As frmMain = OpenMainForm(), answers As New ModalAnswers
