@@ -62,48 +62,47 @@ Module MainModule
     End Sub
 
     Public Sub ZipCompress(ByVal strFilePath As String, ByVal strZipPath As String)
-        Dim zipFs As New FileStream(strZipPath, FileMode.Create)
-        Dim zipCs As GZipStream = New GZipStream(zipFs, CompressionMode.Compress)
-        Dim srcFs As FileStream = New FileStream(strFilePath, FileMode.Open, FileAccess.Read)
+        ' Using closes the streams also when the copy fails, so no file is left open.
+        Using zipFs As New FileStream(strZipPath, FileMode.Create), zipCs As GZipStream = New GZipStream(zipFs, CompressionMode.Compress), srcFs As FileStream = New FileStream(strFilePath, FileMode.Open, FileAccess.Read)
 
-        Dim size As Integer
-        ' A VB array declared as (1024) holds 1025 bytes, and Read is asked to fill all of them.
-        Dim buffer(1024) As Byte
+            Dim size As Integer
+            ' A VB array declared as (1024) holds 1025 bytes, and Read is asked to fill all of them.
+            Dim buffer(1024) As Byte
 
-        Do
-            size = srcFs.Read(buffer, 0, buffer.Length)
-            If size = 0 Then
-                Exit Do
-            Else
-                zipCs.Write(buffer, 0, size)
-            End If
-        Loop
+            Do
+                size = srcFs.Read(buffer, 0, buffer.Length)
+                If size = 0 Then
+                    Exit Do
+                Else
+                    zipCs.Write(buffer, 0, size)
+                End If
+            Loop
 
-        srcFs.Close()
-        ' Closing the GZipStream writes the last compressed block and closes the file under it.
-        ' The output is a single gzip stream, which ZipOpen reads back.
-        zipCs.Close()
+            srcFs.Close()
+            ' Closing the GZipStream writes the last compressed block and closes the file under it.
+            ' The output is a single gzip stream, which ZipOpen reads back.
+            zipCs.Close()
+        End Using
     End Sub
 
 
     Public Sub ZipOpen(ByVal strZipPath As String, ByVal strFilePath As String)
-        Dim zipFs As FileStream = New FileStream(strZipPath, FileMode.Open, FileAccess.Read)
-        Dim zipCs As GZipStream = New GZipStream(zipFs, CompressionMode.Decompress)
-        Dim srcFs As New FileStream(strFilePath, FileMode.Create, FileAccess.Write)
-        Dim size As Integer
-        Dim buffer(1024) As Byte
+        Using zipFs As FileStream = New FileStream(strZipPath, FileMode.Open, FileAccess.Read), zipCs As GZipStream = New GZipStream(zipFs, CompressionMode.Decompress), srcFs As New FileStream(strFilePath, FileMode.Create, FileAccess.Write)
+            Dim size As Integer
+            Dim buffer(1024) As Byte
 
-        Do
-            size = zipCs.Read(buffer, 0, buffer.Length)
+            Do
+                size = zipCs.Read(buffer, 0, buffer.Length)
 
-            If size = 0 Then
-                Exit Do
-            Else
-                srcFs.Write(buffer, 0, size)
-            End If
-        Loop
-        srcFs.Close()
-        zipCs.Close()
+                If size = 0 Then
+                    Exit Do
+                Else
+                    srcFs.Write(buffer, 0, size)
+                End If
+            Loop
+            srcFs.Close()
+            zipCs.Close()
+        End Using
     End Sub
 
 
@@ -112,6 +111,7 @@ Module MainModule
     '   戻り値：すべて半角英数字の場合はTrue、それ以外の時はFalse。
     '             Valueにnullが指定された時も、Falseが返される
     Public Function IsAlphanumericChar(ByVal Value As String) As Boolean
+        If Value Is Nothing Then Return False
         '半角英数字かを調べる
         Return System.Text.RegularExpressions.Regex.IsMatch( _
             Value, "^[a-zA-Z0-9]+$")
@@ -507,12 +507,12 @@ Module MainModule
             For Each col In dgv.Columns
                 If Not col.Visible Then Continue For
                 If Not strFields = "" Then strFields &= ", "
-                strFields &= col.HeaderText & " String"
+                strFields &= "[" & col.HeaderText & "] String"
             Next
             Cmd.CommandText = "CREATE TABLE Sheet1 (" & strFields & ")"
             Cmd.ExecuteNonQuery()
 
-            ' The same header list, with the type words removed, names the INSERT columns.
+            ' The same bracketed header list, with the type words removed, names the INSERT columns.
             strFields = strFields.Replace(" String", "")
             Dim row As DataGridViewRow
             For Each row In dgv.Rows

@@ -93,6 +93,12 @@ Public Class ExportImportTests
     Private Shared ReadOnly ShiftJis As Encoding = Encoding.GetEncoding("shift_jis")
 
     <Fact>
+    Public Sub ImportFileNameCheck_AlphanumericOnly_NoNameRefused()
+        Assert.True(IsAlphanumericChar("Meets2024"))
+        Assert.False(IsAlphanumericChar(Nothing))
+    End Sub
+
+    <Fact>
     Public Sub ExportWritesTheGridAsShown()
         ShowDatabaseTable("競技")
         Dim strFileName As String = "データベース管理(競技)" & Now.ToString("yyMMdd") & ".xls"
