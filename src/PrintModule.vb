@@ -109,14 +109,18 @@ Module PrintModule
         Do While Rect.Width < e.Graphics.MeasureString(pString, dFont).Width
             If dFont.Size - 0.1 < 0 Then Exit Do
 
+            Dim oldFont As Font = dFont
             dFont = New Font(dFont.Name, dFont.Size - 0.1)
+            If oldFont IsNot strFont Then oldFont.Dispose()
 
         Loop
 
         Do While Rect.Height < e.Graphics.MeasureString(pString, dFont).Height
             If dFont.Size - 0.1 < 0 Then Exit Do
 
+            Dim oldFont As Font = dFont
             dFont = New Font(dFont.Name, dFont.Size - 0.1)
+            If oldFont IsNot strFont Then oldFont.Dispose()
 
         Loop
 
@@ -554,7 +558,9 @@ Module PrintModule
                     ' of 30 becomes 12.
                     r2.Inflate(CInt(r2.Width * -0.3), CInt(r2.Height * -0.3))
 
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromName(dgvPrint.Rows(i).Cells("色").Value.ToString)), r2)
+                    Using brColor As New SolidBrush(Color.FromName(CStr(dgvPrint.Rows(i).Cells("色").Value)))
+                        e.Graphics.FillRectangle(brColor, r2)
+                    End Using
 
 
                     '選手名
@@ -709,7 +715,7 @@ Module PrintModule
 
         If pdOpenDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
             ' Turns on the margin check and page advancing for the real print. It is restored
-            ' after Print returns.
+            ' after Print, also when Print fails.
             PreviewFlag = False
             FontTextFontSize = 0
             '指定範囲に表示する項目がない時にエラーが出る場合がある
@@ -724,10 +730,13 @@ Module PrintModule
             ' Mono's landscape job is of landscape pages and asks CUPS to turn them too: it is sent as the paper turned.
             Dim psDefault As PageSettings = pdDocument.DefaultPageSettings
             If OnMono Then pdDocument.DefaultPageSettings = psDefault.Clone : pdDocument_QueryPageSettings(pdDocument, New QueryPageSettingsEventArgs(pdDocument.DefaultPageSettings))
-            pdDocument.Print()
-            pdDocument.DefaultPageSettings = psDefault
-            pdDocument.PrinterSettings.Copies = intCopies
-            PreviewFlag = True
+            Try
+                pdDocument.Print()
+            Finally
+                pdDocument.DefaultPageSettings = psDefault
+                pdDocument.PrinterSettings.Copies = intCopies
+                PreviewFlag = True
+            End Try
         End If
         pdOpenDialog.Dispose()
 
@@ -1041,23 +1050,25 @@ Module PrintModule
 
                     Next
 
-                    For p = 0 To DRows.Length - 1
-                        g.FillEllipse(New SolidBrush(color), _
-                                      DrawPoint(p).X - PointSize / 2, DrawPoint(p).Y - PointSize / 2, PointSize, PointSize)
-                        If p <> 0 Then
-                            g.DrawLine(New Pen(color), _
-                                       DrawPoint(p - 1).X, DrawPoint(p - 1).Y, _
-                                       DrawPoint(p).X, DrawPoint(p).Y)
-                        End If
+                    Using brPoint As New SolidBrush(color), pnLine As New Pen(color)
+                        For p = 0 To DRows.Length - 1
+                            g.FillEllipse(brPoint, _
+                                          DrawPoint(p).X - PointSize / 2, DrawPoint(p).Y - PointSize / 2, PointSize, PointSize)
+                            If p <> 0 Then
+                                g.DrawLine(pnLine, _
+                                           DrawPoint(p - 1).X, DrawPoint(p - 1).Y, _
+                                           DrawPoint(p).X, DrawPoint(p).Y)
+                            End If
 
-                    Next
+                        Next
+                    End Using
 
                     If Settings.Instance.GraphRecordVisible Then
 
                         For p = 0 To DRows.Length - 1
                             g.DrawString(StringTime(p), _
                                          Font, _
-                                         New SolidBrush(Color.Black), _
+                                         Brushes.Black, _
                                          CSng(DrawPoint(p).X + DrawRectF.Width / 100), _
                                          CSng(DrawPoint(p).Y + DrawRectF.Height / 90), _
                                          SF)
@@ -1069,14 +1080,14 @@ Module PrintModule
 
                         g.DrawString(Rec.Cells("氏名").Value.ToString(), _
                                      Font, _
-                                     New SolidBrush(Color.Black), _
+                                     Brushes.Black, _
                                      CSng(DrawPoint(DRows.Length - 1).X + DrawRectF.Width / 100), _
                                      CSng(DrawPoint(DRows.Length - 1).Y - DrawRectF.Height * 3 / 90), _
                                      SF)
 
                         g.DrawString(mi.Text, _
                                      Font, _
-                                     New SolidBrush(Color.Black), _
+                                     Brushes.Black, _
                                      CSng(DrawPoint(DRows.Length - 1).X + DrawRectF.Width / 100), _
                                      CSng(DrawPoint(DRows.Length - 1).Y - DrawRectF.Height / 90), _
                                      SF)
