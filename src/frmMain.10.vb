@@ -412,6 +412,8 @@ Partial Public Class frmMain
 
             MyOleDb.Open()
             MyCommand.ExecuteNonQuery()
+            ' Saved: the row is Unchanged again, so leaving it once more writes nothing.
+            DBRow(0).AcceptChanges()
 
             MyOleDb.Close()
         End Using

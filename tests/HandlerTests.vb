@@ -91,6 +91,16 @@ Public Class HandlerTests
 
         Assert.Equal(0, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada & " AND 競技ID = 1"))
         Assert.Equal(17, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada))
+
+        ' Ticked again and left, then entered and left once more unchanged: its link row is there once.
+        dgv.CurrentCell = dgv.Rows(0).Cells("チェック")
+        dgv.BeginEdit(True)
+        DirectCast(dgv.CurrentCell, IDataGridViewEditingCell).EditingCellFormattedValue = True
+        dgv.NotifyCurrentCellDirty(True)
+        For Each intRow As Integer In {1, 0, 1}
+            dgv.CurrentCell = dgv.Rows(intRow).Cells("チェック")
+        Next
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM 表示競技DB WHERE 選手ID = " & intYamada & " AND 競技ID = 1"))
         Assert.Empty(answers.Windows)
     End Sub
 
