@@ -319,7 +319,7 @@ Partial Public Class frmMain
                 Dim strValue As String = ""
                 For Each col As DataColumn In dtbDB.Columns
                     ' Only columns whose value differs from the original version go into SET.
-                    If DBRow(0).Item(col.ColumnName) <> DBRow(0).Item(col.ColumnName, DataRowVersion.Original) Then
+                    If Not DBRow(0).Item(col.ColumnName).Equals(DBRow(0).Item(col.ColumnName, DataRowVersion.Original)) Then
                         If strValue <> "" Then strValue += ", "
                         strValue += col.ColumnName + " = " + _
                                 GetDataString( _

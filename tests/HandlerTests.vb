@@ -104,6 +104,17 @@ Public Class HandlerTests
         Assert.Empty(answers.Windows)
     End Sub
 
+    <Fact>
+    Public Sub DatabaseView_AthleteWithAnEmptyColumnRenamedIsSaved()
+        ' A third athlete with no ﾌﾘｶﾞﾅ: his name changed in the grid, then the first row entered.
+        Dim intSuzuki As Integer = Insert("INSERT INTO 選手マスタ (氏名, 生年月日, 性別ID, グループID, 登録日時, 登録者ID) VALUES (?, ?, 1, 1, ?, 0)", "鈴木三郎", #1/1/2002#, Now)
+        frm.tscbSelectView.SelectedIndex = 5
+        frm.lbDatabaseTable.SelectedIndex = frm.lbDatabaseTable.Items.IndexOf("選手")
+        TypeInto(frm.dgvDatabase, 2, "氏名", "鈴木三郎丸")
+        frm.dgvDatabase.CurrentCell = frm.dgvDatabase.Rows(0).Cells("氏名")
+        Assert.Equal("鈴木三郎丸", GetValuefromSQL("SELECT 氏名 FROM 選手マスタ WHERE 選手ID = " & intSuzuki))
+    End Sub
+
     ''' <summary>選手別一覧 showing 山田's meets.</summary>
     Private Function OpenIndivisualView() As DataGridViewEX
         frm.tscbSelectView.SelectedIndex = 1
