@@ -97,7 +97,9 @@ Partial Public Class frmMain
 
             ' A smaller time is better, so a final split below the record grid's current cell
             ' replaces the stored record. The record cell must be the current cell of dgvRecord.
-            If Rows(0)(SaikyoroKey) < dgvRecord.CurrentCell.Value Then
+            ' An empty split or record cell is compared with nothing.
+            If Rows(0)(SaikyoroKey) IsNot System.DBNull.Value AndAlso dgvRecord.CurrentCell.Value IsNot System.DBNull.Value AndAlso _
+                Rows(0)(SaikyoroKey) < dgvRecord.CurrentCell.Value Then
                 SetLapCommand(cmd, "UPDATE 記録DB SET 記録 = ? WHERE 記録ID = ?", _
                     Rows(0)(SaikyoroKey), Rows(0)("記録ID"))
                 cmd.ExecuteNonQuery()

@@ -161,6 +161,24 @@ Public Class HandlerTests
     End Sub
 
     <Fact>
+    Public Sub IndivisualLap_LapEnteredAfterItsRecordIsClearedIsSavedOnce()
+        Dim intRecord As Integer = CInt(GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 選手ID = " & intYamada & " AND 競技ID = 4"))
+        Insert("INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 登録日時, 登録者ID) VALUES (?, 4, 800, 205, ?, 0)", intRecord, Now)
+        Dim dgv As DataGridViewEX = OpenIndivisualView()
+        dgv.CurrentCell = dgv.Rows(0).Cells("4")
+        Dim lap As DataGridViewEX = frm.dgvIndivisualLap
+
+        ' The 800m record cleared, then the 400 split of its 決勝 typed and the row left twice.
+        TypeInto(dgv, 0, "4", "")
+        TypeInto(lap, 0, "400", "5850")
+        For Each intRow As Integer In {1, 0, 1}
+            lap.CurrentCell = lap.Rows(intRow).Cells("レース")
+        Next
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM ラップタイムDB WHERE 距離 = 400"))
+        Assert.Empty(answers.Windows)
+    End Sub
+
+    <Fact>
     Public Sub IndivisualLap_RaceAlreadyListedIsRefused()
         Dim intRecord As Integer = CInt(GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 選手ID = " & intYamada & " AND 競技ID = 4"))
         For Each intRace As Integer In {1, 4}
