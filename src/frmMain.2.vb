@@ -342,6 +342,7 @@ Partial Public Class frmMain
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Me.Close()
+                Exit Sub
             End Try
             MessageBox.Show("バックアップデータの復元に成功しました。", "リストア")
             'mdbファイルからの復元

@@ -66,6 +66,18 @@ Public Class RestoreTests
     End Sub
 
     <Fact>
+    Public Sub RestoreFromADatThatIsNoBackupReportsNoSuccess()
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".dat")
+        File.WriteAllText(strFile, "not a backup")
+        Using frm As frmMain = TestEnv.OpenMainForm(), answers As New ModalAnswers With {.FileName = strFile}
+            frm.tsmiRestore.PerformClick()
+            Assert.Equal({"リストア", "リストア", "エラー"}, answers.Windows)
+        End Using
+        ' The data that the failed extraction emptied goes: the next start is a first start.
+        ResetHome()
+    End Sub
+
+    <Fact>
     Public Sub ClosingMakesBackupThatZipOpenRestores()
         Dim frm As frmMain = TestEnv.OpenMainForm()
         Dim strStart As String = Now.ToString("yyyyMMddHHmmss") & ".dat"
