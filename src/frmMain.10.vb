@@ -442,6 +442,10 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub SetFilterLocation()
+        ' The filters of the table shown before are disposed, not only removed.
+        For Each c As Control In gbDatabaseFilter.Controls.Cast(Of Control).ToArray
+            c.Dispose()
+        Next
         gbDatabaseFilter.Controls.Clear()
 
         '列数をカウント

@@ -302,6 +302,7 @@ Partial Public Class frmMain
         If CheckPrinter() Then
             dlg.ShowDialog()
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub tsmiPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiPrint.Click
