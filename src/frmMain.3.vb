@@ -6,6 +6,9 @@ Imports System.ComponentModel
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
+    ' The row of the cell that the context menu was opened on, as intColumnIndex keeps its column.
+    Private intRowIndex As Integer
+
     'ポップアップメニュー表示前処理
     Private Sub cmsMenu_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles cmsMenu.Opening
 
@@ -44,8 +47,9 @@ Partial Public Class frmMain
             dgvMenu.Select()
             pntCell = dgvMenu.PointToClient(Control.MousePosition)
             hitCell = dgvMenu.HitTest(pntCell.X, pntCell.Y)
-            ' Kept for cmsHideColumn_Click, which runs after the menu has closed.
+            ' Kept for cmsHideColumn_Click and cmsClear_Click, which run after the menu has closed.
             intColumnIndex = hitCell.ColumnIndex
+            intRowIndex = hitCell.RowIndex
 
             If dgvMenu Is dgvGraphName Then
                 ' In the graph-name grid the menu opens only on data cells of the 色 column.
@@ -325,26 +329,27 @@ Partial Public Class frmMain
             Using cnData As New OleDbConnection(Provider)
                 Using cmdData As OleDbCommand = cnData.CreateCommand
                     cnData.Open()
-                    ' Lap columns are named by distance. When the clicked column is the event's
-                    ' full distance (for example column "400" for a 400 m event), the whole lap
-                    ' row is removed from both the database and the bound DataTable. Otherwise
+                    ' Lap columns are named by distance. The clicked cell is cleared (a click inside
+                    ' a selection leaves the current cell elsewhere). When the clicked column is the
+                    ' event's full distance (for example column "400" for a 400 m event), the whole
+                    ' lap row is removed from both the database and the bound DataTable. Otherwise
                     ' only that one split is deleted and its cell emptied.
-                    If dgvlap.CurrentCell.ColumnIndex = dgvlap.Columns(intDistance.ToString).Index Then
+                    If intColumnIndex = dgvlap.Columns(intDistance.ToString).Index Then
                         cmdData.CommandText = "DELETE FROM ラップタイムDB WHERE 記録ID = ? AND レースID = ?"
-                        cmdData.Parameters.AddWithValue("@記録ID", dgvlap.CurrentRow.Cells("記録ID").Value)
-                        cmdData.Parameters.AddWithValue("@レースID", dgvlap.CurrentRow.Cells("レース").Value)
+                        cmdData.Parameters.AddWithValue("@記録ID", dgvlap.Rows(intRowIndex).Cells("記録ID").Value)
+                        cmdData.Parameters.AddWithValue("@レースID", dgvlap.Rows(intRowIndex).Cells("レース").Value)
                         ' The DataTable row is found by the same 記録ID and レースID as the SQL delete.
                         ' The code relies on at least one match, because dr(0) is read without a
                         ' check.
-                        Dim dr() As DataRow = CType(dgvlap.DataSource, DataTable).Select("記録ID = " & dgvlap.CurrentRow.Cells("記録ID").Value.ToString & " AND レースID = " & dgvlap.CurrentRow.Cells("レース").Value.ToString)
+                        Dim dr() As DataRow = CType(dgvlap.DataSource, DataTable).Select("記録ID = " & dgvlap.Rows(intRowIndex).Cells("記録ID").Value.ToString & " AND レースID = " & dgvlap.Rows(intRowIndex).Cells("レース").Value.ToString)
                         dr(0).Delete()
                     Else
                         cmdData.CommandText = "DELETE FROM ラップタイムDB WHERE 記録ID = ? AND レースID = ? AND 距離 = ?"
-                        cmdData.Parameters.AddWithValue("@記録ID", dgvlap.CurrentRow.Cells("記録ID").Value)
-                        cmdData.Parameters.AddWithValue("@レースID", dgvlap.CurrentRow.Cells("レース").Value)
+                        cmdData.Parameters.AddWithValue("@記録ID", dgvlap.Rows(intRowIndex).Cells("記録ID").Value)
+                        cmdData.Parameters.AddWithValue("@レースID", dgvlap.Rows(intRowIndex).Cells("レース").Value)
                         ' The column name is the split distance, so it must parse as an integer.
-                        cmdData.Parameters.AddWithValue("@距離", CInt(dgvlap.Columns(dgvlap.CurrentCell.ColumnIndex).Name))
-                        dgvlap.CurrentCell.Value = DBNull.Value
+                        cmdData.Parameters.AddWithValue("@距離", CInt(dgvlap.Columns(intColumnIndex).Name))
+                        dgvlap.Rows(intRowIndex).Cells(intColumnIndex).Value = DBNull.Value
                     End If
                     cmdData.ExecuteNonQuery()
                     cnData.Close()

@@ -242,6 +242,13 @@ Public Class MenuTests
             frm.cmsClear.PerformClick()
             Assert.Equal(DBNull.Value, dgvLap.Rows(0).Cells("800").Value)
             Assert.Equal({"2"}, Rows("SELECT レースID FROM ラップタイムDB WHERE 距離 = 800"))
+            ' A selection from 記録, the current cell, to 1200: Clear on its 1200 cell clears that split.
+            LeftClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("記録").Index, 0))
+            dgvLap.Rows(0).Cells("1200").Selected = True
+            RightClick(dgvLap, CellPoint(dgvLap, dgvLap.Columns("1200").Index, 0))
+            frm.cmsClear.PerformClick()
+            Assert.Equal(DBNull.Value, dgvLap.Rows(0).Cells("1200").Value)
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM ラップタイムDB WHERE 距離 = 1200"))
 
             RightClick(dgvLap, CellPoint(dgvLap, -1, 0))
             Using answers As New ModalAnswers
