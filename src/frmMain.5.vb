@@ -45,10 +45,9 @@ Partial Public Class frmMain
             StrFilter &= " AND 性別ID = " & cbBesttimeSex.SelectedIndex.ToString
         End If
 
-        ' The lower date is inclusive and the upper is exclusive: 2000/04/01 to 2001/04/01 covers
-        ' births up to 2001/03/31.
+        ' Both dates are inclusive: 2000/04/02 to 2001/04/01 covers births up to 2001/04/01.
         StrFilter &= " AND 生年月日 >= #" & dtpBesttimeScope1.Value.ToString("yyyy/MM/dd")
-        StrFilter &= "# AND 生年月日 < #" & dtpBesttimeScope2.Value.ToString("yyyy/MM/dd") & "#"
+        StrFilter &= "# AND 生年月日 <= #" & dtpBesttimeScope2.Value.ToString("yyyy/MM/dd") & "#"
 
         dt.DefaultView.RowFilter = StrFilter
 

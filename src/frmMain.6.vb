@@ -550,9 +550,9 @@ Partial Public Class frmMain
         If dgvIndivisual.DataSource Is Nothing Then Exit Sub
 
         objDT = dgvIndivisual.DataSource
-        ' The start date is inclusive and the end date is exclusive. With an end date of
-        ' 2024/03/31, a meet on that day is not shown.
-        objDT.DefaultView.RowFilter = "日付 >= #" & dtpIndivisualScope1.Value.ToString("yyyy/MM/dd") & "# AND 日付 < #" & dtpIndivisualScope2.Value.ToString("yyyy/MM/dd") & "#"
+        ' Both dates are inclusive. With an end date of 2024/03/31, a meet on that day is
+        ' shown.
+        objDT.DefaultView.RowFilter = "日付 >= #" & dtpIndivisualScope1.Value.ToString("yyyy/MM/dd") & "# AND 日付 <= #" & dtpIndivisualScope2.Value.ToString("yyyy/MM/dd") & "#"
 
         If lbIndivisualName.SelectedValue Is Nothing Then
             ' Disabled

@@ -338,9 +338,9 @@ Partial Public Class frmMain
         '--大会情報のフィルタ------------------------------------------
         table = CType(Me.lbRaceName.DataSource, DataTable)
         'もし大会を表示期間を設定しなおしたなら
-        filter = "日付 >= #" & Me.dtpRaceScope1.Value.ToString("yyyy/MM/dd") & "# AND 日付 < #" & Me.dtpRaceScope2.Value.ToString("yyyy/MM/dd") & "#"
-        ' The end date is exclusive. For example, with 2020/04/01 to 2021/03/31, a competition
-        ' held on 2021/03/31 is not listed.
+        filter = "日付 >= #" & Me.dtpRaceScope1.Value.ToString("yyyy/MM/dd") & "# AND 日付 <= #" & Me.dtpRaceScope2.Value.ToString("yyyy/MM/dd") & "#"
+        ' Both dates are inclusive. For example, with 2020/04/01 to 2021/03/31, a competition
+        ' held on 2021/03/31 is listed.
         table.DefaultView.RowFilter = filter
 
         '表示期間の変更により以前選択されていた大会が消されたとき(Index=-1)

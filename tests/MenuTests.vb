@@ -644,10 +644,25 @@ Public Class MenuTests
             frm.cbBesttimeSex.SelectedIndex = 1
             Assert.Equal({3}, Shown(dgv, "選手ID"))
             frm.cbBesttimeSex.SelectedIndex = 0
-            ' Births from the first day up to, not including, the last.
+            ' Births from the first day to the last, both taken.
             frm.dtpBesttimeScope1.Value = #6/1/2000#
             frm.dtpBesttimeScope2.Value = #1/1/2005#
-            Assert.Equal({2}, Shown(dgv, "選手ID"))
+            Assert.Equal({2, 3}, Shown(dgv, "選手ID"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IndivisualAndRaceFilters_DateRangeTakesItsEndDay()
+        Using frm As frmMain = OpenWithData()
+            ' A range of one day: athlete 1's meet of that day (meet 1, 2020/05/01).
+            frm.tscbSelectView.SelectedIndex = 1
+            frm.dtpIndivisualScope1.Value = #5/1/2020#
+            frm.dtpIndivisualScope2.Value = #5/1/2020#
+            Assert.Equal({1}, Shown(frm.dgvIndivisual, "大会ID"))
+            ' Up to meet 2's day (2022/10/01): both meets listed.
+            frm.tscbSelectView.SelectedIndex = 2
+            frm.dtpRaceScope2.Value = #10/1/2022#
+            Assert.Equal(2, frm.lbRaceName.Items.Count)
         End Using
     End Sub
 
