@@ -208,7 +208,7 @@ Partial Public Class frmMain
 
         If drSD.Length = 0 Then
             dgvIndivisualLap.Tag = "-1"
-        ElseIf drSD(0).Item(dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name, DataRowVersion.Original) IsNot DBNull.Value Then
+        ElseIf drSD(0).HasVersion(DataRowVersion.Original) AndAlso drSD(0).Item(dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name, DataRowVersion.Original) IsNot DBNull.Value Then
             dgvIndivisualLap.Tag = GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 大会ID = " & drSD(0).Item("大会ID").ToString & " AND 選手ID = " & drSD(0).Item("選手ID").ToString & " AND 競技ID = " & dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name & " AND 記録 = " & drSD(0).Item(dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name, DataRowVersion.Original).ToString)
         Else
             dgvIndivisualLap.Tag = "-1"

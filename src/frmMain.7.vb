@@ -107,8 +107,8 @@ Partial Public Class frmMain
             dgvRaceLap.Tag = "-1"
         Else
             ' The lookup uses the saved value, so the lap record is still found while the cell
-            ' holds an uncommitted edit.
-            If drs(0).Item(dgvRace.Columns(dgvRace.CurrentCell.ColumnIndex).Name, DataRowVersion.Original) IsNot DBNull.Value Then
+            ' holds an uncommitted edit. A row added and not yet saved has no saved value.
+            If drs(0).HasVersion(DataRowVersion.Original) AndAlso drs(0).Item(dgvRace.Columns(dgvRace.CurrentCell.ColumnIndex).Name, DataRowVersion.Original) IsNot DBNull.Value Then
                 ' 記録 is matched as well as the IDs because the crosstab kept only one result per
                 ' event, and this selects the record behind the value shown.
                 dgvRaceLap.Tag = GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 大会ID = " & drs(0).Item("大会ID").ToString & " AND 選手ID = " & drs(0).Item("選手ID").ToString & " AND 競技ID = " & dgvRace.Columns(dgvRace.CurrentCell.ColumnIndex).Name & " AND 記録 = " & drs(0).Item(dgvRace.Columns(dgvRace.CurrentCell.ColumnIndex).Name, DataRowVersion.Original).ToString)

@@ -419,6 +419,27 @@ Public Class MenuTests
     End Sub
 
     <Fact>
+    Public Sub Grid_IndivisualAndRace_ResultOfARowAddedNotYetSaved_ClickedWithNoLaps()
+        Using frm As frmMain = OpenWithData()
+            For Each intMeet As Integer In {1, 2}
+                GetValuefromSQL("INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (" & intMeet & ", 1, #2020/01/01#, 0)")
+            Next
+            For Each intView As Integer In {1, 2}
+                frm.tscbSelectView.SelectedIndex = intView
+                If intView = 1 Then ViewItem(frm, "100m").PerformClick()
+                Dim dgv As DataGridViewEX = If(intView = 1, frm.dgvIndivisual, frm.dgvRace)
+                ' A row in the state the grid adds a typed row to its table in, before RowValidated saves it.
+                Dim dr As DataRow = DirectCast(dgv.DataSource, DataTable).Rows.Add(DirectCast(dgv.DataSource, DataTable).Rows(0).ItemArray)
+                dr(If(intView = 1, "大会ID", "選手ID")) = -1
+                dr("1") = 10.5
+                LeftClick(dgv, CellPoint(dgv, dgv.Columns("1").Index, dgv.Rows.Count - 2))
+                Assert.Equal("-1", If(intView = 1, frm.dgvIndivisualLap, frm.dgvRaceLap).Tag)
+                dr.Delete()
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Grid_Database_WrongEntryKeepsOneNewRow_EscapeDropsIt_LastRowDeletedThenTableChanged()
         Using frm As frmMain = OpenWithData(), answers As New ModalAnswers
             GetValuefromSQL("INSERT INTO 会場マスタ (会場, 登録日時, 登録者ID) VALUES ('市営競技場', #2020/01/01#, 0)")
