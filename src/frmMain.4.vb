@@ -195,7 +195,9 @@ Partial Public Class frmMain
         ' Shrinks the swatch by 5 px on each side, so it is 10 px narrower and shorter than the
         ' item.
         r.Inflate(-5, -5)
-        e.Graphics.FillRectangle(New SolidBrush(c), r)
+        Using br As New SolidBrush(c)
+            e.Graphics.FillRectangle(br, r)
+        End Using
     End Sub
 
     Private Sub cmsGraphColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -531,7 +531,9 @@ Partial Public Class frmMain
             Dim rect As Rectangle = e.CellBounds
             ' The swatch is inset by 5 px on each side. A 60x22 cell gives a 50x12 rectangle.
             rect.Inflate(-5, -5)
-            e.Graphics.FillRectangle(New SolidBrush(Color.FromName(e.Value.ToString)), rect)
+            Using br As New SolidBrush(Color.FromName(e.Value.ToString))
+                e.Graphics.FillRectangle(br, rect)
+            End Using
             e.Handled = True
 
         End If
