@@ -341,7 +341,9 @@ Partial Public Class frmMain
                 ' marks it as new, Abort keeps the old ID, and anything else cancels the edit.
                 If dgvIndivisual.CurrentRow.Cells("大会ID").Value > 0 Then
                     Dim dlg As New dlgSelectEntry("大会")
-                    Select Case dlg.ShowDialog(Me)
+                    Dim result As DialogResult = dlg.ShowDialog(Me)
+                    dlg.Dispose()
+                    Select Case result
                         Case Windows.Forms.DialogResult.OK
                             dgvIndivisual.CurrentRow.Cells("大会ID").Value = "-1"
                         Case Windows.Forms.DialogResult.Abort

@@ -263,6 +263,7 @@ Partial Public Class frmMain
                     If dgvRace.CurrentRow.Cells("選手ID").Value > 0 Then
                         Dim dlg2 As dlgSelectEntry = New dlgSelectEntry("選手")
                         Dim result2 As DialogResult = dlg2.ShowDialog(Me)
+                        dlg2.Dispose()
                         If result2 = Windows.Forms.DialogResult.OK Then
                             dgvRace.CurrentRow.Cells("選手ID").Value = "-1"
                         ElseIf result2 = Windows.Forms.DialogResult.Abort Then
