@@ -327,7 +327,8 @@ Partial Public Class frmMain
 
                 Dim dt As DataTable = DirectCast(dgvIndivisual.DataSource, DataTable)
                 Dim dr() As DataRow = dt.Select("選手ID = " & dgvIndivisual.CurrentRow.Cells("選手ID").Value.ToString & " AND 大会ID = " & StrKaijoID)
-                If dr.Length <> 0 Then
+                ' The meet already on this row finds itself, which is no duplicate.
+                If dr.Length <> 0 AndAlso Not dr(0).Item("大会ID").Equals(dgvIndivisual.CurrentRow.Cells("大会ID").Value) Then
                     MessageBox.Show("この大会は既に一覧に存在します。（ESCキーでキャンセル）", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     e.Cancel = True
                     Exit Sub

@@ -248,7 +248,8 @@ Partial Public Class frmMain
                 dt = CType(dgvRace.DataSource, DataTable)
                 drs2 = dt.Select("大会ID = " & dgvRace.CurrentRow.Cells("大会ID").Value.ToString & " AND 選手ID = " & strTeamID)
 
-                If drs2.Length <> 0 Then
+                ' The athlete already on this row finds itself, which is no duplicate.
+                If drs2.Length <> 0 AndAlso Not drs2(0).Item("選手ID").Equals(dgvRace.CurrentRow.Cells("選手ID").Value) Then
                     MessageBox.Show("この選手は既に一覧に存在します。（ESCキーでキャンセル）", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     e.Cancel = True
                     Exit Sub
