@@ -566,7 +566,7 @@ Partial Public Class frmMain
             e.Cancel = True
 
             '(x):xx:xx[.xx]の形式にはなっていても60分や60秒などになっていると
-        ElseIf Convert.ToInt32(minute) >= 60 Or Convert.ToInt32(second) >= 60 Or Convert.ToInt32(subSecond) >= 60 Then
+        ElseIf Convert.ToInt32(minute) >= 60 Or Convert.ToInt32(second) >= 60 Or Convert.ToInt32(subSecond) >= 100 Then
             MessageBox.Show("記録の入力が正しくありません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             e.Cancel = True
 
