@@ -51,6 +51,8 @@ Public Class dlgDataMove
     End Sub
 
     Private Sub btnDataMove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDataMove.Click
+        ' A year or group with no entries leaves no target to move to.
+        If cbSelect2.SelectedValue Is Nothing Then Exit Sub
         If MessageBox.Show(lblDataMove.Text.Replace("　→", "") & " から " & cbSelect2.Text & " へデータを移動します。", "データ移動", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Cancel Then Exit Sub
         '
         Dim dt As DataTable = GetTableFromName("記録情報")

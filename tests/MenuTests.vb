@@ -322,9 +322,13 @@ Public Class MenuTests
             Assert.Equal(2, CInt(frm.lbRaceName.SelectedValue))
             Dim strYears() As String = Nothing
             Dim intMeetsOf2022 As Integer
+            Dim exEmptyYear As Exception = Nothing
             Using answers As New ModalAnswers With {.OnDialog = Sub(f) f.BeginInvoke(Sub()
                                                                                        Dim dlg As dlgDataMove = DirectCast(f, dlgDataMove)
                                                                                        strYears = dlg.cbSelect1.Items.Cast(Of String).ToArray
+                                                                                       ' 2021 has no meets: there is no target, and the move does nothing.
+                                                                                       dlg.cbSelect1.SelectedIndex = 1
+                                                                                       exEmptyYear = Record.Exception(Sub() dlg.btnDataMove.PerformClick())
                                                                                        dlg.cbSelect1.SelectedIndex = 2
                                                                                        intMeetsOf2022 = dlg.cbSelect2.Items.Count
                                                                                        dlg.cbSelect2.SelectedValue = 3
@@ -335,6 +339,7 @@ Public Class MenuTests
             ' One entry per year from the first meet to the last; a year lists its own meets.
             Assert.Equal({"2020 年", "2021 年", "2022 年"}, strYears)
             Assert.Equal(2, intMeetsOf2022)
+            Assert.Null(exEmptyYear)
             Assert.Equal(0, Count("SELECT COUNT(*) FROM 記録DB WHERE 大会ID = 2"))
             Assert.Equal(2, Count("SELECT COUNT(*) FROM 記録DB WHERE 大会ID = 3"))
         End Using
