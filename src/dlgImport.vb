@@ -84,6 +84,8 @@ Public Class dlgImport
 
 #Region "Drawing Form Events"
     Private Sub btnImport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnImport.Click
+        ' Import and Cancel stay disabled while the import runs; each of its ends closes the dialog.
+        SetButtonEnabled(False)
         ' ファイル取得スレッド開始
         thread = New System.Threading.Thread(AddressOf ImportFileThread)
         thread.IsBackground = True

@@ -17,6 +17,7 @@ Public Class ExportImportTests
     Private ReadOnly lists As New List(Of DataTable)
     Private strCsvPath As String
     Private blnExportList As Boolean
+    Private blnImportLocked As Boolean
 
     Public Sub New()
         ResetHome()
@@ -47,6 +48,8 @@ Public Class ExportImportTests
             ElseIf TypeOf dlg Is dlgImport AndAlso CType(dlg, dlgImport).dgvImport.DataSource IsNot Nothing AndAlso CType(dlg, dlgImport).btnImport.Enabled Then
                 answered.Add(dlg)
                 CType(dlg, dlgImport).btnImport.PerformClick()
+                ' While the import runs, neither インポート (a second import) nor キャンセル can be clicked.
+                blnImportLocked = Not CType(dlg, dlgImport).btnImport.Enabled AndAlso Not CType(dlg, dlgImport).btnCancel.Enabled
             ElseIf TypeOf dlg Is dlgSelectObject Then
                 answered.Add(dlg)
                 Dim dlgList As dlgSelectObject = CType(dlg, dlgSelectObject)
@@ -136,6 +139,7 @@ Public Class ExportImportTests
 
         Assert.True(Import("大会,日付,会場" & vbCrLf &
                            """春季記録会, 第1回"",2024/04/20," & GetValuefromSQL("SELECT 会場 FROM 会場マスタ WHERE 会場ID = 1") & vbCrLf, ShiftJis))
+        Assert.True(blnImportLocked)
 
         Dim tbl As DataTable = GetTableFromSQL("SELECT * FROM 大会マスタ WHERE 大会 = '春季記録会, 第1回'")
         Assert.Equal(1, tbl.Rows.Count)
