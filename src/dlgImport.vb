@@ -619,7 +619,7 @@ Public Class dlgImport
                     For Each rowSub As DataRow In rows
                         ' 自分以外のデータがあるとき
                         If xTable.Rows.IndexOf(row) < ImportTable.Rows.IndexOf(rowSub) Then
-                            errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1) & " 行目と重複しています。"})
+                            errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1 + 1) & " 行目と重複しています。"})
                         End If
                     Next
                 End If
@@ -631,7 +631,7 @@ Public Class dlgImport
                     For Each rowSub As DataRow In rows
                         ' 自分以外のデータがあるとき
                         If xTable.Rows.IndexOf(row) < ImportTable.Rows.IndexOf(rowSub) Then
-                            errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1) & " 行目と重複しています。"})
+                            errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1 + 1) & " 行目と重複しています。"})
                         End If
                     Next
                 End If
@@ -647,7 +647,7 @@ Public Class dlgImport
                             For Each rowSub As DataRow In rows
                                 ' 自分以外のデータがあるとき
                                 If xTable.Rows.IndexOf(row) < ImportTable.Rows.IndexOf(rowSub) Then
-                                    errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1) & " 行目と重複しています。"})
+                                    errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1 + 1) & " 行目と重複しています。"})
                                 End If
                             Next
                         End If
@@ -658,7 +658,7 @@ Public Class dlgImport
                             For Each rowSub As DataRow In rows
                                 ' 自分以外のデータがあるとき
                                 If xTable.Rows.IndexOf(row) < ImportTable.Rows.IndexOf(rowSub) Then
-                                    errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1) & " 行目と重複しています。"})
+                                    errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1 + 1) & " 行目と重複しています。"})
                                 End If
                             Next
                         Else
@@ -668,7 +668,7 @@ Public Class dlgImport
                                 For Each rowSub As DataRow In rows
                                     ' 自分以外のデータがあるとき
                                     If xTable.Rows.IndexOf(row) < ImportTable.Rows.IndexOf(rowSub) Then
-                                        errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1) & " 行目と重複しています。"})
+                                        errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1 + 1) & " 行目と重複しています。"})
                                     End If
                                 Next
                             End If
@@ -681,7 +681,7 @@ Public Class dlgImport
                             For Each rowSub As DataRow In rows
                                 ' 自分以外のデータがあるとき
                                 If xTable.Rows.IndexOf(row) < ImportTable.Rows.IndexOf(rowSub) Then
-                                    errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1) & " 行目と重複しています。"})
+                                    errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1 + 1) & " 行目と重複しています。"})
                                 End If
                             Next
                         End If
@@ -693,7 +693,7 @@ Public Class dlgImport
                             For Each rowSub As DataRow In rows
                                 ' 自分以外のデータがあるとき
                                 If xTable.Rows.IndexOf(row) < ImportTable.Rows.IndexOf(rowSub) Then
-                                    errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1) & " 行目と重複しています。"})
+                                    errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", CStr(ImportTable.Rows.IndexOf(rowSub) + 1 + 1) & " 行目と重複しています。"})
                                 End If
                             Next
                         End If
