@@ -138,6 +138,7 @@ Public Class dlgImport
 
         ' 変換中
         Me.Invoke(setButoonEnabledDelegate, New Object() {False})
+        Dim bytUserSchema() As Byte = If(IO.File.Exists(xFilePath & "\schema.ini"), IO.File.ReadAllBytes(xFilePath & "\schema.ini"), Nothing)
         Try
             Using OleDbCon As New System.Data.OleDb.OleDbConnection, OleDbCmd As System.Data.OleDb.OleDbCommand = OleDbCon.CreateCommand, oleDbAtpt As New System.Data.OleDb.OleDbDataAdapter(OleDbCmd)
                 ' For the Jet text driver, Data Source is the folder and the file is addressed as
@@ -163,7 +164,7 @@ Public Class dlgImport
                 ' The schema.ini is written into the CSV's own folder so the Jet text driver reads
                 ' every column as Char text. Without it, Jet guesses column types and may turn
                 ' times or dates into numbers. Any schema.ini already in that folder is
-                ' overwritten here and deleted in Finally.
+                ' overwritten here and put back in Finally.
                 IO.File.WriteAllText(xFilePath & "\schema.ini", strSchema)
 
                 ' schema.ini を使用してOleDbで読み込む
@@ -210,6 +211,7 @@ Public Class dlgImport
         Finally
             ' schema.ini 削除
             IO.File.Delete(xFilePath & "\schema.ini")
+            If bytUserSchema IsNot Nothing Then IO.File.WriteAllBytes(xFilePath & "\schema.ini", bytUserSchema)
         End Try
 
         ' ID列の追加
