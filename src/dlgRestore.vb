@@ -473,12 +473,14 @@ Public Class dlgRestore
                         Dim drtmp() As DataRow
                         Me.Invoke(UpdateInfoDelegate, New Object() {pbInfo.Value})
                         drtmp = dtEventTable.Select("RaceID = " & drData("RaceID").ToString)
+                        If drtmp.Length = 0 Then Continue For
                         cmd.CommandText = "SELECT 大会ID FROM 大会情報 WHERE 大会 = ? AND 日付 = #" & drtmp(0)("Date").ToString & "# AND 会場 = ?"
                         cmd.Parameters.Clear()
                         cmd.Parameters.AddWithValue("@大会", drtmp(0)("Race").ToString)
                         cmd.Parameters.AddWithValue("@会場", drtmp(0)("Place").ToString)
                         strRaceID = Convert.ToString(cmd.ExecuteScalar)
                         drtmp = dtMemberTable.Select("MemberID = " & drData("MemberID").ToString)
+                        If drtmp.Length = 0 Then Continue For
                         cmd.CommandText = "SELECT 選手ID FROM 選手マスタ WHERE 氏名 = ? AND ﾌﾘｶﾞﾅ = ? AND 生年月日 = #" & drtmp(0)("Birthday").ToString & "# AND 性別ID = " & drtmp(0)("SexID").ToString
                         cmd.Parameters.Clear()
                         cmd.Parameters.AddWithValue("@氏名", drtmp(0)("Name").ToString)
@@ -528,22 +530,26 @@ Public Class dlgRestore
                         strMemberID = drDatas(0)("MemberID").ToString
                         strEventID = drDatas(0)("EventID").ToString
                         drDatas = dtEventTable.Select("RaceID = " & strRaceID)
+                        If drDatas.Length = 0 Then Continue For
                         cmd.CommandText = "SELECT 大会ID FROM 大会情報 WHERE 大会 = ? AND 日付 = #" & drDatas(0)("Date").ToString & "# AND 会場 = ?"
                         cmd.Parameters.Clear()
                         cmd.Parameters.AddWithValue("@大会", drDatas(0)("Race").ToString)
                         cmd.Parameters.AddWithValue("@会場", drDatas(0)("Place").ToString)
                         strRaceID = Convert.ToString(cmd.ExecuteScalar)
                         drDatas = dtMemberTable.Select("MemberID = " & strMemberID)
+                        If drDatas.Length = 0 Then Continue For
                         cmd.CommandText = "SELECT 選手ID FROM 選手マスタ WHERE 氏名 = ? AND ﾌﾘｶﾞﾅ = ? AND 生年月日 = #" & drDatas(0)("Birthday").ToString & "# AND 性別ID = " & drDatas(0)("SexID").ToString
                         cmd.Parameters.Clear()
                         cmd.Parameters.AddWithValue("@氏名", drDatas(0)("Name").ToString)
                         cmd.Parameters.AddWithValue("@ﾌﾘｶﾞﾅ", drDatas(0)("Phonetic").ToString)
                         strMemberID = Convert.ToString(cmd.ExecuteScalar)
                         drDatas = dtEvents.Select("EventID = " & strEventID)
+                        If drDatas.Length = 0 Then Continue For
                         cmd.CommandText = "SELECT 競技ID FROM 競技情報 WHERE 種目 = ? AND 距離 = " & drDatas(0)("EventCategory").ToString
                         cmd.Parameters.Clear()
                         cmd.Parameters.AddWithValue("@種目", drDatas(0)("EventName").ToString)
                         strEventID = Convert.ToString(cmd.ExecuteScalar)
+                        If strEventID = "" Then Continue For
                         cmd.CommandText = "SELECT 記録ID FROM 記録DB WHERE 大会ID = " & strRaceID & " AND 選手ID = " & strMemberID & " AND 競技ID = " & strEventID
                         cmd.Parameters.Clear()
                         Dim strRecordID As String = Convert.ToString(cmd.ExecuteScalar)

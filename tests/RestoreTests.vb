@@ -9,7 +9,8 @@ Public Class RestoreTests
     ''' <summary>
     ''' A Ver.1.00 data file with the tables and columns that dlgRestore reads (an SQLite file, as the Jet stand-in
     ''' opens): an athlete with a 400m and a 10000m record at one meet, a lap of the 10000m taken at 5000 m in a
-    ''' round (記録会) that Data.mdb lacks, and a field event that the restore leaves out.
+    ''' round (記録会) that Data.mdb lacks, and a field event that the restore leaves out, with a lap; a meet and an
+    ''' athlete hidden (deleted) there, whose records and lap it leaves out too.
     ''' </summary>
     Private Shared Function NewVer100File() As String
         Dim strFolder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
@@ -34,11 +35,11 @@ Public Class RestoreTests
                 "INSERT INTO EventNameTable VALUES (1, '競走', 1, 1), (2, '跳躍', 2, 1)",
                 "INSERT INTO EventTable VALUES (1, '400m', 1, 1, 1), (2, '10000m', 1, 2, 1), (3, '走幅跳', 2, 1, 1)",
                 "INSERT INTO PlaceTable VALUES (1, '市営競技場', 1)",
-                "INSERT INTO RaceTable VALUES (1, '春季記録会', '2008-05-03 00:00:00', 1, '010203', 1)",
+                "INSERT INTO RaceTable VALUES (1, '春季記録会', '2008-05-03 00:00:00', 1, '010203', 1), (2, '秋季記録会', '2008-10-03 00:00:00', 1, '01', 0)",
                 "INSERT INTO GroupTable VALUES (1, '陸上部', 1)",
-                "INSERT INTO MemberTable VALUES (1, '山田太郎', 'ﾔﾏﾀﾞﾀﾛｳ', 1, '1990-04-01 00:00:00', 1, '0102', 1)",
-                "INSERT INTO DataTable VALUES (1, 1, 1, 1, '52.34', 1), (2, 1, 1, 2, '31:02.50', 1), (3, 1, 1, 3, '6.02', 1)",
-                "INSERT INTO DetailTable VALUES (1, 2, '15:30.20', 2, 1)",
+                "INSERT INTO MemberTable VALUES (1, '山田太郎', 'ﾔﾏﾀﾞﾀﾛｳ', 1, '1990-04-01 00:00:00', 1, '0102', 1), (2, '田中一郎', 'ﾀﾅｶｲﾁﾛｳ', 1, '1991-04-01 00:00:00', 1, '01', 0)",
+                "INSERT INTO DataTable VALUES (1, 1, 1, 1, '52.34', 1), (2, 1, 1, 2, '31:02.50', 1), (3, 1, 1, 3, '6.02', 1), (4, 2, 1, 1, '51.90', 1), (5, 1, 2, 1, '55.10', 1)",
+                "INSERT INTO DetailTable VALUES (1, 2, '15:30.20', 2, 1), (2, 3, '3.01', 2, 1), (3, 4, '25.50', 2, 1)",
                 "INSERT INTO RemarksTable VALUES (1, 1, 5000, 1)"})
             cmd.ExecuteNonQuery()
         End Using
