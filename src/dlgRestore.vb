@@ -592,6 +592,8 @@ Public Class dlgRestore
             End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.Invoke(CloseDialogDelegate, New Object() {False})
+            Exit Sub
         End Try
 
         Me.Invoke(CloseDialogDelegate, New Object() {True})

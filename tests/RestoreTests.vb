@@ -79,6 +79,24 @@ Public Class RestoreTests
     End Sub
 
     <Fact>
+    Public Sub RestoreFromVer100ThatFailsIsNotReportedAsDone()
+        ' The athlete's group is hidden (deleted) in the old file: he cannot be registered, and the restore fails.
+        Dim strFile As String = NewVer100File()
+        Using cn As New SqliteConnection("Data Source=" & strFile), cmd As SqliteCommand = cn.CreateCommand
+            cn.Open()
+            cmd.CommandText = "UPDATE GroupTable SET [View] = 0"
+            cmd.ExecuteNonQuery()
+        End Using
+        Using frm As frmMain = TestEnv.OpenMainForm()
+            NewDatabase()
+            Using answers As New ModalAnswers With {.FileName = strFile}
+                frm.tsmiRestore.PerformClick()
+                Assert.StartsWith("エラー: ", answers.Messages.Last)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClosingMakesBackupThatZipOpenRestores()
         Dim frm As frmMain = TestEnv.OpenMainForm()
         Dim strStart As String = Now.ToString("yyyyMMddHHmmss") & ".dat"
