@@ -87,7 +87,8 @@ Module MainModule
 
 
     Public Sub ZipOpen(ByVal strZipPath As String, ByVal strFilePath As String)
-        Using zipFs As FileStream = New FileStream(strZipPath, FileMode.Open, FileAccess.Read), zipCs As GZipStream = New GZipStream(zipFs, CompressionMode.Decompress), srcFs As New FileStream(strFilePath, FileMode.Create, FileAccess.Write)
+        ' The archive is read whole into a file beside the target first: one that is no backup leaves the target as it was.
+        Using zipFs As FileStream = New FileStream(strZipPath, FileMode.Open, FileAccess.Read), zipCs As GZipStream = New GZipStream(zipFs, CompressionMode.Decompress), srcFs As New FileStream(strFilePath & ".tmp", FileMode.Create, FileAccess.Write)
             Dim size As Integer
             Dim buffer(1024) As Byte
 
@@ -103,6 +104,8 @@ Module MainModule
             srcFs.Close()
             zipCs.Close()
         End Using
+        File.Copy(strFilePath & ".tmp", strFilePath, True)
+        File.Delete(strFilePath & ".tmp")
     End Sub
 
 

@@ -70,12 +70,13 @@ Public Class RestoreTests
     Public Sub RestoreFromADatThatIsNoBackupReportsNoSuccess()
         Dim strFile As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".dat")
         File.WriteAllText(strFile, "not a backup")
+        ResetHome()
         Using frm As frmMain = TestEnv.OpenMainForm(), answers As New ModalAnswers With {.FileName = strFile}
             frm.tsmiRestore.PerformClick()
             Assert.Equal({"リストア", "リストア", "エラー"}, answers.Windows)
         End Using
-        ' The data that the failed extraction emptied goes: the next start is a first start.
-        ResetHome()
+        ' The data is left as it was, and the next start finds it.
+        Assert.Equal(22, Count("SELECT COUNT(*) FROM 競技DB"))
     End Sub
 
     <Fact>
