@@ -23,7 +23,7 @@ Public Class JetTests
         Return String.Join(", ", GetTableFromSQL("SELECT * FROM 競技情報 ORDER BY 種目ID, 距離").Rows.Cast(Of DataRow).Select(Function(dr) "'" & dr("競技ID").ToString & "'"))
     End Function
 
-    ''' <summary>The crosstab of 選手別一覧 (frmMain.5) for one athlete.</summary>
+    ''' <summary>The crosstab of 選手別一覧 (frmMain.IndivisualEdit) for one athlete.</summary>
     Private Shared Function IndivisualView(ByVal strAthlete As String) As DataTable
         Dim StrSQL As String = "TRANSFORM FIRST(記録DB.記録) SELECT 記録DB.大会ID, 大会マスタ.大会, 大会マスタ.日付, 大会マスタ.会場ID, 会場マスタ.会場, 記録DB.選手ID"
         StrSQL &= " FROM (((記録DB LEFT JOIN 大会マスタ ON 記録DB.大会ID = 大会マスタ.大会ID) LEFT JOIN 会場マスタ ON 大会マスタ.会場ID = 会場マスタ.会場ID)"
@@ -46,7 +46,7 @@ Public Class JetTests
         Assert.Equal(123.45F, dr("2"))
         Assert.Equal(GetType(Integer), dt.Columns("大会ID").DataType)
         Assert.Equal(#5/3/2024#, dr("日付"))
-        ' frmMain.5 finds the record of a cell by its value.
+        ' frmMain.IndivisualEdit finds the record of a cell by its value.
         Assert.Equal(intRecord, GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 大会ID = " & dr("大会ID").ToString & " AND 選手ID = " & dr("選手ID").ToString & " AND 競技ID = 2 AND 記録 = " & dr("2").ToString))
         ' A Single parameter finds it too (GetIDfromName as the lap and record editing call it).
         Assert.Equal(intRecord.ToString, GetIDfromName("記録DB", {"選手ID", "記録"}, {strAthlete, "123.45"}, {GetType(Integer), GetType(Single)}))
@@ -72,7 +72,7 @@ Public Class JetTests
         Assert.Equal(lstEvents, dt.Columns.Cast(Of DataColumn).Skip(6).Select(Function(c) c.ColumnName))
         Assert.All(dt.Columns.Cast(Of DataColumn).Skip(6), Sub(c) Assert.Equal(GetType(Single), c.DataType))
 
-        ' The best-time view (frmMain.4): MIN over all meets, one row per athlete.
+        ' The best-time view (frmMain.ContextMenuAndBesttime): MIN over all meets, one row per athlete.
         Dim strSQL As String = "TRANSFORM MIN(記録DB.記録) SELECT 記録DB.選手ID, 選手マスタ.氏名, 選手マスタ.ﾌﾘｶﾞﾅ, 選手マスタ.生年月日, 選手マスタ.性別ID, 性別マスタ.性別, 選手マスタ.グループID"
         strSQL &= " FROM ((((記録DB LEFT JOIN 選手マスタ ON 記録DB.選手ID = 選手マスタ.選手ID) LEFT JOIN 性別マスタ ON 選手マスタ.性別ID = 性別マスタ.性別ID) LEFT JOIN 大会マスタ ON 記録DB.大会ID = 大会マスタ.大会ID) LEFT JOIN 競技DB ON 記録DB.競技ID = 競技DB.競技ID)"
         strSQL &= " GROUP BY 記録DB.選手ID, 選手マスタ.氏名, 選手マスタ.ﾌﾘｶﾞﾅ, 選手マスタ.性別ID, 性別マスタ.性別, 選手マスタ.生年月日, 選手マスタ.グループID"
@@ -81,7 +81,7 @@ Public Class JetTests
         dt = GetTableFromSQL(strSQL)
         Assert.Equal(402.1F, dt.Select("選手ID = " & strAthlete)(0)("2"))
 
-        ' The lap pane (frmMain.12): MIN of ラップタイム by an unquoted list of distances.
+        ' The lap pane (frmMain.LapsAndViews): MIN of ラップタイム by an unquoted list of distances.
         Using Cn As IDisposable = OpenConnection()
             Execute(Cn, "INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 風速, 登録日時, 登録者ID) VALUES (?, ?, 400, ?, ?, ?, ?)", intRecord, 1, 66.2F, DBNull.Value, Now, strUserID)
             Execute(Cn, "INSERT INTO ラップタイムDB (記録ID, レースID, 距離, ラップタイム, 風速, 登録日時, 登録者ID) VALUES (?, ?, 800, ?, ?, ?, ?)", intRecord, 1, 67.2F, DBNull.Value, Now, strUserID)
@@ -117,7 +117,7 @@ Public Class JetTests
         Dim dr As DataRow = GetTableFromSQL("SELECT * FROM 大会情報 WHERE 大会 = '新春大会'").Rows(0)
         Assert.Equal(dtmDay, dr("日付"))
         Assert.Equal(dtmDay, dr("登録日時"))
-        ' The duplicate check of データベース管理 (frmMain.11) and a lookup by a Date parameter find it again.
+        ' The duplicate check of データベース管理 (frmMain.GridEdit) and a lookup by a Date parameter find it again.
         Assert.Equal(1, GetTableFromSQL("SELECT 大会ID FROM 大会情報 WHERE 大会 = '新春大会' AND 日付 = #" & dr("日付").ToString & "# AND 会場 = '" & dr("会場").ToString & "'").Rows.Count)
         Assert.Equal(dr("大会ID").ToString, GetIDfromName("大会マスタ", {"大会", "日付"}, {"新春大会", dtmDay.ToString}, {GetType(String), GetType(Date)}))
         Assert.Equal(1, GetTableFromSQL("SELECT * FROM 大会マスタ WHERE 日付 >= #" & dtmDay.ToString("yyyy/MM/dd") & "# AND 日付 < #2024/01/03#").Rows.Count)
