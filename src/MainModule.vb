@@ -88,7 +88,7 @@ Module MainModule
 
     Public Sub ZipOpen(ByVal strZipPath As String, ByVal strFilePath As String)
         ' The archive is read whole into a file beside the target first: one that is no backup leaves the target as it was.
-        Using zipFs As FileStream = New FileStream(strZipPath, FileMode.Open, FileAccess.Read), zipCs As GZipStream = New GZipStream(zipFs, CompressionMode.Decompress), srcFs As New FileStream(strFilePath & ".tmp", FileMode.Create, FileAccess.Write)
+        Using zipFs As FileStream = New FileStream(strZipPath, FileMode.Open, FileAccess.Read), zipCs As GZipStream = New GZipStream(zipFs, CompressionMode.Decompress), dstFs As New FileStream(strFilePath & ".tmp", FileMode.Create, FileAccess.Write)
             Dim size As Integer
             Dim buffer(1024) As Byte
 
@@ -98,10 +98,10 @@ Module MainModule
                 If size = 0 Then
                     Exit Do
                 Else
-                    srcFs.Write(buffer, 0, size)
+                    dstFs.Write(buffer, 0, size)
                 End If
             Loop
-            srcFs.Close()
+            dstFs.Close()
             zipCs.Close()
         End Using
         File.Copy(strFilePath & ".tmp", strFilePath, True)
