@@ -485,11 +485,11 @@ Module MainModule
         If MessageBox.Show("Excelファイル " & strFileName & " をデスクトップ上に作成します。", "エクスポート", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Cancel Then Exit Function
 
         '同名のファイルが存在する場合にファイル削除
-        Dim strFilePass As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\" & strFileName
-        If File.Exists(strFilePass) = True Then
+        Dim strFilePath As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\" & strFileName
+        If File.Exists(strFilePath) = True Then
             If MessageBox.Show(strFileName & " は既に存在します。上書きしますか？", "上書確認", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Cancel Then Exit Function
             Try
-                File.Delete(strFilePass)
+                File.Delete(strFilePath)
             Catch ex As Exception
                 MessageBox.Show(Err.Description, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Function
@@ -500,7 +500,7 @@ Module MainModule
         Using Cn As New OleDbConnection, Cmd As New OleDbCommand
             ' Jet with Excel 8.0 writes a .xls workbook. HDR=YES makes the column headers the
             ' first row.
-            Cn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & strFilePass & "; Extended Properties=""Excel 8.0;HDR=YES;"""
+            Cn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & strFilePath & "; Extended Properties=""Excel 8.0;HDR=YES;"""
             Cn.Open()
             Cmd.Connection = Cn
 
