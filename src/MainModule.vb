@@ -123,13 +123,13 @@ Module MainModule
 
     '文字列が整数型に変換可能であるかを返す
     '注　文字列が null の場合エラーが発生します。
-    Public Function IsInteger(ByVal buf As String) As Boolean
+    Public Function IsInteger(ByVal strValue As String) As Boolean
         Dim intCnt As Integer
         ' In VB, Nothing equals "", so Nothing and the empty string both return False. Signs, dots
         ' and full-width digits also return False.
-        If buf = "" Then Return False
-        For intCnt = 0 To buf.Length - 1
-            If Not System.Text.RegularExpressions.Regex.IsMatch(buf.Substring(intCnt, 1), "[0-9]") Then
+        If strValue = "" Then Return False
+        For intCnt = 0 To strValue.Length - 1
+            If Not System.Text.RegularExpressions.Regex.IsMatch(strValue.Substring(intCnt, 1), "[0-9]") Then
                 Return False
             End If
         Next
