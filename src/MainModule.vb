@@ -201,7 +201,7 @@ Module MainModule
     End Function
 
     '入力値から情報を引き当てる
-    Public Function GetIDfromName(ByVal strMaster As String, ByVal strField As String(), ByVal strValue As String(), ByVal t As Type()) As String
+    Public Function GetIDfromName(ByVal strMaster As String, ByVal strField As String(), ByVal strValue As String(), ByVal typValue As Type()) As String
         Dim s As String
         Dim i As Integer
 
@@ -224,7 +224,7 @@ Module MainModule
                 Dim param As Object = strValue(i)
                 ' A type of Nothing sends the text as-is. Otherwise ChangeType throws when the
                 ' text does not convert to that type.
-                If t(i) IsNot Nothing Then param = Convert.ChangeType(strValue(i), t(i))
+                If typValue(i) IsNot Nothing Then param = Convert.ChangeType(strValue(i), typValue(i))
                 Cmd.Parameters.AddWithValue(strField(i), param)
             Next
 
