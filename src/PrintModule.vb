@@ -810,8 +810,8 @@ Module PrintModule
 
         Dim SF As StringFormat
 
-        Dim MaxDate As Date
-        Dim MinDate As Date
+        Dim StartDate As Date
+        Dim EndDate As Date
 
         Dim i, j, x, y As Integer
         Dim z As Single
@@ -852,11 +852,11 @@ Module PrintModule
 
         Try
 
-            ' MaxDate is the start of the range (day 1 of the month in PrintInfo(1)) and MinDate
+            ' StartDate is the start of the range (day 1 of the month in PrintInfo(1)) and EndDate
             ' is its end (the last day of the month in PrintInfo(2)). Every axis calculation below
-            ' counts days and months forward from MaxDate.
-            MaxDate = Convert.ToDateTime(PrintInfo(1) & "1日")
-            MinDate = Convert.ToDateTime(PrintInfo(2) & "1日").AddMonths(1).AddDays(-1)
+            ' counts days and months forward from StartDate.
+            StartDate = Convert.ToDateTime(PrintInfo(1) & "1日")
+            EndDate = Convert.ToDateTime(PrintInfo(2) & "1日").AddMonths(1).AddDays(-1)
 
             ' Only the first seven characters are parsed, and the result is in whole seconds. A
             ' value starting "1:02:03" gives 3723.
@@ -878,7 +878,7 @@ Module PrintModule
             XScaleHeight = dRect.Height * 0.02
 
             ' The bottom band is three text heights, holding the month row and the year row.
-            SS2 = g.MeasureString(MaxDate.Year, Font)
+            SS2 = g.MeasureString(StartDate.Year, Font)
             MaxWidth = SS2.Height * 2 * 1.5
 
             DrawRectF = New Rectangle(dRect.Left + LineHeight, dRect.Top + XScaleHeight, dRect.Width - LineHeight - YScaleHeight, dRect.Height - XScaleHeight - MaxWidth)
@@ -951,15 +951,15 @@ Module PrintModule
             ' only to pick x, the month step between gridlines. XScaler is then replaced by pixels
             ' per day for all plotting. January to December, for example, is 12 months and 365
             ' days.
-            XScaler = DrawRectF.Width / ((MinDate.Year - MaxDate.Year) * 12 + MinDate.Month - MaxDate.Month + 1)
+            XScaler = DrawRectF.Width / ((EndDate.Year - StartDate.Year) * 12 + EndDate.Month - StartDate.Month + 1)
             Do
                 x = x + 1
             Loop While XScaler * x < XScale
 
             '(X軸)月間日数格子
-            XScaler = DrawRectF.Width / (DateDiff(DateInterval.Day, MaxDate, MinDate) + 1)
+            XScaler = DrawRectF.Width / (DateDiff(DateInterval.Day, StartDate, EndDate) + 1)
 
-            YearStr = MaxDate.Year.ToString
+            YearStr = StartDate.Year.ToString
 
             If Settings.Instance.GraphXLineVisible Then
 
@@ -968,12 +968,12 @@ Module PrintModule
                     LinearPen2.DashPattern = New Single() {1, 3}
 
                     ' The loop runs one day past the end, so a 1st of a month just after the range
-                    ' still gets its line. Only a 1st whose month offset from MaxDate is a
+                    ' still gets its line. Only a 1st whose month offset from StartDate is a
                     ' multiple of x draws.
-                    For Value As Integer = 0 To CInt(DateDiff(DateInterval.Day, MaxDate, MinDate) + 1)
+                    For Value As Integer = 0 To CInt(DateDiff(DateInterval.Day, StartDate, EndDate) + 1)
 
-                        If MaxDate.AddDays(Value).Day <> 1 Then Continue For
-                        If ((MaxDate.AddDays(Value).Year - MaxDate.Year) * 12 + MaxDate.AddDays(Value).Month - MaxDate.Month) Mod x <> 0 Then Continue For
+                        If StartDate.AddDays(Value).Day <> 1 Then Continue For
+                        If ((StartDate.AddDays(Value).Year - StartDate.Year) * 12 + StartDate.AddDays(Value).Month - StartDate.Month) Mod x <> 0 Then Continue For
 
                         g.DrawLine(LinearPen2, _
                                    DrawRectF.Left + CSng(Value) * XScaler, DrawRectF.Top, _
@@ -1040,7 +1040,7 @@ Module PrintModule
 
                         End If
 
-                        DrawPoint(p).X = CInt(DrawRectF.Left + DateDiff(DateInterval.Day, MaxDate, CDate(DRows(p)("日付"))) * XScaler)
+                        DrawPoint(p).X = CInt(DrawRectF.Left + DateDiff(DateInterval.Day, StartDate, CDate(DRows(p)("日付"))) * XScaler)
                         ' The factor (MaxRecord - MinRecord) / Abs(MaxRecord - MinRecord) is +1 or
                         ' -1. This puts MinRecord on the bottom edge and MaxRecord on the top
                         ' edge, whichever of the two is larger. With MinRecord 100 and MaxRecord
@@ -1188,10 +1188,10 @@ Module PrintModule
             'X軸
             SF.Alignment = StringAlignment.Center
 
-            For Value As Integer = 0 To CInt(DateDiff(DateInterval.Day, MaxDate, MinDate) + 1)
+            For Value As Integer = 0 To CInt(DateDiff(DateInterval.Day, StartDate, EndDate) + 1)
 
-                If MaxDate.AddDays(Value).Day <> 1 Then Continue For
-                If ((MaxDate.AddDays(Value).Year - MaxDate.Year) * 12 + MaxDate.AddDays(Value).Month - MaxDate.Month) Mod x <> 0 Then Continue For
+                If StartDate.AddDays(Value).Day <> 1 Then Continue For
+                If ((StartDate.AddDays(Value).Year - StartDate.Year) * 12 + StartDate.AddDays(Value).Month - StartDate.Month) Mod x <> 0 Then Continue For
 
 
                 '下Line
@@ -1200,7 +1200,7 @@ Module PrintModule
                            DrawRectF.Left + CSng(Value) * XScaler, DrawRectF.Bottom + Height / 2)
 
                 '月の数字
-                str = Format(MaxDate.AddDays(Value).Month, "00")
+                str = Format(StartDate.AddDays(Value).Month, "00")
 
                 SS = g.MeasureString(str, Font)
                 g.DrawString(str, _
@@ -1210,9 +1210,9 @@ Module PrintModule
                              CSng(DrawRectF.Bottom + Height / 2 + SS.Height / 2 + 5), _
                              SF)
                 '年
-                If Not Value = 0 And MaxDate.AddDays(Value).Year.ToString() = YearStr Then Continue For
+                If Not Value = 0 And StartDate.AddDays(Value).Year.ToString() = YearStr Then Continue For
 
-                YearStr = MaxDate.AddDays(Value).Year.ToString()
+                YearStr = StartDate.AddDays(Value).Year.ToString()
 
                 SS = g.MeasureString(YearStr, Font)
                 g.DrawString(YearStr, _
