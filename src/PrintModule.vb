@@ -802,7 +802,7 @@ Module PrintModule
 
         Dim MaxWidth As Single
 
-        Dim LineHeight As Single
+        Dim YLabelWidth As Single
         Dim XScaleHeight As Single
         Dim YScaleHeight As Single
 
@@ -873,7 +873,7 @@ Module PrintModule
             Loop
 
             SS = g.MeasureString(str, Font)
-            LineHeight = SS.Width * 1.4
+            YLabelWidth = SS.Width * 1.4
             YScaleHeight = dRect.Width * 0.02
             XScaleHeight = dRect.Height * 0.02
 
@@ -881,7 +881,7 @@ Module PrintModule
             SS2 = g.MeasureString(StartDate.Year, Font)
             MaxWidth = SS2.Height * 2 * 1.5
 
-            DrawRectF = New Rectangle(dRect.Left + LineHeight, dRect.Top + XScaleHeight, dRect.Width - LineHeight - YScaleHeight, dRect.Height - XScaleHeight - MaxWidth)
+            DrawRectF = New Rectangle(dRect.Left + YLabelWidth, dRect.Top + XScaleHeight, dRect.Width - YLabelWidth - YScaleHeight, dRect.Height - XScaleHeight - MaxWidth)
 
 
             ' Gridlines are never closer than 1/30 of the plot in either direction.
@@ -1101,7 +1101,7 @@ Module PrintModule
             ' Masking the gutters after plotting hides points and lines that fall outside the date
             ' or time range. The frame and axis labels must come after this, or they would be
             ' covered too.
-            g.FillRectangle(Brushes.White, New RectangleF(dRect.Left, dRect.Top, LineHeight, dRect.Height))
+            g.FillRectangle(Brushes.White, New RectangleF(dRect.Left, dRect.Top, YLabelWidth, dRect.Height))
             g.FillRectangle(Brushes.White, New RectangleF(DrawRectF.Right, dRect.Top, dRect.Right - DrawRectF.Right, dRect.Height))
 
             g.FillRectangle(Brushes.White, New RectangleF(dRect.Left, dRect.Top, dRect.Width, XScaleHeight))
