@@ -800,7 +800,7 @@ Module PrintModule
         Dim Font As New Font(FontType, dRect.Width / 100)
         Dim SS As SizeF
 
-        Dim MaxWidth As Single
+        Dim XLabelHeight As Single
 
         Dim YLabelWidth As Single
         Dim XScaleHeight As Single
@@ -879,9 +879,9 @@ Module PrintModule
 
             ' The bottom band is three text heights, holding the month row and the year row.
             SS2 = g.MeasureString(StartDate.Year, Font)
-            MaxWidth = SS2.Height * 2 * 1.5
+            XLabelHeight = SS2.Height * 2 * 1.5
 
-            DrawRectF = New Rectangle(dRect.Left + YLabelWidth, dRect.Top + XScaleHeight, dRect.Width - YLabelWidth - YScaleHeight, dRect.Height - XScaleHeight - MaxWidth)
+            DrawRectF = New Rectangle(dRect.Left + YLabelWidth, dRect.Top + XScaleHeight, dRect.Width - YLabelWidth - YScaleHeight, dRect.Height - XScaleHeight - XLabelHeight)
 
 
             ' Gridlines are never closer than 1/30 of the plot in either direction.
