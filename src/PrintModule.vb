@@ -99,19 +99,19 @@ Module PrintModule
 
     End Function
 
-    Public Function GetFont(ByVal e As PrintPageEventArgs, ByVal pString As String, ByVal strFont As Font, ByVal Rect As RectangleF) As Font
+    Public Function GetFont(ByVal e As PrintPageEventArgs, ByVal pString As String, ByVal TextFont As Font, ByVal Rect As RectangleF) As Font
 
-        Dim dFont As Font = strFont
+        Dim dFont As Font = TextFont
 
         ' Shrinks by 0.1 pt until the width fits, then does the same for the height. It stops once
         ' another step would go below zero. A font that already fits is returned unchanged. Shrunk
-        ' fonts are built from name and size only, so the style of strFont is not kept.
+        ' fonts are built from name and size only, so the style of TextFont is not kept.
         Do While Rect.Width < e.Graphics.MeasureString(pString, dFont).Width
             If dFont.Size - 0.1 < 0 Then Exit Do
 
             Dim oldFont As Font = dFont
             dFont = New Font(dFont.Name, dFont.Size - 0.1)
-            If oldFont IsNot strFont Then oldFont.Dispose()
+            If oldFont IsNot TextFont Then oldFont.Dispose()
 
         Loop
 
@@ -120,7 +120,7 @@ Module PrintModule
 
             Dim oldFont As Font = dFont
             dFont = New Font(dFont.Name, dFont.Size - 0.1)
-            If oldFont IsNot strFont Then oldFont.Dispose()
+            If oldFont IsNot TextFont Then oldFont.Dispose()
 
         Loop
 
