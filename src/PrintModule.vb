@@ -435,7 +435,7 @@ Module PrintModule
                             End If
                         End If
 
-                        str = Convert.ToString(Col3.HeaderText)
+                        str = Col3.HeaderText
 
                         rectinfo = New RectangleF(leftMargin + GridWidth, topMargin + CSng(InfoRowCount) * PerCellHeight, Rate * Col3.Width, PerCellHeight)
                         rectinfo.Inflate(-CellInnerMargin, -CellInnerMargin)
@@ -1154,7 +1154,7 @@ Module PrintModule
                     For l As Integer = 1 To CInt(1 / z - 1)
                         ' Each step adds z seconds in the direction of MaxRecord, matching the
                         ' dotted lines drawn above.
-                        Time += z * CInt((MaxRecord - MinRecord) \ Math.Abs(MaxRecord - MinRecord))
+                        Time += z * ((MaxRecord - MinRecord) \ Math.Abs(MaxRecord - MinRecord))
 
                         Dim ist As Integer = Convert.ToInt32(Time.ToString.Split("."c)(0))
 
@@ -1206,8 +1206,8 @@ Module PrintModule
                 g.DrawString(str, _
                              Font, _
                              Brushes.Black, _
-                             CSng(DrawRectF.Left + Value * XScaler), _
-                             CSng(DrawRectF.Bottom + Height / 2 + SS.Height / 2 + 5), _
+                             DrawRectF.Left + Value * XScaler, _
+                             DrawRectF.Bottom + Height / 2 + SS.Height / 2 + 5, _
                              SF)
                 '年
                 If Not Value = 0 And StartDate.AddDays(Value).Year.ToString() = YearStr Then Continue For
@@ -1218,8 +1218,8 @@ Module PrintModule
                 g.DrawString(YearStr, _
                              Font, _
                              Brushes.Black, _
-                             CSng(DrawRectF.Left + Value * XScaler), _
-                             CSng(DrawRectF.Bottom + Height / 2 + (SS.Height / 2 + 5) * 2), _
+                             DrawRectF.Left + Value * XScaler, _
+                             DrawRectF.Bottom + Height / 2 + (SS.Height / 2 + 5) * 2, _
                              SF)
 
             Next
