@@ -505,8 +505,7 @@ Public Class Settings
               Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), _
               Application.CompanyName & "\" & Application.ProductName)
         Dim FileName As String = Application.ProductName & ".config"
-        Dim SettingPath As String = System.IO.Path.Combine(Folder, FileName)
-        Return SettingPath
+        Return System.IO.Path.Combine(Folder, FileName)
     End Function
 
     'Allows only the types that make up the settings to be read from a binary file
