@@ -54,8 +54,8 @@ Public Class dlgSelectObject
             End If
         Next
 
-        btnExport.Visible = Convert.ToBoolean(Text = "インポートエラー")
-        btnNew.Visible = Convert.ToBoolean(Text = "選択")
+        btnExport.Visible = (Text = "インポートエラー")
+        btnNew.Visible = (Text = "選択")
         dgvSelectObject.StandardTab = True
         EndFlag = False
     End Sub
