@@ -2,14 +2,14 @@ Public Class dlgSelectObject
 
     Private EndFlag As Boolean
     Private Table As DataTable
-    Public Sub New(ByVal t As DataTable)
+    Public Sub New(ByVal dt As DataTable)
 
         ' この呼び出しは、Windows フォーム デザイナで必要です。
         InitializeComponent()
 
         ' InitializeComponent() 呼び出しの後で初期化を追加します。
 
-        Table = t
+        Table = dt
         ' The mode comes from the first column name, and the window title set here is later
         ' compared in Load and FormClosing, so titles and those checks must change together.
         If Table.Columns(0).ColumnName.Contains("エラー") Then
@@ -80,9 +80,9 @@ Public Class dlgSelectObject
 
     Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
         ' The same title on the same day gives the same file name.
-        Dim fstr As String = Text & Now.ToString("yyMMdd") & ".xls"
-        If Not FileExport(dgvSelectObject, fstr) Then Return
-        MessageBox.Show("デスクトップにExcelファイル " & fstr & " を出力しました。", "エクスポート")
+        Dim strFileName As String = Text & Now.ToString("yyMMdd") & ".xls"
+        If Not FileExport(dgvSelectObject, strFileName) Then Return
+        MessageBox.Show("デスクトップにExcelファイル " & strFileName & " を出力しました。", "エクスポート")
     End Sub
 
     Private Sub btnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNew.Click
