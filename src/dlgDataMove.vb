@@ -30,14 +30,14 @@ Public Class dlgDataMove
             cbSelect1.DataSource = GetTableFromName("グループマスタ")
         Else
             ' 大会リストから呼ばれる場合
-            Dim ds As DataTable = GetTableFromSQL("SELECT * FROM 大会マスタ ORDER BY 日付")
+            Dim dt As DataTable = GetTableFromSQL("SELECT * FROM 大会マスタ ORDER BY 日付")
             cbSelect2.DisplayMember = "大会"
             cbSelect2.ValueMember = "大会ID"
-            cbSelect2.DataSource = ds
+            cbSelect2.DataSource = dt
             ' Meets are ordered by 日付, so the first and last rows give the year span. For example,
             ' 2016 and 2019 give four entries. An empty 大会マスタ makes Rows(0) throw.
-            Dim iStart As Integer = Convert.ToDateTime(ds.Rows(0)("日付")).Year
-            Dim iEnd As Integer = Convert.ToDateTime(ds.Rows(ds.Rows.Count - 1)("日付")).Year
+            Dim iStart As Integer = Convert.ToDateTime(dt.Rows(0)("日付")).Year
+            Dim iEnd As Integer = Convert.ToDateTime(dt.Rows(dt.Rows.Count - 1)("日付")).Year
             For i As Integer = iStart To iEnd
                 cbSelect1.Items.Add(i.ToString & " 年")
             Next
