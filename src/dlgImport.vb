@@ -501,48 +501,48 @@ Public Class dlgImport
         strInfo = "データベースチェック中..."
         Me.Invoke(resetpbInfoDelegate, New Object() {strInfo & " ( 0 / " & xTable.Rows.Count.ToString & " )", xTable.Rows.Count})
 
-        Dim strList As String
+        Dim strMasterID As String
         For Each row As DataRow In xTable.Rows
             If Me.Text.Contains("選手別一覧") Then
                 ' In this view every row is a record of the athlete selected in the owner, intID.
                 row("選手ID") = intID
 
                 ' 会場を取得
-                strList = CStr(GetValuefromSQL("SELECT 会場ID FROM 会場マスタ WHERE 会場 = '" & row("会場").ToString.Replace("'", "''") & "'"))
+                strMasterID = CStr(GetValuefromSQL("SELECT 会場ID FROM 会場マスタ WHERE 会場 = '" & row("会場").ToString.Replace("'", "''") & "'"))
                 ' 会場ID and 大会ID stay DBNull when the venue or meet is not found. Stage 5 creates
                 ' them and fills the IDs in.
-                If strList <> "" Then
+                If strMasterID <> "" Then
                     ' 会場IDを挿入
-                    row("会場ID") = strList
+                    row("会場ID") = strMasterID
                     ' 大会IDを取得
-                    strList = CStr(GetValueFromParameters("SELECT 大会ID FROM 大会マスタ WHERE 大会 = ? AND 日付 = ? AND 会場ID = ?", row("大会").ToString, CDate(row("日付")), row("会場ID")))
-                    If strList <> "" Then row("大会ID") = strList
+                    strMasterID = CStr(GetValueFromParameters("SELECT 大会ID FROM 大会マスタ WHERE 大会 = ? AND 日付 = ? AND 会場ID = ?", row("大会").ToString, CDate(row("日付")), row("会場ID")))
+                    If strMasterID <> "" Then row("大会ID") = strMasterID
                 End If
             ElseIf Me.Text.Contains("大会別一覧") Then
-                strList = GetIDfromName("性別マスタ", {"性別"}, {row("性別").ToString}, {GetType(String)})
+                strMasterID = GetIDfromName("性別マスタ", {"性別"}, {row("性別").ToString}, {GetType(String)})
                 ' 性別がない時
-                If strList = "" Then
+                If strMasterID = "" Then
                     errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", "性別が登録されていません。"})
                 Else
-                    row("性別ID") = strList
+                    row("性別ID") = strMasterID
                 End If
                 ' In this view every row is a record of the meet selected in the owner, intID.
                 row("大会ID") = intID
 
                 ' 選手IDを取得
-                strList = CStr(GetValueFromParameters("SELECT 選手ID FROM 選手マスタ WHERE 氏名 = ? AND ﾌﾘｶﾞﾅ = ? AND 生年月日 = ? AND 性別ID = ?", row("氏名").ToString, row("ﾌﾘｶﾞﾅ").ToString, CDate(row("生年月日")), row("性別ID")))
-                If strList <> "" Then
+                strMasterID = CStr(GetValueFromParameters("SELECT 選手ID FROM 選手マスタ WHERE 氏名 = ? AND ﾌﾘｶﾞﾅ = ? AND 生年月日 = ? AND 性別ID = ?", row("氏名").ToString, row("ﾌﾘｶﾞﾅ").ToString, CDate(row("生年月日")), row("性別ID")))
+                If strMasterID <> "" Then
                     ' 選手IDを取得できた時
-                    row("選手ID") = strList
+                    row("選手ID") = strMasterID
                 Else
                     ' 選手IDを取得できないとき
                     ' グループを検出
-                    strList = CStr(GetValuefromSQL("SELECT グループID FROM グループマスタ ORDER BY グループID"))
-                    If strList = "" Then
+                    strMasterID = CStr(GetValuefromSQL("SELECT グループID FROM グループマスタ ORDER BY グループID"))
+                    If strMasterID = "" Then
                         ' グループが1つも登録されていないとき、選手を登録できない
                         errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", "グループが登録されていないため、選手を登録することができません。"})
                     Else
-                        row("グループID") = strList
+                        row("グループID") = strMasterID
                         '選手登録の時は適当なグループをとってきてあげる
                     End If
                 End If
@@ -550,42 +550,42 @@ Public Class dlgImport
                 Dim Name As String = Me.Text.Replace("インポート - データベース管理(", "").Replace(")", "")
                 Select Case Name
                     Case "競技"
-                        strList = GetIDfromName("種目マスタ", {"種目"}, {row("種目").ToString}, {GetType(String)})
+                        strMasterID = GetIDfromName("種目マスタ", {"種目"}, {row("種目").ToString}, {GetType(String)})
                         ' 種目がない時
-                        If strList = "" Then
+                        If strMasterID = "" Then
                             errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", "種目が登録されていません。"})
                         Else
-                            row("種目ID") = strList
+                            row("種目ID") = strMasterID
                         End If
-                        strList = GetIDfromName("距離マスタ", {"距離"}, {row("距離").ToString}, {GetType(Single)})
+                        strMasterID = GetIDfromName("距離マスタ", {"距離"}, {row("距離").ToString}, {GetType(Single)})
                         ' 距離がない時
-                        If strList = "" Then
+                        If strMasterID = "" Then
                             errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", "距離が登録されていません。"})
                         Else
-                            row("距離ID") = strList
+                            row("距離ID") = strMasterID
                         End If
                     Case "選手"
-                        strList = GetIDfromName("性別マスタ", {"性別"}, {row("性別").ToString}, {GetType(String)})
+                        strMasterID = GetIDfromName("性別マスタ", {"性別"}, {row("性別").ToString}, {GetType(String)})
                         ' 性別がない時
-                        If strList = "" Then
+                        If strMasterID = "" Then
                             errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", "性別が登録されていません。"})
                         Else
-                            row("性別ID") = strList
+                            row("性別ID") = strMasterID
                         End If
-                        strList = GetIDfromName("グループマスタ", {"グループ"}, {row("グループ").ToString}, {GetType(String)})
+                        strMasterID = GetIDfromName("グループマスタ", {"グループ"}, {row("グループ").ToString}, {GetType(String)})
                         ' グループがない時
-                        If strList = "" Then
+                        If strMasterID = "" Then
                             errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", "グループが登録されていません。"})
                         Else
-                            row("グループID") = strList
+                            row("グループID") = strMasterID
                         End If
                     Case "大会"
-                        strList = GetIDfromName("会場マスタ", {"会場"}, {row("会場").ToString}, {GetType(String)})
+                        strMasterID = GetIDfromName("会場マスタ", {"会場"}, {row("会場").ToString}, {GetType(String)})
                         ' 会場がない時
-                        If strList = "" Then
+                        If strMasterID = "" Then
                             errTable.Rows.Add(New Object() {CStr(xTable.Rows.IndexOf(row) + 1 + 1) & "行目", "会場が登録されていません。"})
                         Else
-                            row("会場ID") = strList
+                            row("会場ID") = strMasterID
                         End If
                     Case Else
                 End Select
