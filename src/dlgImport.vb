@@ -875,15 +875,15 @@ Public Class dlgImport
                         ' 記録がないとき
                         If row(i) Is DBNull.Value Then Continue For
 
-                        Dim strID2 As String = GetIDfromName("競技DB", {"競技"}, {xTable.Columns(i).ColumnName}, {GetType(String)})
+                        Dim strEventID As String = GetIDfromName("競技DB", {"競技"}, {xTable.Columns(i).ColumnName}, {GetType(String)})
                         cmInsert.CommandText = "INSERT INTO 記録DB (大会ID, 選手ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (?, ?, ?, ?, #" & Now.ToString & "#, " & strUserID & ")"
                         ' The record text is normalised as a record (True) before storing, as in
                         ' stage 2.
-                        Dim strValue2 As String = CStr(GetDatabaseValue(row(i), "記録", True))
+                        Dim strRecord As String = CStr(GetDatabaseValue(row(i), "記録", True))
                         cmInsert.Parameters.AddWithValue("?", row("大会ID"))
                         cmInsert.Parameters.AddWithValue("?", row("選手ID"))
-                        cmInsert.Parameters.AddWithValue("?", strID2)
-                        cmInsert.Parameters.AddWithValue("?", strValue2)
+                        cmInsert.Parameters.AddWithValue("?", strEventID)
+                        cmInsert.Parameters.AddWithValue("?", strRecord)
                         cmInsert.ExecuteNonQuery()
                         cmInsert.Parameters.Clear()
                     Next
@@ -919,13 +919,13 @@ Public Class dlgImport
                         ' 記録がないとき
                         If row(i) Is DBNull.Value Then Continue For
 
-                        Dim strID2 As String = GetIDfromName("競技DB", {"競技"}, {xTable.Columns(i).ColumnName}, {GetType(String)})
+                        Dim strEventID As String = GetIDfromName("競技DB", {"競技"}, {xTable.Columns(i).ColumnName}, {GetType(String)})
                         cmInsert.CommandText = "INSERT INTO 記録DB (大会ID, 選手ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (?, ?, ?, ?, #" & Now.ToString & "#, " & strUserID & ")"
-                        Dim strValue2 As String = CStr(GetDatabaseValue(row(i), "記録", True))
+                        Dim strRecord As String = CStr(GetDatabaseValue(row(i), "記録", True))
                         cmInsert.Parameters.AddWithValue("?", row("大会ID"))
                         cmInsert.Parameters.AddWithValue("?", row("選手ID"))
-                        cmInsert.Parameters.AddWithValue("?", strID2)
-                        cmInsert.Parameters.AddWithValue("?", strValue2)
+                        cmInsert.Parameters.AddWithValue("?", strEventID)
+                        cmInsert.Parameters.AddWithValue("?", strRecord)
                         cmInsert.ExecuteNonQuery()
                         cmInsert.Parameters.Clear()
                     Next
