@@ -863,9 +863,9 @@ Public Class dlgImport
                         row("大会ID") = GetIdentity(cnInsert)
 
                         ' 開催競技DB
-                        For Each indivisualID As Integer In Settings.Instance.RaceView
+                        For Each intEventID As Integer In Settings.Instance.RaceView
                             ' 開催競技DBにデータを追加
-                            cmInsert.CommandText = "INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (" & row("大会ID").ToString & ", " & indivisualID.ToString & ", #" & Now.ToString("yyyy/MM/dd HH:mm:ss") & "#, " & strUserID & ")"
+                            cmInsert.CommandText = "INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (" & row("大会ID").ToString & ", " & intEventID.ToString & ", #" & Now.ToString("yyyy/MM/dd HH:mm:ss") & "#, " & strUserID & ")"
                             cmInsert.ExecuteNonQuery()
                         Next
                     End If
@@ -907,9 +907,9 @@ Public Class dlgImport
                         row("選手ID") = GetIdentity(cnInsert)
 
                         ' 表示競技DB
-                        For Each indivisualID As Integer In Settings.Instance.IndivisualView
+                        For Each intEventID As Integer In Settings.Instance.IndivisualView
                             ' 表示競技DBにデータを追加
-                            cmInsert.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (" & row("選手ID").ToString & ", " & indivisualID.ToString & ", #" & Now.ToString("yyyy/MM/dd HH:mm:ss") & "#, " & strUserID & ")"
+                            cmInsert.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (" & row("選手ID").ToString & ", " & intEventID.ToString & ", #" & Now.ToString("yyyy/MM/dd HH:mm:ss") & "#, " & strUserID & ")"
                             cmInsert.ExecuteNonQuery()
                         Next
                     End If
@@ -968,9 +968,9 @@ Public Class dlgImport
 
                             ' 最新の選手IDを取得・表示競技DB
                             Dim ID As String = Convert.ToString(GetIdentity(cnInsert))
-                            For Each indivisualID As Integer In Settings.Instance.IndivisualView
+                            For Each intEventID As Integer In Settings.Instance.IndivisualView
                                 ' 表示競技DBにデータを追加
-                                cmInsert.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (" & ID & ", " & indivisualID.ToString & ", #" & Now.ToString("yyyy/MM/dd HH:mm:ss") & "#, " & strUserID & ")"
+                                cmInsert.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (" & ID & ", " & intEventID.ToString & ", #" & Now.ToString("yyyy/MM/dd HH:mm:ss") & "#, " & strUserID & ")"
                                 cmInsert.ExecuteNonQuery()
                             Next
 
@@ -988,9 +988,9 @@ Public Class dlgImport
 
                             ' 最新の大会IDを取得・開催競技DB
                             Dim ID As String = Convert.ToString(GetIdentity(cnInsert))
-                            For Each indivisualID As Integer In Settings.Instance.RaceView
+                            For Each intEventID As Integer In Settings.Instance.RaceView
                                 ' 開催競技DBにデータを追加
-                                cmInsert.CommandText = "INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (" & ID & ", " & indivisualID.ToString & ", #" & Now.ToString("yyyy/MM/dd HH:mm:ss") & "#, " & strUserID & ")"
+                                cmInsert.CommandText = "INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (" & ID & ", " & intEventID.ToString & ", #" & Now.ToString("yyyy/MM/dd HH:mm:ss") & "#, " & strUserID & ")"
                                 cmInsert.ExecuteNonQuery()
                             Next
 
