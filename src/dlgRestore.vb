@@ -296,18 +296,18 @@ Public Class dlgRestore
                             '開催競技DB登録
                             For i As Integer = 0 To dr("Event").ToString.Length - 1 Step 2
                                 Dim strEventName As String
-                                Dim strEventNameID As String
+                                Dim strEventID As String
                                 Dim drEvents() As DataRow = dtEventTable.Select("EventID = " & Convert.ToInt16(dr("Event").ToString.Substring(i, 2)).ToString)
                                 If drEvents.Length = 0 Then Continue For
                                 strEventName = drEvents(0)("Event")
                                 cmd.CommandText = "SELECT 競技ID FROM 競技情報 WHERE 競技 = ?"
                                 cmd.Parameters.Clear()
                                 cmd.Parameters.AddWithValue("@競技", strEventName)
-                                strEventNameID = Convert.ToString(cmd.ExecuteScalar)
-                                If strEventNameID = "" Then Continue For
+                                strEventID = Convert.ToString(cmd.ExecuteScalar)
+                                If strEventID = "" Then Continue For
                                 cmd.CommandText = "INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (" & _
                                     strRaceID & ", " & _
-                                    strEventNameID & ", #" & _
+                                    strEventID & ", #" & _
                                     Now.ToString & "#, " & _
                                     strUserID & ")"
                                 cmd.Parameters.Clear()
@@ -404,18 +404,18 @@ Public Class dlgRestore
                             '表示競技DB登録
                             For i As Integer = 0 To dr("Event").ToString.Length - 1 Step 2
                                 Dim strEventName As String
-                                Dim strEventNameID As String
+                                Dim strEventID As String
                                 Dim drEvents() As DataRow = dtEventTable.Select("EventID = " & Convert.ToInt16(dr("Event").ToString.Substring(i, 2)).ToString)
                                 If drEvents.Length = 0 Then Continue For
                                 strEventName = drEvents(0)("Event")
                                 cmd.CommandText = "SELECT 競技ID FROM 競技情報 WHERE 競技 = ?"
                                 cmd.Parameters.Clear()
                                 cmd.Parameters.AddWithValue("@競技", strEventName)
-                                strEventNameID = Convert.ToString(cmd.ExecuteScalar)
-                                If strEventNameID = "" Then Continue For
+                                strEventID = Convert.ToString(cmd.ExecuteScalar)
+                                If strEventID = "" Then Continue For
                                 cmd.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (" & _
                                     strMemberID & ", " & _
-                                    strEventNameID & ", #" & _
+                                    strEventID & ", #" & _
                                     Now.ToString & "#, " & _
                                     strUserID & ")"
                                 cmd.Parameters.Clear()
