@@ -516,7 +516,7 @@ Public Class dlgRestore
             Using cn As OleDbConnection = New OleDbConnection(Provider)
                 Using cmd As OleDbCommand = cn.CreateCommand
                     cn.Open()
-                    Dim dt1 As Date = Now
+                    Dim dtRegistered As Date = Now
                     For Each drDetail As DataRow In dtDetailTable.Rows
                         Dim drDatas() As DataRow
                         Dim strRaceID As String = ""
@@ -553,7 +553,7 @@ Public Class dlgRestore
                         cmd.CommandText = "SELECT 記録ID FROM 記録DB WHERE 大会ID = " & strRaceID & " AND 選手ID = " & strMemberID & " AND 競技ID = " & strEventID
                         cmd.Parameters.Clear()
                         Dim strRecordID As String = Convert.ToString(cmd.ExecuteScalar)
-                        cmd.CommandText = "SELECT ラップタイムID FROM ラップタイムDB WHERE 記録ID = " & strRecordID & " AND 登録日時 <> #" & dt1.ToString & "#"
+                        cmd.CommandText = "SELECT ラップタイムID FROM ラップタイムDB WHERE 記録ID = " & strRecordID & " AND 登録日時 <> #" & dtRegistered.ToString & "#"
                         If Convert.ToString(cmd.ExecuteScalar) <> "" Then Continue For
                         Dim strDetail As String = GetDatabaseValue(drDetail("Detail").ToString, "記録", True).ToString
                         Dim strLength As String = drDatas(0)("EventCategory").ToString
@@ -570,7 +570,7 @@ Public Class dlgRestore
                                 strLength & ", " & _
                                 strDetail & ", " & _
                                 "NULL, #" & _
-                                dt1.ToString & "#, " & _
+                                dtRegistered.ToString & "#, " & _
                                 strUserID & ")"
                             cmd.ExecuteNonQuery()
                         Else
@@ -581,7 +581,7 @@ Public Class dlgRestore
                                     drDatas(cnt)("RemarksIndex").ToString & ", " & _
                                     strDetail & ", " & _
                                     "NULL, #" & _
-                                    dt1.ToString & "#, " & _
+                                    dtRegistered.ToString & "#, " & _
                                     strUserID & ")"
                                 cmd.ExecuteNonQuery()
                             Next
