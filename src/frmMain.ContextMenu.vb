@@ -81,8 +81,8 @@ Partial Public Class frmMain
                     dgvMenu.CurrentCell = dgvMenu.Rows(hitCell.RowIndex).Cells(hitCell.ColumnIndex)
                 End If
 
-                cmsHideColumn.Visible = Convert.ToBoolean(hitCell.RowIndex < 0)
-                cmsCopy.Visible = Convert.ToBoolean(hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0)
+                cmsHideColumn.Visible = hitCell.RowIndex < 0
+                cmsCopy.Visible = hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0
                 cmsSeparator.Visible = False
                 cmsClear.Visible = False
                 cmsRowDelete.Visible = False
@@ -108,10 +108,10 @@ Partial Public Class frmMain
                 End If
 
                 cmsHideColumn.Visible = False
-                cmsCopy.Visible = Convert.ToBoolean(hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0)
+                cmsCopy.Visible = hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0
                 cmsSeparator.Visible = False
                 cmsClear.Visible = False
-                cmsRowDelete.Visible = Convert.ToBoolean(hitCell.ColumnIndex < 0)
+                cmsRowDelete.Visible = hitCell.ColumnIndex < 0
                 cmsHideColumn.Enabled = True
 
             ElseIf dgvMenu Is dgvBesttimeLap Then
@@ -124,7 +124,7 @@ Partial Public Class frmMain
                 End If
 
                 cmsHideColumn.Visible = False
-                cmsCopy.Visible = Convert.ToBoolean(hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0)
+                cmsCopy.Visible = hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0
                 cmsClear.Visible = False
                 cmsSeparator.Visible = False
                 cmsRowDelete.Visible = False
@@ -146,12 +146,12 @@ Partial Public Class frmMain
                 End If
 
                 cmsHideColumn.Visible = False
-                cmsCopy.Visible = Convert.ToBoolean(hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0)
+                cmsCopy.Visible = hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0
                 ' Clear is offered only on cells to the right of the 記録 column.
-                cmsClear.Visible = Convert.ToBoolean((hitCell.RowIndex >= 0 And hitCell.ColumnIndex > dgvMenu.Columns("記録").Index))
+                cmsClear.Visible = (hitCell.RowIndex >= 0 And hitCell.ColumnIndex > dgvMenu.Columns("記録").Index)
                 ' The separator is shown only when both Copy and Clear are visible.
-                cmsSeparator.Visible = (Convert.ToBoolean(hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0) And Convert.ToBoolean((hitCell.RowIndex >= 0 And hitCell.ColumnIndex > dgvMenu.Columns("記録").Index)))
-                cmsRowDelete.Visible = Convert.ToBoolean(hitCell.ColumnIndex < 0)
+                cmsSeparator.Visible = ((hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0) And (hitCell.RowIndex >= 0 And hitCell.ColumnIndex > dgvMenu.Columns("記録").Index))
+                cmsRowDelete.Visible = hitCell.ColumnIndex < 0
                 cmsHideColumn.Enabled = True
             Else
                 ' This branch covers every other grid, including dgvIndivisual, dgvRace and
@@ -170,11 +170,11 @@ Partial Public Class frmMain
                     End If
                 End If
 
-                cmsHideColumn.Visible = Convert.ToBoolean(hitCell.RowIndex < 0 And hitCell.ColumnIndex > intFrozenIndex)
-                cmsCopy.Visible = Convert.ToBoolean(hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0)
-                cmsClear.Visible = Convert.ToBoolean((hitCell.RowIndex >= 0 And hitCell.ColumnIndex > intFrozenIndex))
-                cmsSeparator.Visible = (Convert.ToBoolean(hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0) And Convert.ToBoolean((hitCell.RowIndex >= 0 And hitCell.ColumnIndex > intFrozenIndex)))
-                cmsRowDelete.Visible = Convert.ToBoolean(hitCell.ColumnIndex < 0)
+                cmsHideColumn.Visible = hitCell.RowIndex < 0 And hitCell.ColumnIndex > intFrozenIndex
+                cmsCopy.Visible = hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0
+                cmsClear.Visible = (hitCell.RowIndex >= 0 And hitCell.ColumnIndex > intFrozenIndex)
+                cmsSeparator.Visible = ((hitCell.ColumnIndex >= 0 And hitCell.RowIndex >= 0) And (hitCell.RowIndex >= 0 And hitCell.ColumnIndex > intFrozenIndex))
+                cmsRowDelete.Visible = hitCell.ColumnIndex < 0
                 ' Hide Column follows the enabled state of the first item in the View menu; the
                 ' ranking view has no items, so nothing to hide there.
                 cmsHideColumn.Enabled = miView.DropDownItems.Count <> 0 AndAlso miView.DropDownItems.Item(0).Enabled
@@ -187,7 +187,7 @@ Partial Public Class frmMain
             Next
 
             ' The image margin is dropped only for the graph-name grid.
-            cmsMenu.ShowImageMargin = Convert.ToBoolean(Not dgvMenu Is dgvGraphName)
+            cmsMenu.ShowImageMargin = Not dgvMenu Is dgvGraphName
         End If
     End Sub
 

@@ -240,8 +240,8 @@ Partial Public Class frmMain
         Else
             ' Import is offered only on views 1, 2 and 5. Export is offered on every view except
             ' the graph.
-            tsmiImport.Enabled = CBool(tscbSelectView.SelectedIndex <> 0) And CBool(tscbSelectView.SelectedIndex <> 3) And CBool(tscbSelectView.SelectedIndex <> 4)
-            tsmiExport.Enabled = CBool(tscbSelectView.SelectedIndex <> 3)
+            tsmiImport.Enabled = tscbSelectView.SelectedIndex <> 0 And tscbSelectView.SelectedIndex <> 3 And tscbSelectView.SelectedIndex <> 4
+            tsmiExport.Enabled = tscbSelectView.SelectedIndex <> 3
         End If
 
     End Sub
@@ -487,7 +487,7 @@ Partial Public Class frmMain
                 If Not tsmi Is tsmiAll Then
                     ' Target state: the label "すべて表示" means show everything, so items are clicked
                     ' until Checked is True. Any other label means hide everything.
-                    If tsmi.Checked <> CType(tsmiAll.Text = "すべて表示", Boolean) Then
+                    If tsmi.Checked <> (tsmiAll.Text = "すべて表示") Then
                         ' PerformClick runs tsmiView_Click, so each change is also written to
                         ' 表示競技DB.
                         tsmi.PerformClick()
@@ -524,12 +524,12 @@ Partial Public Class frmMain
     ''' At most one panel is visible. Index -1 hides them all.
     ''' </summary>
     Private Sub tscbSelectView_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tscbSelectView.SelectedIndexChanged
-        pnlBesttime.Visible = CBool(tscbSelectView.SelectedIndex = 0)
-        pnlIndivisual.Visible = CBool(tscbSelectView.SelectedIndex = 1)
-        pnlRace.Visible = CBool(tscbSelectView.SelectedIndex = 2)
-        pnlGraph.Visible = CBool(tscbSelectView.SelectedIndex = 3)
-        pnlEvent.Visible = CBool(tscbSelectView.SelectedIndex = 4)
-        pnlDatabase.Visible = CBool(tscbSelectView.SelectedIndex = 5)
+        pnlBesttime.Visible = tscbSelectView.SelectedIndex = 0
+        pnlIndivisual.Visible = tscbSelectView.SelectedIndex = 1
+        pnlRace.Visible = tscbSelectView.SelectedIndex = 2
+        pnlGraph.Visible = tscbSelectView.SelectedIndex = 3
+        pnlEvent.Visible = tscbSelectView.SelectedIndex = 4
+        pnlDatabase.Visible = tscbSelectView.SelectedIndex = 5
 
     End Sub
 
