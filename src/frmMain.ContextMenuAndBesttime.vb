@@ -189,8 +189,8 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub cmsGraphColor_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
-        Dim btn As ToolStripMenuItem = DirectCast(sender, ToolStripMenuItem)
-        Dim c As Color = Color.FromName(btn.Text)
+        Dim tsmi As ToolStripMenuItem = DirectCast(sender, ToolStripMenuItem)
+        Dim c As Color = Color.FromName(tsmi.Text)
         Dim r As Rectangle = e.ClipRectangle
         ' Shrinks the swatch by 5 px on each side, so it is 10 px narrower and shorter than the
         ' item.
@@ -201,9 +201,9 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub cmsGraphColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim btn As ToolStripMenuItem = DirectCast(sender, ToolStripMenuItem)
+        Dim tsmi As ToolStripMenuItem = DirectCast(sender, ToolStripMenuItem)
         ' The cell stores the colour name. The graph is redrawn at once so it uses the new colour.
-        Me.dgvGraphName.CurrentCell.Value = btn.Text
+        Me.dgvGraphName.CurrentCell.Value = tsmi.Text
         Me.picGraphView.Refresh()
     End Sub
 
@@ -275,16 +275,16 @@ Partial Public Class frmMain
         dt = GetTableFromSQL("SELECT * FROM 表示競技DB LEFT JOIN 競技DB ON 表示競技DB.競技ID = 競技DB.競技ID WHERE 選手ID = 0")
         For Each col As DataGridViewColumn In Me.dgvBesttime.Columns
             If col.Index <= intFrozenIndex Then Continue For
-            Dim flag As Boolean = False
+            Dim boolVisible As Boolean = False
             For Each dr As DataRow In dt.Rows
                 If col.HeaderText = Convert.ToString(dr("競技")) Then
-                    flag = True
+                    boolVisible = True
                     Exit For
                 End If
             Next
-            col.Visible = flag
+            col.Visible = boolVisible
             ' Assumes miView holds one item per pivot column, in column order: item 0 is column 7.
-            DirectCast(miView.DropDownItems(col.Index - (intFrozenIndex + 1)), ToolStripMenuItem).Checked = flag
+            DirectCast(miView.DropDownItems(col.Index - (intFrozenIndex + 1)), ToolStripMenuItem).Checked = boolVisible
         Next
 
         ' The range must be set before Value. A Value outside MinDate/MaxDate throws, so the saved
