@@ -307,33 +307,33 @@ Partial Public Class frmMain
             If e.ColumnIndex <> dgvIndivisual.Columns("日付").Index And dgvIndivisual.CurrentRow.Cells("日付").Value Is DBNull.Value Then Exit Sub
             If e.ColumnIndex <> dgvIndivisual.Columns("会場").Index And dgvIndivisual.CurrentRow.Cells("会場").Value Is DBNull.Value Then Exit Sub
 
-            Dim StrKaijoName As String = IIf(e.ColumnIndex <> dgvIndivisual.Columns("大会").Index, dgvIndivisual.CurrentRow.Cells("大会").Value, strFormatedValue)
-            Dim StrKaijoDate As String = IIf(e.ColumnIndex <> dgvIndivisual.Columns("日付").Index, dgvIndivisual.CurrentRow.Cells("日付").Value, strFormatedValue)
-            Dim StrKaijoPlaceName As String = IIf(e.ColumnIndex <> dgvIndivisual.Columns("会場").Index, dgvIndivisual.CurrentRow.Cells("会場").Value, strFormatedValue)
+            Dim strMeetName As String = IIf(e.ColumnIndex <> dgvIndivisual.Columns("大会").Index, dgvIndivisual.CurrentRow.Cells("大会").Value, strFormatedValue)
+            Dim strMeetDate As String = IIf(e.ColumnIndex <> dgvIndivisual.Columns("日付").Index, dgvIndivisual.CurrentRow.Cells("日付").Value, strFormatedValue)
+            Dim strPlaceName As String = IIf(e.ColumnIndex <> dgvIndivisual.Columns("会場").Index, dgvIndivisual.CurrentRow.Cells("会場").Value, strFormatedValue)
 
-            Dim StrKaijoPlaceID As String = GetIDfromName("会場マスタ", New String() {"会場"}, New String() {StrKaijoPlaceName}, New Type() {GetType(String)})
+            Dim strPlaceID As String = GetIDfromName("会場マスタ", New String() {"会場"}, New String() {strPlaceName}, New Type() {GetType(String)})
 
             ' An unknown venue is marked with ID -1.
-            If StrKaijoPlaceID = "" Then
+            If strPlaceID = "" Then
                 dgvIndivisual.CurrentRow.Cells("会場ID").Value = -1
-            ElseIf Not dgvIndivisual.CurrentRow.Cells("会場ID").Value.Equals(Convert.ToInt32(StrKaijoPlaceID)) Then
-                dgvIndivisual.CurrentRow.Cells("会場ID").Value = Convert.ToInt32(StrKaijoPlaceID)
+            ElseIf Not dgvIndivisual.CurrentRow.Cells("会場ID").Value.Equals(Convert.ToInt32(strPlaceID)) Then
+                dgvIndivisual.CurrentRow.Cells("会場ID").Value = Convert.ToInt32(strPlaceID)
             End If
 
             ' A meet matches only when its name, date and venue ID all agree.
-            Dim StrKaijoID As String = GetIDfromName("大会マスタ", New String() {"大会", "日付", "会場ID"}, New String() {StrKaijoName, StrKaijoDate, StrKaijoPlaceID}, New Type() {GetType(String), GetType(DateTime), GetType(Integer)})
+            Dim strMeetID As String = GetIDfromName("大会マスタ", New String() {"大会", "日付", "会場ID"}, New String() {strMeetName, strMeetDate, strPlaceID}, New Type() {GetType(String), GetType(DateTime), GetType(Integer)})
 
-            If StrKaijoID <> "" Then
+            If strMeetID <> "" Then
 
                 Dim dt As DataTable = DirectCast(dgvIndivisual.DataSource, DataTable)
-                Dim dr() As DataRow = dt.Select("選手ID = " & dgvIndivisual.CurrentRow.Cells("選手ID").Value.ToString & " AND 大会ID = " & StrKaijoID)
+                Dim dr() As DataRow = dt.Select("選手ID = " & dgvIndivisual.CurrentRow.Cells("選手ID").Value.ToString & " AND 大会ID = " & strMeetID)
                 ' The meet already on this row finds itself, which is no duplicate.
                 If dr.Length <> 0 AndAlso Not dr(0).Item("大会ID").Equals(dgvIndivisual.CurrentRow.Cells("大会ID").Value) Then
                     MessageBox.Show("この大会は既に一覧に存在します。（ESCキーでキャンセル）", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     e.Cancel = True
                     Exit Sub
                 Else
-                    dgvIndivisual.CurrentRow.Cells("大会ID").Value = Convert.ToInt32(StrKaijoID)
+                    dgvIndivisual.CurrentRow.Cells("大会ID").Value = Convert.ToInt32(strMeetID)
                 End If
 
             ElseIf dgvIndivisual.CurrentRow.Cells("大会ID").Value IsNot DBNull.Value Then
@@ -359,9 +359,9 @@ Partial Public Class frmMain
 
                 ' No meet ID at all: the user must confirm that the meet will be registered as
                 ' new, or the edit is cancelled.
-                Dim StrText As String = "大会　" & StrKaijoName & vbCrLf & vbCrLf
-                StrText &= "日付　" & StrKaijoDate & vbCrLf & vbCrLf
-                StrText &= "会場　" & StrKaijoPlaceName & vbCrLf & vbCrLf & vbCrLf
+                Dim StrText As String = "大会　" & strMeetName & vbCrLf & vbCrLf
+                StrText &= "日付　" & strMeetDate & vbCrLf & vbCrLf
+                StrText &= "会場　" & strPlaceName & vbCrLf & vbCrLf & vbCrLf
                 If MessageBox.Show(StrText + "この大会は登録されていない大会です。新規大会として登録します。", "確認", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Cancel Then
                     e.Cancel = True
                     Exit Sub
