@@ -204,12 +204,12 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        Dim drSD() As DataRow = DirectCast(dgvIndivisual.DataSource, DataTable).Select("大会ID = " & dgvIndivisual.CurrentRow.Cells("大会ID").Value.ToString)
+        Dim drs() As DataRow = DirectCast(dgvIndivisual.DataSource, DataTable).Select("大会ID = " & dgvIndivisual.CurrentRow.Cells("大会ID").Value.ToString)
 
-        If drSD.Length = 0 Then
+        If drs.Length = 0 Then
             dgvIndivisualLap.Tag = "-1"
-        ElseIf drSD(0).HasVersion(DataRowVersion.Original) AndAlso drSD(0).Item(dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name, DataRowVersion.Original) IsNot DBNull.Value Then
-            dgvIndivisualLap.Tag = GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 大会ID = " & drSD(0).Item("大会ID").ToString & " AND 選手ID = " & drSD(0).Item("選手ID").ToString & " AND 競技ID = " & dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name & " AND 記録 = " & drSD(0).Item(dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name, DataRowVersion.Original).ToString)
+        ElseIf drs(0).HasVersion(DataRowVersion.Original) AndAlso drs(0).Item(dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name, DataRowVersion.Original) IsNot DBNull.Value Then
+            dgvIndivisualLap.Tag = GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 大会ID = " & drs(0).Item("大会ID").ToString & " AND 選手ID = " & drs(0).Item("選手ID").ToString & " AND 競技ID = " & dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name & " AND 記録 = " & drs(0).Item(dgvIndivisual.Columns(dgvIndivisual.CurrentCell.ColumnIndex).Name, DataRowVersion.Original).ToString)
         Else
             dgvIndivisualLap.Tag = "-1"
         End If
