@@ -35,7 +35,6 @@ Partial Public Class frmMain
             Using oleCmd
 
                 Dim strTemp As String ' 記録ID
-                Dim strTemp1 As String ' 追加SQL文
                 Dim strEvent As String ' 競技ID
                 Dim intEvent As Integer '  競技ID
 
@@ -256,7 +255,7 @@ Partial Public Class frmMain
                         If drTemp(0)(intTemp3) IsNot DBNull.Value Then
 
                             'INSERT SQL文作成
-                            strTemp1 = "INSERT INTO 記録DB" & _
+                            oleCmd.CommandText = "INSERT INTO 記録DB" & _
                                 " (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (" & _
                                 drTemp(0).Item("選手ID").ToString & ", " & _
                                 drTemp(0).Item("大会ID").ToString & ", " & _
@@ -264,7 +263,6 @@ Partial Public Class frmMain
                                 DateAndTime.Now.ToString & "#, " & _
                                 strUserID & ")"
 
-                            oleCmd.CommandText = strTemp1
                             oleCmd.Parameters.Clear()
                             ' The result is passed as a parameter, so its value keeps the cell's
                             ' type.
