@@ -14,18 +14,18 @@ Partial Public Class frmMain
     Private Sub dgvIndivisual_RowValidated(sender As Object, e As DataGridViewCellEventArgs) Handles dgvIndivisual.RowValidated
 
         Dim objDT As DataTable
-        Dim drTemp() As DataRow
+        Dim drs() As DataRow
         Dim oleCon As OleDbConnection
         Dim oleCmd As OleDbCommand
 
         objDT = dgvIndivisual.DataSource
-        drTemp = objDT.Select("大会ID = " & intKeyID.ToString)
+        drs = objDT.Select("大会ID = " & intKeyID.ToString)
 
-        If drTemp.Length = 0 Then
+        If drs.Length = 0 Then
             Exit Sub
         End If
 
-        If drTemp(0).RowState = DataRowState.Unchanged Then Exit Sub
+        If drs(0).RowState = DataRowState.Unchanged Then Exit Sub
 
         oleCon = New OleDbConnection(Provider)
 
@@ -34,66 +34,65 @@ Partial Public Class frmMain
 
             Using oleCmd
 
-                Dim strTemp As String ' 記録ID
+                Dim strRecordID As String ' 記録ID
                 Dim strEvent As String ' 競技ID
                 Dim intEvent As Integer '  競技ID
 
                 Dim objDT1 As DataTable
 
-                Dim intRaceID2 As Integer
                 Dim objDT2 As DataTable
 
-                Dim intTemp3 As Integer ' Loop用
+                Dim intColumn As Integer ' Loop用
 
                 oleCon.Open()
 
-                If drTemp(0).RowState = DataRowState.Added Then ' ADD処理
+                If drs(0).RowState = DataRowState.Added Then ' ADD処理
 
                     ' Registers a new venue and then writes its real ID back into the row, so the
                     ' meet INSERT below stores a valid 会場ID.
-                    If drTemp(0).Item("会場ID") < 0 Then
+                    If drs(0).Item("会場ID") < 0 Then
                         ' 会場新規登録
                         oleCmd.CommandText = "INSERT INTO 会場マスタ" & _
                                 " (会場, 登録日時, 登録者ID) VALUES (?, #" & _
                                 Now.ToString & "#, " & _
                                 strUserID & ")"
                         oleCmd.Parameters.Clear()
-                        oleCmd.Parameters.AddWithValue("@会場", drTemp(0).Item("会場").ToString)
+                        oleCmd.Parameters.AddWithValue("@会場", drs(0).Item("会場").ToString)
 
                         oleCmd.ExecuteNonQuery()
                         oleCmd.Parameters.Clear()
 
                         ' 会場ID再設定
-                        drTemp(0).Item("会場ID") = GetIdentity(oleCon)
+                        drs(0).Item("会場ID") = GetIdentity(oleCon)
 
                     End If
 
                     ' After this INSERT the row takes the new 大会ID, and every record INSERT in the
                     ' loop below uses that ID.
-                    If drTemp(0).Item("大会ID") < 0 Then
+                    If drs(0).Item("大会ID") < 0 Then
 
                         '新規開催日別の開催競技登録
                         oleCmd.CommandText = "INSERT INTO 大会マスタ" & _
                              " (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES (?, #" & _
-                             drTemp(0).Item("日付").ToString & "#, " & _
-                             drTemp(0).Item("会場ID").ToString & ", #" & _
+                             drs(0).Item("日付").ToString & "#, " & _
+                             drs(0).Item("会場ID").ToString & ", #" & _
                              Now.ToString & "#, " & _
                              strUserID & ")"
                         oleCmd.Parameters.Clear()
-                        oleCmd.Parameters.AddWithValue("@大会", drTemp(0).Item("大会").ToString)
+                        oleCmd.Parameters.AddWithValue("@大会", drs(0).Item("大会").ToString)
 
                         oleCmd.ExecuteNonQuery()
                         oleCmd.Parameters.Clear()
 
                         ' 大会ID再設定
-                        drTemp(0).Item("大会ID") = GetIdentity(oleCon)
+                        drs(0).Item("大会ID") = GetIdentity(oleCon)
 
                         ' A new meet gets one 開催競技DB row for each event ID in
                         ' Settings.Instance.RaceView.
                         For Each intEvent In Settings.Instance.RaceView ' 開催競技登録
                             oleCmd.CommandText = "INSERT INTO 開催競技DB" &
                                                  " (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (" & _
-                                                 drTemp(0).Item("大会ID").ToString & ", " & _
+                                                 drs(0).Item("大会ID").ToString & ", " & _
                                                  intEvent.ToString & ", #" & _
                                                  Now.ToString & "#, " & _
                                                  strUserID & ")"
@@ -106,22 +105,22 @@ Partial Public Class frmMain
 
                         ' Rows(0) requires the meet to exist in 大会マスタ. The meet is updated only
                         ' when its stored name, date or venue differs from the grid.
-                        objDT1 = GetTableFromSQL("SELECT * FROM 大会マスタ WHERE 大会ID = " & drTemp(0).Item("大会ID").ToString)
+                        objDT1 = GetTableFromSQL("SELECT * FROM 大会マスタ WHERE 大会ID = " & drs(0).Item("大会ID").ToString)
 
-                        If Not (objDT1.Rows(0).Item("大会") = drTemp(0).Item("大会") And _
-                            objDT1.Rows(0).Item("日付") = drTemp(0).Item("日付") And _
-                            objDT1.Rows(0).Item("会場ID") = drTemp(0).Item("会場ID")) Then
+                        If Not (objDT1.Rows(0).Item("大会") = drs(0).Item("大会") And _
+                            objDT1.Rows(0).Item("日付") = drs(0).Item("日付") And _
+                            objDT1.Rows(0).Item("会場ID") = drs(0).Item("会場ID")) Then
 
                             '開催日変更
                             oleCmd.CommandText = "UPDATE 大会マスタ SET 大会 = ?, " & _
                                                 " 日付 = #" & _
-                                                drTemp(0).Item("日付").ToString & "#, 会場ID = " & _
-                                                drTemp(0).Item("会場ID").ToString & _
+                                                drs(0).Item("日付").ToString & "#, 会場ID = " & _
+                                                drs(0).Item("会場ID").ToString & _
                                                 ", 登録日時 = #" & DateAndTime.Now.ToString & _
                                                 "#, 登録者ID = " & strUserID & _
-                                                " WHERE 大会ID = " & drTemp(0).Item("大会ID").ToString
+                                                " WHERE 大会ID = " & drs(0).Item("大会ID").ToString
                             oleCmd.Parameters.Clear()
-                            oleCmd.Parameters.AddWithValue("@大会", drTemp(0).Item("大会").ToString)
+                            oleCmd.Parameters.AddWithValue("@大会", drs(0).Item("大会").ToString)
 
                             oleCmd.ExecuteNonQuery()
                             oleCmd.Parameters.Clear()
@@ -129,61 +128,61 @@ Partial Public Class frmMain
 
                     End If
 
-                ElseIf drTemp(0).RowState = DataRowState.Modified Then ' Modified処理
+                ElseIf drs(0).RowState = DataRowState.Modified Then ' Modified処理
 
                     'MODIFIED処理
                     'Version Original 対象フィールド比較
-                    If Not (drTemp(0).Item("大会").Equals(drTemp(0).Item("大会", DataRowVersion.Original)) And _
-                        drTemp(0).Item("日付").Equals(drTemp(0).Item("日付", DataRowVersion.Original)) And _
-                        drTemp(0).Item("会場ID").Equals(drTemp(0).Item("会場ID", DataRowVersion.Original))) Then
+                    If Not (drs(0).Item("大会").Equals(drs(0).Item("大会", DataRowVersion.Original)) And _
+                        drs(0).Item("日付").Equals(drs(0).Item("日付", DataRowVersion.Original)) And _
+                        drs(0).Item("会場ID").Equals(drs(0).Item("会場ID", DataRowVersion.Original))) Then
 
                         ' This block is reached only when the meet name, date or venue differs
                         ' from its Original value, so edits to result cells alone never touch the
                         ' venue or meet tables.
-                        If drTemp(0).Item("会場ID") < 0 Then
+                        If drs(0).Item("会場ID") < 0 Then
                             ' 会場新規登録
                             oleCmd.CommandText = "INSERT INTO 会場マスタ" &
                                                  " (会場, 登録日時, 登録者ID) VALUES (?, #" &
                                                  Now.ToString & "#, " &
                                                  strUserID & ")"
                             oleCmd.Parameters.Clear()
-                            oleCmd.Parameters.AddWithValue("@会場", drTemp(0).Item("会場").ToString)
+                            oleCmd.Parameters.AddWithValue("@会場", drs(0).Item("会場").ToString)
 
                             oleCmd.ExecuteNonQuery()
                             oleCmd.Parameters.Clear()
 
                             ' 会場ID再設定
-                            drTemp(0).Item("会場ID") = GetIdentity(oleCon)
+                            drs(0).Item("会場ID") = GetIdentity(oleCon)
 
                         End If
 
 
-                        If drTemp(0).Item("大会ID") < 0 Then
+                        If drs(0).Item("大会ID") < 0 Then
                             'Record Added
 
                             ' 大会新規登録
                             oleCmd.CommandText = "INSERT INTO 大会マスタ" & _
                                  " (大会, 日付, 会場ID, 登録日時, 登録者ID) VALUES (?, #" & _
-                                drTemp(0).Item("日付").ToString & "#, " & _
-                                 drTemp(0).Item("会場ID").ToString & ", #" & _
+                                drs(0).Item("日付").ToString & "#, " & _
+                                 drs(0).Item("会場ID").ToString & ", #" & _
                                                  Now.ToString & "#, " & _
                                                  strUserID & ")"
                             oleCmd.Parameters.Clear()
-                            oleCmd.Parameters.AddWithValue("@大会", drTemp(0).Item("大会").ToString)
+                            oleCmd.Parameters.AddWithValue("@大会", drs(0).Item("大会").ToString)
 
                             oleCmd.ExecuteNonQuery()
                             oleCmd.Parameters.Clear()
 
                             ' 大会ID再設定
-                            drTemp(0).Item("大会ID") = GetIdentity(oleCon)
+                            drs(0).Item("大会ID") = GetIdentity(oleCon)
 
                             ' 開催競技再設定
-                            For Each intRaceID2 In Settings.Instance.RaceView ' 開催競技登録
+                            For Each intEvent In Settings.Instance.RaceView ' 開催競技登録
 
                                 oleCmd.CommandText = "INSERT INTO 開催競技DB" &
                                                      " (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (" & _
-                                                     drTemp(0).Item("大会ID").ToString & ", " & _
-                                                     intRaceID2.ToString & ", #" & _
+                                                     drs(0).Item("大会ID").ToString & ", " & _
+                                                     intEvent.ToString & ", #" & _
                                                      Now.ToString & "#, " & _
                                                      strUserID & ")"
 
@@ -195,21 +194,21 @@ Partial Public Class frmMain
                         Else
                             'Record Updated
 
-                            objDT2 = GetTableFromSQL("SELECT * FROM 大会マスタ WHERE 大会ID = " & drTemp(0).Item("大会ID").ToString)
+                            objDT2 = GetTableFromSQL("SELECT * FROM 大会マスタ WHERE 大会ID = " & drs(0).Item("大会ID").ToString)
 
 
-                            If Not (objDT2.Rows(0).Item("大会") = drTemp(0).Item("大会") And _
-                                objDT2.Rows(0).Item("日付") = drTemp(0).Item("日付") And _
-                                objDT2.Rows(0).Item("会場ID") = drTemp(0).Item("会場ID")) Then
+                            If Not (objDT2.Rows(0).Item("大会") = drs(0).Item("大会") And _
+                                objDT2.Rows(0).Item("日付") = drs(0).Item("日付") And _
+                                objDT2.Rows(0).Item("会場ID") = drs(0).Item("会場ID")) Then
 
                                 oleCmd.CommandText = "UPDATE 大会マスタ SET 大会 = ?, " & _
                                     " 日付 = #" & _
-                                    drTemp(0).Item("日付").ToString & "#, 会場ID = " & _
-                                    drTemp(0).Item("会場ID").ToString & ", 登録日時 = #" & _
+                                    drs(0).Item("日付").ToString & "#, 会場ID = " & _
+                                    drs(0).Item("会場ID").ToString & ", 登録日時 = #" & _
                                     Now.ToString & "#, 登録者ID = " & strUserID & _
-                                    " WHERE 大会ID = " & drTemp(0).Item("大会ID").ToString
+                                    " WHERE 大会ID = " & drs(0).Item("大会ID").ToString
                                 oleCmd.Parameters.Clear()
-                                oleCmd.Parameters.AddWithValue("@大会", drTemp(0).Item("大会").ToString)
+                                oleCmd.Parameters.AddWithValue("@大会", drs(0).Item("大会").ToString)
 
                                 oleCmd.ExecuteNonQuery()
                                 oleCmd.Parameters.Clear()
@@ -223,14 +222,14 @@ Partial Public Class frmMain
                         ' moved from the old 大会ID to the new one. It must run before the event
                         ' loop, because the SELECT, UPDATE and DELETE there filter on the current
                         ' 大会ID.
-                        If Not drTemp(0).Item("大会ID").Equals(drTemp(0).Item("大会ID", DataRowVersion.Original)) Then
+                        If Not drs(0).Item("大会ID").Equals(drs(0).Item("大会ID", DataRowVersion.Original)) Then
 
                             oleCmd.CommandText = "UPDATE 記録DB SET 大会ID = " & _
-                                                 drTemp(0).Item("大会ID").ToString & _
+                                                 drs(0).Item("大会ID").ToString & _
                                                  " WHERE 選手ID = " & _
-                                                 drTemp(0).Item("選手ID").ToString & _
+                                                 drs(0).Item("選手ID").ToString & _
                                                  " AND 大会ID = " & _
-                                                 drTemp(0).Item("大会ID", DataRowVersion.Original).ToString
+                                                 drs(0).Item("大会ID", DataRowVersion.Original).ToString
 
                             oleCmd.ExecuteNonQuery()
 
@@ -243,22 +242,22 @@ Partial Public Class frmMain
                 ' The columns after intFrozenIndex are event columns, and each column name is a
                 ' 競技ID. With intFrozenIndex = 5, columns 0 to 5 are fixed and column 6 is the
                 ' first event.
-                For intTemp3 = intFrozenIndex + 1 To objDT.Columns.Count - 1 '競技毎処理
+                For intColumn = intFrozenIndex + 1 To objDT.Columns.Count - 1 '競技毎処理
 
-                    strEvent = objDT.Columns.Item(intTemp3).ColumnName ' ColumnName = 競技ID(カラム数可変)
+                    strEvent = objDT.Columns.Item(intColumn).ColumnName ' ColumnName = 競技ID(カラム数可変)
 
 
                     ' RowState is still Added or Modified here, because assigning the new IDs
                     ' above does not change the state and AcceptChanges only runs at the end.
-                    If drTemp(0).RowState = DataRowState.Added Then ' Record Added 処理
+                    If drs(0).RowState = DataRowState.Added Then ' Record Added 処理
 
-                        If drTemp(0)(intTemp3) IsNot DBNull.Value Then
+                        If drs(0)(intColumn) IsNot DBNull.Value Then
 
                             'INSERT SQL文作成
                             oleCmd.CommandText = "INSERT INTO 記録DB" & _
                                 " (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (" & _
-                                drTemp(0).Item("選手ID").ToString & ", " & _
-                                drTemp(0).Item("大会ID").ToString & ", " & _
+                                drs(0).Item("選手ID").ToString & ", " & _
+                                drs(0).Item("大会ID").ToString & ", " & _
                                 strEvent & ", ?, #" & _
                                 DateAndTime.Now.ToString & "#, " & _
                                 strUserID & ")"
@@ -266,40 +265,40 @@ Partial Public Class frmMain
                             oleCmd.Parameters.Clear()
                             ' The result is passed as a parameter, so its value keeps the cell's
                             ' type.
-                            oleCmd.Parameters.AddWithValue("@記録", drTemp(0).Item(intTemp3))
+                            oleCmd.Parameters.AddWithValue("@記録", drs(0).Item(intColumn))
                             oleCmd.ExecuteNonQuery()
                             oleCmd.Parameters.Clear()
 
                         End If
 
 
-                    ElseIf drTemp(0).RowState = DataRowState.Modified Then ' Record Modifies 処理
+                    ElseIf drs(0).RowState = DataRowState.Modified Then ' Record Modifies 処理
 
                         ' A cell that is unchanged, including one that was empty and is still
                         ' empty, writes nothing.
-                        If drTemp(0).Item(intTemp3).Equals(drTemp(0).Item(intTemp3, DataRowVersion.Original)) Then
+                        If drs(0).Item(intColumn).Equals(drs(0).Item(intColumn, DataRowVersion.Original)) Then
                             Continue For
                         End If
 
                         ' When a result is cleared, its record and that record's lap times are
                         ' both deleted. The 記録ID is read first so the lap times can still be found
                         ' after the record row is gone.
-                        If drTemp(0)(intTemp3) Is DBNull.Value Then
+                        If drs(0)(intColumn) Is DBNull.Value Then
 
                             oleCmd.CommandText = "SELECT 記録ID FROM 記録DB WHERE 選手ID = " &
-                                drTemp(0).Item("選手ID").ToString() &
-                                " AND 大会ID = " & drTemp(0).Item("大会ID").ToString &
+                                drs(0).Item("選手ID").ToString() &
+                                " AND 大会ID = " & drs(0).Item("大会ID").ToString &
                                 " AND 競技ID = " & strEvent
 
-                            strTemp = Convert.ToString(oleCmd.ExecuteScalar())
+                            strRecordID = Convert.ToString(oleCmd.ExecuteScalar())
 
                             '記録 -> DBNullの場合
-                            oleCmd.CommandText = "DELETE FROM 記録DB WHERE 記録ID = " & strTemp
+                            oleCmd.CommandText = "DELETE FROM 記録DB WHERE 記録ID = " & strRecordID
                             oleCmd.ExecuteNonQuery()
-                            oleCmd.CommandText = "DELETE FROM ラップタイムDB WHERE 記録ID = " & strTemp
+                            oleCmd.CommandText = "DELETE FROM ラップタイムDB WHERE 記録ID = " & strRecordID
                             oleCmd.ExecuteNonQuery()
 
-                        ElseIf drTemp(0)(intTemp3, DataRowVersion.Original) Is DBNull.Value Then
+                        ElseIf drs(0)(intColumn, DataRowVersion.Original) Is DBNull.Value Then
 
                             '元の値がDBNullの場合
 
@@ -307,15 +306,15 @@ Partial Public Class frmMain
 
                             oleCmd.CommandText = "INSERT INTO 記録DB" & _
                                                 " (選手ID, 大会ID, 競技ID, 記録, 登録日時, 登録者ID) VALUES (" & _
-                                                drTemp(0).Item("選手ID").ToString & ", " & _
-                                                drTemp(0).Item("大会ID").ToString & ", " & _
+                                                drs(0).Item("選手ID").ToString & ", " & _
+                                                drs(0).Item("大会ID").ToString & ", " & _
                                                 strEvent & ", ?, #" & _
                                                 DateAndTime.Now.ToString & "#, " & _
                                                 strUserID & ")"
                             ' The cell was empty before and now has a value, so a new record is
                             ' inserted rather than updated.
                             oleCmd.Parameters.Clear()
-                            oleCmd.Parameters.AddWithValue("@記録", drTemp(0).Item(intTemp3))
+                            oleCmd.Parameters.AddWithValue("@記録", drs(0).Item(intColumn))
 
                             oleCmd.ExecuteNonQuery()
                             oleCmd.Parameters.Clear()
@@ -326,12 +325,12 @@ Partial Public Class frmMain
                             ' this athlete, meet and event is updated in place.
                             oleCmd.CommandText = "UPDATE 記録DB SET 記録 = ?" & _
                                 " WHERE 選手ID = " & _
-                                drTemp(0).Item("選手ID").ToString & _
+                                drs(0).Item("選手ID").ToString & _
                                 " AND 大会ID = " & _
-                                drTemp(0).Item("大会ID").ToString & _
+                                drs(0).Item("大会ID").ToString & _
                                 " AND 競技ID = " & strEvent
                             oleCmd.Parameters.Clear()
-                            oleCmd.Parameters.AddWithValue("@記録", drTemp(0).Item(intTemp3))
+                            oleCmd.Parameters.AddWithValue("@記録", drs(0).Item(intColumn))
 
                             oleCmd.ExecuteNonQuery()
                             oleCmd.Parameters.Clear()
@@ -346,13 +345,13 @@ Partial Public Class frmMain
                 ' 処理後に大会名、会場名を更新
                 If e.ColumnIndex = dgvIndivisual.Columns("大会").Index Then
                     ' 大会名がNullでない場合
-                    If Not drTemp(0).Item("大会") Is DBNull.Value Then
+                    If Not drs(0).Item("大会") Is DBNull.Value Then
                         ' 大会名がすでに登録されていない場合
-                        If Not acSource1.Contains(CType(drTemp(0).Item("大会"), String)) Then
+                        If Not acSource1.Contains(CType(drs(0).Item("大会"), String)) Then
 
 
                             ' 大会名追加
-                            acSource1.Add(drTemp(0).Item("大会"))
+                            acSource1.Add(drs(0).Item("大会"))
 
                         End If
                     End If
@@ -362,10 +361,10 @@ Partial Public Class frmMain
                 ' only when that column was the one edited.
                 If e.ColumnIndex = dgvIndivisual.Columns("会場").Index Then
                     ' 会場名がNullでない場合
-                    If Not drTemp(0).Item("会場") Is DBNull.Value Then
+                    If Not drs(0).Item("会場") Is DBNull.Value Then
                         ' 会場名がすでに登録されていない場合
-                        If Not acSource2.Contains(drTemp(0).Item("会場")) Then
-                            acSource2.Add(drTemp(0).Item("会場"))
+                        If Not acSource2.Contains(drs(0).Item("会場")) Then
+                            acSource2.Add(drs(0).Item("会場"))
                         End If
                     End If
                 End If
@@ -375,7 +374,7 @@ Partial Public Class frmMain
                 ' This must stay last. AcceptChanges marks the row Unchanged, so the next
                 ' validation exits early instead of inserting again, and the saved values become
                 ' the Original values that later edits are compared against.
-                drTemp(0).AcceptChanges()
+                drs(0).AcceptChanges()
                 oleCon.Close()
 
             End Using
