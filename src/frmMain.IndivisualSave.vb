@@ -504,7 +504,7 @@ Partial Public Class frmMain
 
     Private Sub SetlbIndivisualNameFilter()
 
-        Dim strTemp As String
+        Dim strFilter As String
         Dim objDT As DataTable
 
         ' Exits until the group combo is bound and the sex list is filled.
@@ -512,17 +512,17 @@ Partial Public Class frmMain
 
         objDT = lbIndivisualName.DataSource
 
-        ' strTemp is never empty at this point, so the check below always adds " AND ".
-        strTemp = "グループID = " & cbIndivisualGroup.SelectedValue.ToString
+        ' strFilter is never empty at this point, so the check below always adds " AND ".
+        strFilter = "グループID = " & cbIndivisualGroup.SelectedValue.ToString
 
         If cbIndivisualSex.SelectedIndex <> 0 Then
-            If strTemp <> "" Then strTemp &= " AND "
+            If strFilter <> "" Then strFilter &= " AND "
             ' This relies on 性別ID values running 1, 2, ... in the same order as the 性別マスタ rows
             ' shown in the combo.
-            strTemp &= "性別ID = " & cbIndivisualSex.SelectedIndex.ToString
+            strFilter &= "性別ID = " & cbIndivisualSex.SelectedIndex.ToString
         End If
 
-        objDT.DefaultView.RowFilter = strTemp
+        objDT.DefaultView.RowFilter = strFilter
 
         ' Setting -1 and then 0 raises a selection change even when index 0 was already selected
         ' before the filter changed.
@@ -536,10 +536,10 @@ Partial Public Class frmMain
     Private Sub SetdgvIndivisualFilter()
 
         Dim objDT As DataTable
-        Dim RowTemp As DataRow
-        Dim ColTemp As DataGridViewColumn
-        Dim bolTemp As Boolean
-        Dim intTemp1, intTemp2 As Integer
+        Dim dr As DataRow
+        Dim col As DataGridViewColumn
+        Dim boolVisible As Boolean
+        Dim intIndex As Integer
 
         ' New rows can be added only while an athlete is selected.
         dgvIndivisual.AllowUserToAddRows = Not lbIndivisualName.SelectedValue Is Nothing
@@ -553,44 +553,44 @@ Partial Public Class frmMain
 
         If lbIndivisualName.SelectedValue Is Nothing Then
             ' Disabled
-            For intTemp1 = 0 To miView.DropDownItems.Count - 1
-                miView.DropDownItems(intTemp1).Enabled = False
+            For intIndex = 0 To miView.DropDownItems.Count - 1
+                miView.DropDownItems(intIndex).Enabled = False
                 ' With no athlete selected, every item is disabled and all but the last two are
                 ' checked. For example, with 10 items, items 0 to 7 are checked.
-                If intTemp1 <= miView.DropDownItems.Count - 3 Then
-                    DirectCast(miView.DropDownItems(intTemp1), ToolStripMenuItem).Checked = True
+                If intIndex <= miView.DropDownItems.Count - 3 Then
+                    DirectCast(miView.DropDownItems(intIndex), ToolStripMenuItem).Checked = True
                 End If
             Next
         Else
             ' Enabled
-            For intTemp2 = 0 To miView.DropDownItems.Count - 1
-                miView.DropDownItems(intTemp2).Enabled = True
+            For intIndex = 0 To miView.DropDownItems.Count - 1
+                miView.DropDownItems(intIndex).Enabled = True
             Next
             objDT = GetTableFromSQL("SELECT * FROM 表示競技DB LEFT JOIN 競技DB ON 表示競技DB.競技ID = 競技DB.競技ID WHERE 選手ID = " & lbIndivisualName.SelectedValue.ToString)
 
 
-            For Each ColTemp In dgvIndivisual.Columns ' 競技をループ
+            For Each col In dgvIndivisual.Columns ' 競技をループ
 
-                If ColTemp.Index <= intFrozenIndex Then Continue For ' 固定項目をスキップ
+                If col.Index <= intFrozenIndex Then Continue For ' 固定項目をスキップ
 
-                bolTemp = False
+                boolVisible = False
 
-                For Each RowTemp In objDT.Rows
+                For Each dr In objDT.Rows
                     ' Columns are matched by header text against the event name (競技), not by
                     ' column name.
-                    If ColTemp.HeaderText = Convert.ToString(RowTemp("競技")) Then
-                        bolTemp = True
+                    If col.HeaderText = Convert.ToString(dr("競技")) Then
+                        boolVisible = True
                         Exit For
                     End If
 
                 Next
 
                 ' 表示・非表示
-                ColTemp.Visible = bolTemp
+                col.Visible = boolVisible
                 ' The menu item index equals the column index minus intFrozenIndex minus 1, so
                 ' column 6 maps to item 0. The menu items must stay in the same order as the event
                 ' columns.
-                DirectCast(miView.DropDownItems(ColTemp.Index - intFrozenIndex - 1), ToolStripMenuItem).Checked = bolTemp
+                DirectCast(miView.DropDownItems(col.Index - intFrozenIndex - 1), ToolStripMenuItem).Checked = boolVisible
 
 
             Next
