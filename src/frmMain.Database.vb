@@ -261,7 +261,7 @@ Partial Public Class frmMain
                     If i <> 1 Then strSQL2 += ", "
                     strSQL2 += GetDataString( _
                             DBRow(0).Item(dtbDB.Columns(i).ColumnName), _
-                            CType(DBRow(0).Item(dtbDB.Columns(i).ColumnName).GetType, Type))
+                            DBRow(0).Item(dtbDB.Columns(i).ColumnName).GetType)
                 Next
                 MyCommand.CommandText = strSQL1 + strSQL2 + ")"
                 MyCommand.ExecuteNonQuery()
@@ -288,8 +288,7 @@ Partial Public Class frmMain
 
                         Dim bs As New BindingSource
                         bs.DataSource = dgvDatabaseView.DataSource
-                        Dim intRowNum As Integer = CType( _
-                                bs.Find("競技ID", intSyumoku), Integer)
+                        Dim intRowNum As Integer = bs.Find("競技ID", intSyumoku)
                         dgvDatabaseView.Rows(intRowNum).Cells("チェック").Value = True
                     Next
                 ElseIf lbDatabaseTable.Text = "大会" Then
@@ -305,8 +304,7 @@ Partial Public Class frmMain
 
                         Dim bs As New BindingSource
                         bs.DataSource = dgvDatabaseView.DataSource
-                        Dim intRowNum As Integer = CType( _
-                                bs.Find("競技ID", intSyumoku), Integer)
+                        Dim intRowNum As Integer = bs.Find("競技ID", intSyumoku)
                         dgvDatabaseView.Rows(intRowNum).Cells("チェック").Value = True
                     Next
 

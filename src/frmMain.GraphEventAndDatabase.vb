@@ -588,7 +588,7 @@ Partial Public Class frmMain
         dgvDatabaseView.DataSource = Nothing
 
         ' The event-check list on the right is shown only for the 選手 and 大会 tables.
-        scDatabase.Panel2Collapsed = Not (Convert.ToBoolean(lbDatabaseTable.Text = "選手" Or lbDatabaseTable.Text = "大会"))
+        scDatabase.Panel2Collapsed = Not (lbDatabaseTable.Text = "選手" Or lbDatabaseTable.Text = "大会")
 
         If Not scDatabase.Panel2Collapsed Then
             dt = GetTableFromSQL("SELECT 競技ID, 競技 FROM 競技情報 ORDER BY 種目ID, 距離")
@@ -739,10 +739,10 @@ Partial Public Class frmMain
             End If
             '競技カラムとラップ表示カラムは編集可能
             'それ以外のカラムは競技IDが18以下の場合編集不可
-            dgvDatabase.CurrentCell.ReadOnly = Convert.ToBoolean((e.ColumnIndex <> dgvDatabase.Columns("競技").Index AndAlso _
+            dgvDatabase.CurrentCell.ReadOnly = (e.ColumnIndex <> dgvDatabase.Columns("競技").Index AndAlso _
                                                                   e.ColumnIndex <> dgvDatabase.Columns("ラップ表示").Index AndAlso _
                                                                   Not (dgvDatabase.Rows(e.RowIndex).Cells("競技ID").Value Is DBNull.Value)) AndAlso _
-                                                                  Convert.ToBoolean(dgvDatabase.Rows(e.RowIndex).Cells("競技ID").Value <= 18))
+                                                                  Convert.ToBoolean(dgvDatabase.Rows(e.RowIndex).Cells("競技ID").Value <= 18)
         ElseIf lbDatabaseTable.Text = "レース" Then
             'レースIDが5以下の場合読み取り専用
             dgvDatabase.CurrentCell.ReadOnly = (Not dgvDatabase.Rows(e.RowIndex).Cells("レースID").Value Is DBNull.Value _

@@ -293,7 +293,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub ResettsProgressBar(ByVal strInfo As String, ByVal Count As Integer)
         'Set ProgressBar Visible
-        Me.tsProgressBar.Visible = Convert.ToBoolean(strInfo <> "")
+        Me.tsProgressBar.Visible = strInfo <> ""
         Me.tsProgressBar.Minimum = 0
         Me.tsProgressBar.Maximum = Count
         Me.tsProgressBar.Value = 0

@@ -364,7 +364,7 @@ Partial Public Class frmMain
         Dim index As Integer
 
         ' New rows can be added only while a competition is selected.
-        Me.dgvRace.AllowUserToAddRows = Convert.ToBoolean(Me.lbRaceName.SelectedValue IsNot Nothing)
+        Me.dgvRace.AllowUserToAddRows = Me.lbRaceName.SelectedValue IsNot Nothing
 
         If Me.cbRaceSex.Items.Count = 0 Then Exit Sub
         'もしdgvRace.DataSourceが設定されていないなら
