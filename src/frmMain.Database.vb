@@ -272,8 +272,7 @@ Partial Public Class frmMain
                 If lbDatabaseTable.Text = "選手" Then
                     ' The default event links use the new ID just assigned, so they must come
                     ' after the ID is set. Each event is also checked in the right grid.
-                    Dim intSyori() As Integer = Settings.Instance.IndivisualView
-                    For Each intSyumoku As Integer In intSyori
+                    For Each intSyumoku As Integer In Settings.Instance.IndivisualView
                         MyCommand.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (?, ?, ?, ?)"
                         ' The command is reused on every pass, so the previous parameters must be
                         ' cleared.
@@ -292,8 +291,7 @@ Partial Public Class frmMain
                         dgvDatabaseView.Rows(intRowNum).Cells("チェック").Value = True
                     Next
                 ElseIf lbDatabaseTable.Text = "大会" Then
-                    Dim intSyori() As Integer = Settings.Instance.RaceView
-                    For Each intSyumoku As Integer In intSyori
+                    For Each intSyumoku As Integer In Settings.Instance.RaceView
                         MyCommand.CommandText = "INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (?, ?, ?, ?)"
                         MyCommand.Parameters.Clear()
                         MyCommand.Parameters.AddWithValue("大会ID", DBRow(0).Item("大会ID"))
