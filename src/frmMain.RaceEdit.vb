@@ -229,7 +229,7 @@ Partial Public Class frmMain
             Dim strBD As String
             Dim strSex As String
             Dim strSexID As String
-            Dim strTeamID As String
+            Dim strMemberID As String
 
             strName = IIf(e.ColumnIndex <> dgvRace.Columns("氏名").Index, dgvRace.CurrentRow.Cells("氏名").Value, strNewValue)
             strRubi = IIf(e.ColumnIndex <> dgvRace.Columns("ﾌﾘｶﾞﾅ").Index, dgvRace.CurrentRow.Cells("ﾌﾘｶﾞﾅ").Value, strNewValue)
@@ -239,14 +239,14 @@ Partial Public Class frmMain
 
             strSexID = GetIDfromName("性別マスタ", {"性別"}, {strSex}, {GetType(String)})
 
-            strTeamID = GetIDfromName("選手マスタ", {"氏名", "ﾌﾘｶﾞﾅ", "生年月日", "性別ID"}, {strName, strRubi, strBD, strSexID}, {GetType(String), GetType(String), GetType(Date), GetType(Integer)})
+            strMemberID = GetIDfromName("選手マスタ", {"氏名", "ﾌﾘｶﾞﾅ", "生年月日", "性別ID"}, {strName, strRubi, strBD, strSexID}, {GetType(String), GetType(String), GetType(Date), GetType(Integer)})
 
             ' A non-empty ID means an athlete with exactly these four values already exists.
-            If strTeamID <> "" Then
+            If strMemberID <> "" Then
                 Dim drs2() As DataRow
                 Dim dt As DataTable
                 dt = CType(dgvRace.DataSource, DataTable)
-                drs2 = dt.Select("大会ID = " & dgvRace.CurrentRow.Cells("大会ID").Value.ToString & " AND 選手ID = " & strTeamID)
+                drs2 = dt.Select("大会ID = " & dgvRace.CurrentRow.Cells("大会ID").Value.ToString & " AND 選手ID = " & strMemberID)
 
                 ' The athlete already on this row finds itself, which is no duplicate.
                 If drs2.Length <> 0 AndAlso Not drs2(0).Item("選手ID").Equals(dgvRace.CurrentRow.Cells("選手ID").Value) Then
@@ -255,7 +255,7 @@ Partial Public Class frmMain
                     Exit Sub
                 End If
 
-                dgvRace.CurrentRow.Cells("選手ID").Value = Convert.ToInt32(strTeamID)
+                dgvRace.CurrentRow.Cells("選手ID").Value = Convert.ToInt32(strMemberID)
             Else
                 If dgvRace.CurrentRow.Cells("選手ID").Value IsNot DBNull.Value Then
                     ' The row held a registered athlete whose details no longer match anyone. OK
