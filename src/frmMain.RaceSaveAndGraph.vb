@@ -22,7 +22,7 @@ Partial Public Class frmMain
         Using connection As New OleDbConnection(MainModule.Provider)
             Using command As OleDbCommand = connection.CreateCommand
                 Dim table As DataTable
-                Dim shumokuID As Integer
+                Dim eventID As Integer
                 Dim column, recordID As String
                 Dim index As Integer
 
@@ -49,11 +49,11 @@ Partial Public Class frmMain
                         '選手マスタ._選手IDのセット
                         selectedRows(0)("選手ID") = MainModule.GetIdentity(connection)
                         '表示対象の競技について
-                        For Each shumokuID In Settings.Instance.IndivisualView
+                        For Each eventID In Settings.Instance.IndivisualView
                             ' This runs after 選手ID was replaced by the issued identity, so each
                             ' row for the 表示競技DB refers to the new athlete. One row is inserted
                             ' per ID in IndivisualView.
-                            command.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (" & selectedRows(0)("選手ID").ToString & ", " & shumokuID.ToString & ", #" & Now.ToString & "#, " & MainModule.strUserID & ")"
+                            command.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (" & selectedRows(0)("選手ID").ToString & ", " & eventID.ToString & ", #" & Now.ToString & "#, " & MainModule.strUserID & ")"
                             command.ExecuteNonQuery()
                         Next
 
@@ -90,8 +90,8 @@ Partial Public Class frmMain
                             '選手マスタ._選手IDのセット
                             selectedRows(0)("選手ID") = MainModule.GetIdentity(connection)
                             '表示対象の競技について
-                            For Each shumokuID In Settings.Instance.IndivisualView
-                                command.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (" & selectedRows(0)("選手ID").ToString & ", " & shumokuID.ToString & ", #" & Now.ToString & "#, " & MainModule.strUserID & ")"
+                            For Each eventID In Settings.Instance.IndivisualView
+                                command.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (" & selectedRows(0)("選手ID").ToString & ", " & eventID.ToString & ", #" & Now.ToString & "#, " & MainModule.strUserID & ")"
                                 command.ExecuteNonQuery()
                             Next
 
@@ -545,7 +545,7 @@ Partial Public Class frmMain
     Private Sub mtxtGraphRecord_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles mtxtGraphRecord1.Validating, mtxtGraphRecord2.Validating
         Dim mtxt As MaskedTextBox
         Dim hour, minute, second, subSecond As String
-        Dim outlierValue As String
+        Dim truncatedValue As String
 
 
         mtxt = CType(sender, MaskedTextBox)
@@ -557,7 +557,7 @@ Partial Public Class frmMain
         subSecond = mtxt.Text.Substring(8)
 
         '何分何秒00に設定
-        outlierValue = mtxt.Text.Substring(0, 8) & "00"
+        truncatedValue = mtxt.Text.Substring(0, 8) & "00"
 
         '(x):xx:xx[.xx]の形式になっていなかったら
         '(x->分,xx->秒)
@@ -571,13 +571,13 @@ Partial Public Class frmMain
             e.Cancel = True
 
             '入力が上限値と下限値で同じになっていると
-        ElseIf mtxt Is Me.mtxtGraphRecord1 And outlierValue = Me.mtxtGraphRecord2.Text Or mtxt Is Me.mtxtGraphRecord2 And outlierValue = Me.mtxtGraphRecord1.Text Then
+        ElseIf mtxt Is Me.mtxtGraphRecord1 And truncatedValue = Me.mtxtGraphRecord2.Text Or mtxt Is Me.mtxtGraphRecord2 And truncatedValue = Me.mtxtGraphRecord1.Text Then
             MessageBox.Show("記録の入力が正しくありません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             e.Cancel = True
 
         Else
             '何分何秒00に設定
-            mtxt.Text = outlierValue
+            mtxt.Text = truncatedValue
 
             ' Painted once Validated has saved the text, which the graph is drawn from.
             Me.picGraphView.Invalidate()
