@@ -17,20 +17,20 @@ Partial Public Class frmMain
         With DirectCast(sender, MaskedTextBox)
             ' The mask text is read by position: year in characters 0 to 3 and month in 5 to 6,
             ' with index 4 a mask literal. The text must be at least 7 characters long.
-            Dim Value1 As String = .Text.Substring(0, 4)
-            Dim Value2 As String = .Text.Substring(5, 2)
+            Dim strYear As String = .Text.Substring(0, 4)
+            Dim strMonth As String = .Text.Substring(5, 2)
 
-            If Not IsInteger(Value1) Or Not IsInteger(Value2) Then
+            If Not IsInteger(strYear) Or Not IsInteger(strMonth) Then
 
                 MessageBox.Show("範囲の入力が正しくありません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ' Cancelling keeps focus in the box and stops Validated from running, so an
                 ' out-of-range value is never written to Settings.
                 e.Cancel = True
 
-            ElseIf Convert.ToInt32(Value1) > MAX_YEAR Or
-               Convert.ToInt32(Value1) < MIN_YEAR Or
-               Convert.ToInt32(Value2) > 12 Or
-               Convert.ToInt32(Value2) < 1 Then
+            ElseIf Convert.ToInt32(strYear) > MAX_YEAR Or
+               Convert.ToInt32(strYear) < MIN_YEAR Or
+               Convert.ToInt32(strMonth) > 12 Or
+               Convert.ToInt32(strMonth) < 1 Then
 
                 MessageBox.Show("範囲の入力が正しくありません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 e.Cancel = True
