@@ -272,7 +272,7 @@ Partial Public Class frmMain
                 If lbDatabaseTable.Text = "選手" Then
                     ' The default event links use the new ID just assigned, so they must come
                     ' after the ID is set. Each event is also checked in the right grid.
-                    For Each intSyumoku As Integer In Settings.Instance.IndivisualView
+                    For Each intEventID As Integer In Settings.Instance.IndivisualView
                         MyCommand.CommandText = "INSERT INTO 表示競技DB (選手ID, 競技ID, 登録日時, 登録者ID) VALUES (?, ?, ?, ?)"
                         ' The command is reused on every pass, so the previous parameters must be
                         ' cleared.
@@ -280,29 +280,29 @@ Partial Public Class frmMain
                         ' OLE DB parameters are positional, so they must be added in the same
                         ' order as the ? marks.
                         MyCommand.Parameters.AddWithValue("選手ID", DBRow(0).Item("選手ID"))
-                        MyCommand.Parameters.AddWithValue("競技ID", intSyumoku)
+                        MyCommand.Parameters.AddWithValue("競技ID", intEventID)
                         MyCommand.Parameters.Add("登録日時", OleDbType.Date).Value = DBRow(0).Item("登録日時")
                         MyCommand.Parameters.AddWithValue("登録者ID", strUserID)
                         MyCommand.ExecuteNonQuery()
 
                         Dim bs As New BindingSource
                         bs.DataSource = dgvDatabaseView.DataSource
-                        Dim intRowNum As Integer = bs.Find("競技ID", intSyumoku)
+                        Dim intRowNum As Integer = bs.Find("競技ID", intEventID)
                         dgvDatabaseView.Rows(intRowNum).Cells("チェック").Value = True
                     Next
                 ElseIf lbDatabaseTable.Text = "大会" Then
-                    For Each intSyumoku As Integer In Settings.Instance.RaceView
+                    For Each intEventID As Integer In Settings.Instance.RaceView
                         MyCommand.CommandText = "INSERT INTO 開催競技DB (大会ID, 競技ID, 登録日時, 登録者ID) VALUES (?, ?, ?, ?)"
                         MyCommand.Parameters.Clear()
                         MyCommand.Parameters.AddWithValue("大会ID", DBRow(0).Item("大会ID"))
-                        MyCommand.Parameters.AddWithValue("競技ID", intSyumoku)
+                        MyCommand.Parameters.AddWithValue("競技ID", intEventID)
                         MyCommand.Parameters.Add("登録日時", OleDbType.Date).Value = DBRow(0).Item("登録日時")
                         MyCommand.Parameters.AddWithValue("登録者ID", strUserID)
                         MyCommand.ExecuteNonQuery()
 
                         Dim bs As New BindingSource
                         bs.DataSource = dgvDatabaseView.DataSource
-                        Dim intRowNum As Integer = bs.Find("競技ID", intSyumoku)
+                        Dim intRowNum As Integer = bs.Find("競技ID", intEventID)
                         dgvDatabaseView.Rows(intRowNum).Cells("チェック").Value = True
                     Next
 
@@ -493,12 +493,12 @@ Partial Public Class frmMain
 
         '選手タブならコンボボックス追加
         If lbDatabaseTable.Text = "選手" Then
-            Dim lblMale As New Label
-            lblMale.AutoSize = True
+            Dim lblGroup As New Label
+            lblGroup.AutoSize = True
             ' The group filter takes the next slot after the text filters.
-            lblMale.Location = New Point(8, 24 + 40 * lblFilter.Length)
-            lblMale.Text = "グループ"
-            lblMale.Parent = gbDatabaseFilter
+            lblGroup.Location = New Point(8, 24 + 40 * lblFilter.Length)
+            lblGroup.Text = "グループ"
+            lblGroup.Parent = gbDatabaseFilter
 
             Dim cbFilter As New ComboBox
             cbFilter.Name = "cbFilter"
