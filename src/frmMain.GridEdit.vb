@@ -27,7 +27,7 @@ Partial Public Class frmMain
         ' An empty value never counts as a duplicate and is not queried.
         If strValue = "" Then Return False
         ' The ID column name is the table name plus "ID", e.g. "選手" gives "選手ID".
-        Dim strFilter As String = lbDatabaseTable.Text & "ID"
+        Dim strIDColumn As String = lbDatabaseTable.Text & "ID"
         If lbDatabaseTable.Text = "選手" Then
             Dim strName As String = dgvDatabase.CurrentRow.Cells("氏名").Value.ToString()
             Dim strKana As String = dgvDatabase.CurrentRow.Cells("ﾌﾘｶﾞﾅ").Value.ToString()
@@ -52,8 +52,8 @@ Partial Public Class frmMain
             Dim strIDFilter As String = ""
             ' A saved row has an ID, so it is excluded and is not reported as a duplicate of
             ' itself; a new row has a DBNull ID and is compared with every row.
-            If dgvDatabase.CurrentRow.Cells(strFilter).Value IsNot DBNull.Value Then
-                strIDFilter = " AND " & strFilter & " <> " & dgvDatabase.CurrentRow.Cells(strFilter).Value.ToString()
+            If dgvDatabase.CurrentRow.Cells(strIDColumn).Value IsNot DBNull.Value Then
+                strIDFilter = " AND " & strIDColumn & " <> " & dgvDatabase.CurrentRow.Cells(strIDColumn).Value.ToString()
             End If
 
             Dim dt As DataTable = GetTableFromSQL("SELECT 選手ID FROM 選手情報 " & _
@@ -68,13 +68,13 @@ Partial Public Class frmMain
                 Return True
             End If
         ElseIf lbDatabaseTable.Text = "大会" Then
-            Dim strEvent As String = dgvDatabase.CurrentRow.Cells("大会").Value.ToString()
+            Dim strMeet As String = dgvDatabase.CurrentRow.Cells("大会").Value.ToString()
             Dim strDay As String = dgvDatabase.CurrentRow.Cells("日付").Value.ToString()
             Dim strPlace As String = dgvDatabase.CurrentRow.Cells("会場").FormattedValue.ToString()
 
             Select Case strColumnName
                 Case "大会"
-                    strEvent = strValue
+                    strMeet = strValue
                 Case "日付"
                     Dim dtDay As DateTime = Convert.ToDateTime(strValue)
                     strDay = dtDay.ToString("yyyy/MM/dd")
@@ -83,24 +83,24 @@ Partial Public Class frmMain
             End Select
 
             Dim strIDFilter As String = ""
-            If dgvDatabase.CurrentRow.Cells(strFilter).Value IsNot DBNull.Value Then
-                strIDFilter = " AND " & strFilter & " <> " & dgvDatabase.CurrentRow.Cells(strFilter).Value.ToString()
+            If dgvDatabase.CurrentRow.Cells(strIDColumn).Value IsNot DBNull.Value Then
+                strIDFilter = " AND " & strIDColumn & " <> " & dgvDatabase.CurrentRow.Cells(strIDColumn).Value.ToString()
             End If
 
             Dim dt As DataTable = GetTableFromSQL("SELECT 大会ID FROM 大会情報 " & _
-                                                        "WHERE 大会 = '" & strEvent.Replace("'", "''") & "' AND 日付 = #" & strDay & "# AND 会場 = '" & strPlace.Replace("'", "''") & "'" & _
+                                                        "WHERE 大会 = '" & strMeet.Replace("'", "''") & "' AND 日付 = #" & strDay & "# AND 会場 = '" & strPlace.Replace("'", "''") & "'" & _
                                                         strIDFilter)
 
             If dt.Rows.Count <> 0 Then
-                MessageBox.Show("大会 " & strEvent & ", 日付 " & strDay & ", 会場 " & strPlace & " は既に登録されています。", "入力エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("大会 " & strMeet & ", 日付 " & strDay & ", 会場 " & strPlace & " は既に登録されています。", "入力エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return True
             End If
         ElseIf lbDatabaseTable.Text = "競技" Then
             ' A 競技 name is checked alone in 競技DB, while 種目 and 距離 are checked as a pair in 競技情報.
             If strColumnName = "競技" Then
                 Dim strIDFilter As String = ""
-                If dgvDatabase.CurrentRow.Cells(strFilter).Value IsNot DBNull.Value Then
-                    strIDFilter = " AND " & strFilter & " <> " & dgvDatabase.CurrentRow.Cells(strFilter).Value.ToString()
+                If dgvDatabase.CurrentRow.Cells(strIDColumn).Value IsNot DBNull.Value Then
+                    strIDFilter = " AND " & strIDColumn & " <> " & dgvDatabase.CurrentRow.Cells(strIDColumn).Value.ToString()
                 End If
 
                 Dim dt As DataTable = GetTableFromSQL("SELECT 競技ID FROM 競技DB " & _
@@ -112,25 +112,25 @@ Partial Public Class frmMain
                     Return True
                 End If
             Else
-                Dim strSehdule As String = dgvDatabase.CurrentRow.Cells("種目").FormattedValue.ToString()
+                Dim strDiscipline As String = dgvDatabase.CurrentRow.Cells("種目").FormattedValue.ToString()
                 Dim strDistance As String = dgvDatabase.CurrentRow.Cells("距離").FormattedValue.ToString()
                 Select Case strColumnName
                     Case "種目"
-                        strSehdule = strValue
+                        strDiscipline = strValue
                     Case "距離"
                         strDistance = strValue
                 End Select
 
                 Dim strIDFilter As String = ""
-                If dgvDatabase.CurrentRow.Cells(strFilter).Value IsNot DBNull.Value Then
-                    strIDFilter = " AND " & strFilter & " <> " & dgvDatabase.CurrentRow.Cells(strFilter).Value.ToString()
+                If dgvDatabase.CurrentRow.Cells(strIDColumn).Value IsNot DBNull.Value Then
+                    strIDFilter = " AND " & strIDColumn & " <> " & dgvDatabase.CurrentRow.Cells(strIDColumn).Value.ToString()
                 End If
 
                 Dim dt As DataTable = GetTableFromSQL("SELECT 競技ID FROM 競技情報 " & _
-                                                            "WHERE 種目 = '" & strSehdule.Replace("'", "''") & "' AND 距離 = " & Convert.ToDecimal(strDistance).ToString(System.Globalization.CultureInfo.InvariantCulture) & strIDFilter)
+                                                            "WHERE 種目 = '" & strDiscipline.Replace("'", "''") & "' AND 距離 = " & Convert.ToDecimal(strDistance).ToString(System.Globalization.CultureInfo.InvariantCulture) & strIDFilter)
 
                 If dt.Rows.Count <> 0 Then
-                    MessageBox.Show("種目 " & strSehdule & ", 距離 " & strDistance & " は既に登録されています。", "入力エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show("種目 " & strDiscipline & ", 距離 " & strDistance & " は既に登録されています。", "入力エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return True
                 End If
             End If
@@ -141,8 +141,8 @@ Partial Public Class frmMain
             Select Case strColumnName
                 Case "グループ", "会場", "種目", "距離", "レース"
                     Dim strIDFilter As String = ""
-                    If dgvDatabase.CurrentRow.Cells(strFilter).Value IsNot DBNull.Value Then
-                        strIDFilter = " AND " & strFilter & " <> " & dgvDatabase.CurrentRow.Cells(strFilter).Value.ToString()
+                    If dgvDatabase.CurrentRow.Cells(strIDColumn).Value IsNot DBNull.Value Then
+                        strIDFilter = " AND " & strIDColumn & " <> " & dgvDatabase.CurrentRow.Cells(strIDColumn).Value.ToString()
                     End If
 
                     Dim dt As DataTable = GetTableFromSQL("SELECT " & strColumnName & "ID FROM " & strColumnName & "マスタ " & _
@@ -305,12 +305,12 @@ Partial Public Class frmMain
         End If
 
         If dgvS.Tag.ToString() = "-1" Then
-            Dim strSchedule As String
+            Dim strEventID As String
 
             ' A Tag of "-1" means no 記録ID is known yet; it is looked up from the 大会ID and 選手ID of
             ' the current main row and the 競技 named by the current column header.
-            strSchedule = GetIDfromName("競技DB", {"競技"}, {dgvM.Columns(dgvM.CurrentCell.ColumnIndex).HeaderText}, {GetType(String)})
-            dgvS.Tag = Convert.ToString(GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 大会ID = " & dgvM.CurrentRow.Cells("大会ID").Value.ToString() & " AND 選手ID = " & dgvM.CurrentRow.Cells("選手ID").Value.ToString() & " AND 競技ID = " & strSchedule))
+            strEventID = GetIDfromName("競技DB", {"競技"}, {dgvM.Columns(dgvM.CurrentCell.ColumnIndex).HeaderText}, {GetType(String)})
+            dgvS.Tag = Convert.ToString(GetValuefromSQL("SELECT 記録ID FROM 記録DB WHERE 大会ID = " & dgvM.CurrentRow.Cells("大会ID").Value.ToString() & " AND 選手ID = " & dgvM.CurrentRow.Cells("選手ID").Value.ToString() & " AND 競技ID = " & strEventID))
             ' Convert.ToString turns a missing result into "", so Tag falls back to "-1" and the
             ' next new row looks it up again.
             If dgvS.Tag = "" Then
