@@ -93,22 +93,22 @@ Partial Public Class frmMain
             End If
 
             '最後のカラムの ラップタイム (記録) と ベストタイムDB 記録 を比較
-            Dim SaikyoroKey As String = dgv.Columns(dgv.Columns.Count - 1).Name
+            Dim strLastColumn As String = dgv.Columns(dgv.Columns.Count - 1).Name
 
             ' A smaller time is better, so a final split below the record grid's current cell
             ' replaces the stored record. The record cell must be the current cell of dgvRecord.
             ' An empty split or record cell is compared with nothing.
-            If Rows(0)(SaikyoroKey) IsNot System.DBNull.Value AndAlso dgvRecord.CurrentCell.Value IsNot System.DBNull.Value AndAlso _
-                Rows(0)(SaikyoroKey) < dgvRecord.CurrentCell.Value Then
+            If Rows(0)(strLastColumn) IsNot System.DBNull.Value AndAlso dgvRecord.CurrentCell.Value IsNot System.DBNull.Value AndAlso _
+                Rows(0)(strLastColumn) < dgvRecord.CurrentCell.Value Then
                 SetLapCommand(cmd, "UPDATE 記録DB SET 記録 = ? WHERE 記録ID = ?", _
-                    Rows(0)(SaikyoroKey), Rows(0)("記録ID"))
+                    Rows(0)(strLastColumn), Rows(0)("記録ID"))
                 cmd.ExecuteNonQuery()
 
-                dgvRecord.CurrentCell.Value = Rows(0)(SaikyoroKey)
+                dgvRecord.CurrentCell.Value = Rows(0)(strLastColumn)
             End If
 
             '記録を更新
-            dgv.CurrentRow.Cells("記録").Value = Rows(0)(SaikyoroKey)
+            dgv.CurrentRow.Cells("記録").Value = Rows(0)(strLastColumn)
 
             ' Marking the row Unchanged makes the next validation exit early and makes the saved
             ' values the Original version for the next comparison.
@@ -194,15 +194,15 @@ Partial Public Class frmMain
     ''' 300.
     ''' </summary>
     Private Sub SetdgvLapData(ByVal dgv As DataGridViewEX, ByVal dgvLap As DataGridViewEX)
-        Dim sb As String
+        Dim strSQL As String
 
-        sb = "TRANSFORM MIN(ラップタイムDB.ラップタイム) SELECT ラップタイムDB.記録ID, ラップタイムDB.レースID, レースマスタ.レース, ラップタイムDB.風速, 記録DB.記録"
-        sb += " FROM ((ラップタイムDB LEFT JOIN レースマスタ ON ラップタイムDB.レースID = レースマスタ.レースID) LEFT JOIN 記録DB ON ラップタイムDB.記録ID = 記録DB.記録ID)"
+        strSQL = "TRANSFORM MIN(ラップタイムDB.ラップタイム) SELECT ラップタイムDB.記録ID, ラップタイムDB.レースID, レースマスタ.レース, ラップタイムDB.風速, 記録DB.記録"
+        strSQL += " FROM ((ラップタイムDB LEFT JOIN レースマスタ ON ラップタイムDB.レースID = レースマスタ.レースID) LEFT JOIN 記録DB ON ラップタイムDB.記録ID = 記録DB.記録ID)"
         ' The lap grid's Tag holds the record ID.
-        sb += " WHERE ラップタイムDB.記録ID = " & dgvLap.Tag.ToString
-        sb += " GROUP BY ラップタイムDB.記録ID, ラップタイムDB.レースID, レースマスタ.レース, ラップタイムDB.風速, 記録DB.記録"
-        sb += " ORDER BY ラップタイムDB.記録ID, ラップタイムDB.レースID"
-        sb += " PIVOT ラップタイムDB.距離 IN ("
+        strSQL += " WHERE ラップタイムDB.記録ID = " & dgvLap.Tag.ToString
+        strSQL += " GROUP BY ラップタイムDB.記録ID, ラップタイムDB.レースID, レースマスタ.レース, ラップタイムDB.風速, 記録DB.記録"
+        strSQL += " ORDER BY ラップタイムDB.記録ID, ラップタイムDB.レースID"
+        strSQL += " PIVOT ラップタイムDB.距離 IN ("
 
         ' The event ID is the name of the current column in dgv, so the current cell must be on an
         ' event column.
@@ -219,20 +219,20 @@ Partial Public Class frmMain
         End If
 
         For i As Integer = intLapNum To intKyori Step intLapNum
-            If Not i = intLapNum Then sb += ", "
-            sb += i.ToString
+            If Not i = intLapNum Then strSQL += ", "
+            strSQL += i.ToString
         Next
 
         ' When the distance is below one lap, the loop adds nothing and the list becomes just
         ' (distance), with no leading comma.
         If intKyori Mod intLapNum <> 0 Then
-            If Not sb.Substring(sb.Length - 1, 1) = "(" Then sb += ", "
-            sb += intKyori.ToString
+            If Not strSQL.Substring(strSQL.Length - 1, 1) = "(" Then strSQL += ", "
+            strSQL += intKyori.ToString
         End If
 
-        sb += ")"
+        strSQL += ")"
 
-        dgvLap.DataSource = GetTableFromSQL(sb)
+        dgvLap.DataSource = GetTableFromSQL(strSQL)
         dgvLap.SetDataGridViewComboBoxColumn("レース")
 
         For k As Integer = 0 To dgvLap.Columns.Count - 1
