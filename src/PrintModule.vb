@@ -703,8 +703,6 @@ Module PrintModule
 
         Dim pdOpenDialog As PrintDialog
 
-        pdOpenDialog = New PrintDialog()
-
         pdOpenDialog = New PrintDialog
         pdOpenDialog.Document = pdDocument
         pdOpenDialog.PrinterSettings = pdDocument.PrinterSettings
