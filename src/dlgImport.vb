@@ -103,10 +103,10 @@ Public Class dlgImport
     Private Sub OpenFileThread()
         ' FILEOPEN
         Dim showdlgOpenFileDelegate As New ShowdlgOpenFileDelegate(AddressOf ShowdlgOpenFile)
-        Dim setdgvImportDelegate As New ShowdlgOpenFileDelegate(AddressOf SetdgvImport)
+        Dim setdgvImportDelegate As New SetdgvImportDelegate(AddressOf SetdgvImport)
         Dim resetpbInfoDelegate As New ResetpbInfoDelegate(AddressOf ResetpbInfo)
         Dim updatepbInfoDelegate As New UpdatepbInfoDelegate(AddressOf UpdatepbInfo)
-        Dim setButoonEnabledDelegate As New SetButtonEnabledDelegate(AddressOf SetButtonEnabled)
+        Dim setButtonEnabledDelegate As New SetButtonEnabledDelegate(AddressOf SetButtonEnabled)
         Dim formCloseDelegate As New FormCloseDelegate(AddressOf FormClose)
 
         ' The open-file dialog is shown through Invoke so that it runs on the UI thread. This
@@ -137,7 +137,7 @@ Public Class dlgImport
         End Try
 
         ' 変換中
-        Me.Invoke(setButoonEnabledDelegate, New Object() {False})
+        Me.Invoke(setButtonEnabledDelegate, New Object() {False})
         Dim bytUserSchema() As Byte = If(IO.File.Exists(xFilePath & "\schema.ini"), IO.File.ReadAllBytes(xFilePath & "\schema.ini"), Nothing)
         Try
             Using OleDbCon As New System.Data.OleDb.OleDbConnection, OleDbCmd As System.Data.OleDb.OleDbCommand = OleDbCon.CreateCommand, oleDbAtpt As New System.Data.OleDb.OleDbDataAdapter(OleDbCmd)
@@ -149,7 +149,7 @@ Public Class dlgImport
                 ' OleDbで読み込む
                 Dim xTemptable As New DataTable
                 ' This first read only supplies the column count and the header names. Its typed
-                ' values are discarded and re-read at 250.
+                ' values are discarded and re-read below.
                 oleDbAtpt.Fill(xTemptable)
 
                 ' schema.ini を作成
@@ -243,7 +243,7 @@ Public Class dlgImport
 
         ' 競技ID
         Dim strInfo As String = "変換中..."
-        ' The maximum is rows × columns, because 324 runs once per cell, including cells it does
+        ' The maximum is rows × columns, because the Invoke below runs once per cell, including cells it does
         ' not convert. Example: 10 rows × 8 columns gives 80 steps.
         Me.Invoke(resetpbInfoDelegate, New Object() {strInfo & " ( 0 / " & (xTable.Rows.Count * xTable.Columns.Count).ToString & " )", xTable.Rows.Count * xTable.Columns.Count})
         Dim strID As String
@@ -266,7 +266,7 @@ Public Class dlgImport
         Me.Invoke(resetpbInfoDelegate, New Object() {"", 0})
 
         Me.Invoke(setdgvImportDelegate, New Object() {})
-        Me.Invoke(setButoonEnabledDelegate, New Object() {True})
+        Me.Invoke(setButtonEnabledDelegate, New Object() {True})
     End Sub
     Private Sub ShowdlgImportInfo(ByVal Table As DataTable)
         ' ダイアログを表示する
