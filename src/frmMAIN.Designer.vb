@@ -415,7 +415,7 @@ Partial Public Class frmMain
         'lblIndivisualDetail4
         '
         Me.lblIndivisualDetail4.AutoSize = True
-        Me.lblIndivisualDetail4.Location = New System.Drawing.Point(520, FILTER_HEIGHT)
+        Me.lblIndivisualDetail4.Location = New System.Drawing.Point(520, 19)
         Me.lblIndivisualDetail4.Name = "lblIndivisualDetail4"
         Me.lblIndivisualDetail4.Size = New System.Drawing.Size(29, 12)
         Me.lblIndivisualDetail4.TabIndex = 14
@@ -435,7 +435,7 @@ Partial Public Class frmMain
         'lblIndivisualDetail3
         '
         Me.lblIndivisualDetail3.AutoSize = True
-        Me.lblIndivisualDetail3.Location = New System.Drawing.Point(360, FILTER_HEIGHT)
+        Me.lblIndivisualDetail3.Location = New System.Drawing.Point(360, 19)
         Me.lblIndivisualDetail3.Name = "lblIndivisualDetail3"
         Me.lblIndivisualDetail3.Size = New System.Drawing.Size(53, 12)
         Me.lblIndivisualDetail3.TabIndex = 12
@@ -454,7 +454,7 @@ Partial Public Class frmMain
         'lblIndivisualDetail2
         '
         Me.lblIndivisualDetail2.AutoSize = True
-        Me.lblIndivisualDetail2.Location = New System.Drawing.Point(176, FILTER_HEIGHT)
+        Me.lblIndivisualDetail2.Location = New System.Drawing.Point(176, 19)
         Me.lblIndivisualDetail2.Name = "lblIndivisualDetail2"
         Me.lblIndivisualDetail2.Size = New System.Drawing.Size(36, 12)
         Me.lblIndivisualDetail2.TabIndex = 10
@@ -473,7 +473,7 @@ Partial Public Class frmMain
         'lblIndivisualDetail1
         '
         Me.lblIndivisualDetail1.AutoSize = True
-        Me.lblIndivisualDetail1.Location = New System.Drawing.Point(0, FILTER_HEIGHT)
+        Me.lblIndivisualDetail1.Location = New System.Drawing.Point(0, 19)
         Me.lblIndivisualDetail1.Name = "lblIndivisualDetail1"
         Me.lblIndivisualDetail1.Size = New System.Drawing.Size(29, 12)
         Me.lblIndivisualDetail1.TabIndex = 8
@@ -710,7 +710,7 @@ Partial Public Class frmMain
         'lblRaceDetail3
         '
         Me.lblRaceDetail3.AutoSize = True
-        Me.lblRaceDetail3.Location = New System.Drawing.Point(328, FILTER_HEIGHT)
+        Me.lblRaceDetail3.Location = New System.Drawing.Point(328, 19)
         Me.lblRaceDetail3.Name = "lblRaceDetail3"
         Me.lblRaceDetail3.Size = New System.Drawing.Size(29, 12)
         Me.lblRaceDetail3.TabIndex = 4
@@ -730,7 +730,7 @@ Partial Public Class frmMain
         'lblRaceDetail2
         '
         Me.lblRaceDetail2.AutoSize = True
-        Me.lblRaceDetail2.Location = New System.Drawing.Point(184, FILTER_HEIGHT)
+        Me.lblRaceDetail2.Location = New System.Drawing.Point(184, 19)
         Me.lblRaceDetail2.Name = "lblRaceDetail2"
         Me.lblRaceDetail2.Size = New System.Drawing.Size(29, 12)
         Me.lblRaceDetail2.TabIndex = 2
@@ -749,7 +749,7 @@ Partial Public Class frmMain
         'lblRaceDetail1
         '
         Me.lblRaceDetail1.AutoSize = True
-        Me.lblRaceDetail1.Location = New System.Drawing.Point(0, FILTER_HEIGHT)
+        Me.lblRaceDetail1.Location = New System.Drawing.Point(0, 19)
         Me.lblRaceDetail1.Name = "lblRaceDetail1"
         Me.lblRaceDetail1.Size = New System.Drawing.Size(29, 12)
         Me.lblRaceDetail1.TabIndex = 0
@@ -991,7 +991,7 @@ Partial Public Class frmMain
         Me.pnlDatabase.Location = New System.Drawing.Point(0, 30)
         Me.pnlDatabase.Name = "pnlDatabase"
         Me.pnlDatabase.Size = New System.Drawing.Size(751, 399)
-        Me.pnlDatabase.TabIndex = FILTER_HEIGHT
+        Me.pnlDatabase.TabIndex = 19
         '
         'scDatabase
         '
@@ -1361,7 +1361,7 @@ Partial Public Class frmMain
         Me.lblEventBirthScope1.Location = New System.Drawing.Point(16, 258)
         Me.lblEventBirthScope1.Name = "lblEventBirthScope1"
         Me.lblEventBirthScope1.Size = New System.Drawing.Size(85, 12)
-        Me.lblEventBirthScope1.TabIndex = FILTER_HEIGHT
+        Me.lblEventBirthScope1.TabIndex = 19
         Me.lblEventBirthScope1.Text = "範囲(生年月日)"
         '
         'clbEventGroup
