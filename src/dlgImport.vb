@@ -243,8 +243,8 @@ Public Class dlgImport
 
         ' 競技ID
         Dim strInfo As String = "変換中..."
-        ' The maximum is rows × columns, because the Invoke below runs once per cell, including cells it does
-        ' not convert. Example: 10 rows × 8 columns gives 80 steps.
+        ' The maximum is rows × columns, because the Invoke below runs once per cell, including
+        ' cells it does not convert. Example: 10 rows × 8 columns gives 80 steps.
         Me.Invoke(resetpbInfoDelegate, New Object() {strInfo & " ( 0 / " & (xTable.Rows.Count * xTable.Columns.Count).ToString & " )", xTable.Rows.Count * xTable.Columns.Count})
         Dim strID As String
         For i As Integer = 0 To xTable.Columns.Count - 1
